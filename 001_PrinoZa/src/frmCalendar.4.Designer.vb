@@ -1,0 +1,4 @@
+Partial Class frmCalendar
+    Inherits System.Windows.Forms.Form
+
+End Class

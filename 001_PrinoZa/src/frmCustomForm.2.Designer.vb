@@ -1,0 +1,54 @@
+Partial Class frmCustomForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CustomContainer1 As PrinoZa.CustomContainer
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents btnSave As System.Windows.Forms.Button
+    Friend WithEvents chkShowDeactivated As System.Windows.Forms.CheckBox
+    Friend WithEvents panelTop As System.Windows.Forms.Panel
+    Friend WithEvents chkGroup As System.Windows.Forms.CheckBox
+    Friend WithEvents chkGeneric As System.Windows.Forms.CheckBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtServiceName As System.Windows.Forms.TextBox
+    Friend WithEvents chkClient As System.Windows.Forms.CheckBox
+    Friend WithEvents lvGroup As System.Windows.Forms.ListView
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents btnDelete As System.Windows.Forms.Button
+    Friend WithEvents btnModify As System.Windows.Forms.Button
+    Friend WithEvents btnAdd As System.Windows.Forms.Button
+    Friend WithEvents lvTotal As System.Windows.Forms.ListView
+    Friend WithEvents lblDescription As System.Windows.Forms.Label
+    Friend WithEvents btnExport As System.Windows.Forms.Button
+    Friend WithEvents pnlDelModAdd As System.Windows.Forms.Panel
+    Friend WithEvents btnReport As System.Windows.Forms.Button
+    Friend WithEvents btnHistory As System.Windows.Forms.Button
+    Friend WithEvents btnPermission As System.Windows.Forms.Button
+    Friend WithEvents btnHelp As System.Windows.Forms.Button
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents btnSetting As System.Windows.Forms.Button
+    Friend WithEvents txtDescription As System.Windows.Forms.ComboBox
+    Friend WithEvents btnLinkClientFields As System.Windows.Forms.Button
+    Friend WithEvents btnSettings As System.Windows.Forms.Button
+    Friend WithEvents pnlSettings As System.Windows.Forms.Panel
+    Friend WithEvents chkOrganization As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSearch As System.Windows.Forms.CheckBox
+    Friend WithEvents chkEmployee As System.Windows.Forms.CheckBox
+    Friend WithEvents btnViewCode As System.Windows.Forms.Button
+    Friend WithEvents btnKeyboardShortcut As System.Windows.Forms.Button
+    Friend WithEvents lblAge As System.Windows.Forms.Label
+    Friend WithEvents txtAgeBrackets As System.Windows.Forms.TextBox
+    Friend WithEvents chkNew As System.Windows.Forms.CheckBox
+    Friend WithEvents edit_list As System.Windows.Forms.PictureBox
+    Friend WithEvents txtNumUClients As System.Windows.Forms.TextBox
+    Friend WithEvents lblNumUClients As System.Windows.Forms.Label
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents cmbRefSource As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckedListBoxReasonsForAssistance As System.Windows.Forms.CheckedListBox
+    Friend WithEvents cmbReasonsForAssistance As System.Windows.Forms.ComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txtCaseID As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+End Class
