@@ -92,3 +92,7 @@ Public Class Crc16Ccitt
 #End Region
 
 End Class
+
+Public Enum InitialCrcValue
+    Zeros = 0
+End Enum

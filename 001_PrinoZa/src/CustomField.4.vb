@@ -10,7 +10,7 @@ Partial Public Class CustomField
     ''' <param name="fieldName">A string containing the sql code for this control</param>
     ''' <param name="description">String containing all the fieldnames and Values</param>
     ''' <returns>String</returns>
-    Public Function GetValue(ByVal index As Integer, Optional ByVal fieldName As String = "", Optional ByRef Description As String = Nothing) As String
+    Public Function GetValue(Optional ByVal index As Integer = 0, Optional ByVal fieldName As String = "", Optional ByRef Description As String = Nothing) As String
 
         ' Any failing step is skipped, so a conversion error leaves the "" set below as the
         ' result. For example, CDbl on an empty Min box gives "".

@@ -423,6 +423,37 @@ Partial Public Class CustomField
 
     Dim TimePressDelete As DateTime
 
+    Public Delegate Sub DeleteClickEventHandler(ByVal sender As Object)
+    Public Delegate Sub AddButtonEventHandler(ByVal sender As Object)
+    Public Delegate Sub MoveUpEventHandler(ByVal sender As Object, ByVal e As EventArgs)
+    Public Delegate Sub MoveDownEventHandler(ByVal sender As Object, ByVal e As EventArgs)
+    Public Delegate Sub SwapSidesEventHandler(ByVal sender As Object, ByVal e As EventArgs)
+    Public Delegate Sub ShowListEditEventHandler(ByVal sender As Object)
+    Public Delegate Sub ClickEditEventHandler(ByVal sender As Object)
+    Public Delegate Sub ValueChangeEventHandler(ByVal sender As Object)
+    Public Delegate Sub ClickSaveEventHandler(ByVal sender As Object)
+    Public Delegate Sub ClickSaveSettingEventHandler(ByVal sender As Object)
+    Public Delegate Sub ActivateEventHandler(ByVal sender As Object)
+    Public Delegate Sub UpdateVisibleGroupEventHandler(ByVal state As Boolean)
+    Public Delegate Sub SaveGroupEventHandler(ByVal sender As Object)
+    Public Delegate Sub ClickDropDownEventHandler(ByVal sender As Object)
+    Public Delegate Sub RepositionScrollEventHandler(ByVal sender As Object)
+    Public Delegate Sub EnterEventHandler(ByVal sender As Object)
+    Public Delegate Sub UpdateFormEventHandler(ByVal sender As Object)
+    Public Delegate Sub SelectSuburbEventHandler(ByVal sender As Object)
+
+    Private Enum ButtonState
+        Up = 0
+        Down = 1
+    End Enum
+
+    Private Structure button_image
+        Dim visible As Boolean
+        Dim state As Integer
+        Dim xStart As Integer
+        Dim xEnd As Integer
+    End Structure
+
     Public Event DeleteClick As DeleteClickEventHandler
     Public Event AddButton As AddButtonEventHandler
     Public Event MoveUp As MoveUpEventHandler

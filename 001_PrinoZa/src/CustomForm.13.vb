@@ -30,6 +30,40 @@ Partial Public Class CustomForm
         Dim Total() As Double
     End Structure
     ''' <summary>
+    ''' The nKey of a settings line is the CRC-16 of its key text (FormList.Add); 0 looks the
+    ''' key up by its text instead.
+    ''' </summary>
+    Public Enum Key As UShort
+        None = 0
+    End Enum
+    Public Enum EnumKey As UShort
+        glbField_Count = 21230
+        DefaultValue = 5137
+        DefaultFieldValue = 36684
+        FieldDelete = 29405
+        FieldName = 65172
+        LabelName = 23645
+    End Enum
+    Public Enum enumCustomFormKey As UShort
+        glbIDCode = 1299
+        glbField_Count = 21230
+    End Enum
+    Public Enum enumCustomFieldKey As UShort
+        DSS_RefFieldName = 11238
+        DSS_RefFieldType = 50951
+        FieldDelete = 29405
+        FieldName = 65172
+        FieldType = 4725
+        Format = 60411
+        FType = 4580
+        glbClientFilter = 3710
+        LabelName = 23645
+        OnChangeUpdateForm = 8064
+        RightSide = 25221
+        Summary = 16804
+        VisibleIf = 18711
+    End Enum
+    ''' <summary>
     ''' Recalculates the grid's total fields. An index of -1 covers every row; any other value
     ''' recomputes calculated fields for that row only, though all rows still feed the subtotals.
     ''' </summary>

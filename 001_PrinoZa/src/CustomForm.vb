@@ -268,7 +268,7 @@ Partial Public Class CustomForm
     End Sub
 
     Sub InitTempForm()
-        TempForm = Nothing
+        TempForm = New DatabaseForm
         TempForm.fList = New FormList
     End Sub
     ''' <summary>

@@ -11,26 +11,26 @@ Public Class SQLitening
     ''' These calls live in SQLiteningS.Dll, and every string is marshalled as an ANSI BSTR, so text
     ''' outside the ANSI code page does not pass through unchanged.
     ''' </summary>
-    Public Declare Auto Function slsAttach Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsFileName As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsAsDatabaseName As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsBuildBindDat Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsData As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slsBuildInsertOrUpdate Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsTable As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsValues As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsColumns As String = "", <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsWhere As String = "") As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slsConnect Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsServer As String = "", Optional ByVal rlPort As Integer = 0, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "", <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef wsDataOut As String = "") As Integer
-    Public Declare Auto Function slsConvertDat Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsData As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slsExe Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsStatement As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsExeBind Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsStatement As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsData As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsFNX Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsColumnName As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "", Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slsFX Lib "SQLiteningS.Dll" (ByVal rlColumnNumber As Integer, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "", Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slsGetChangeCount Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsGetFile Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsFileName As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef wsFileData As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsGetHandle Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "", Optional ByVal rlSetNumber As Integer = 0) As Integer
+    Public Declare Auto Function slsAttach Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsFileName As String, <MarshalAs(UnmanagedType.LPStr)> ByRef rsAsDatabaseName As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsBuildBindDat Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsData As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slsBuildInsertOrUpdate Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsTable As String, <MarshalAs(UnmanagedType.LPStr)> ByRef rsValues As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsColumns As String = "", <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsWhere As String = "") As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slsConnect Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsServer As String = "", Optional ByVal rlPort As Integer = 0, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "", <MarshalAs(UnmanagedType.LPStr)> Optional ByRef wsDataOut As String = "") As Integer
+    Public Declare Auto Function slsConvertDat Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsData As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slsExe Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsStatement As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsExeBind Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsStatement As String, <MarshalAs(UnmanagedType.LPStr)> ByRef rsData As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsFNX Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsColumnName As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "", Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slsFX Lib "SQLiteningS.Dll" (ByVal rlColumnNumber As Integer, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "", Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slsGetChangeCount Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsGetFile Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsFileName As String, <MarshalAs(UnmanagedType.LPStr)> ByRef wsFileData As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsGetHandle Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "", Optional ByVal rlSetNumber As Integer = 0) As Integer
     Public Declare Auto Function slsGetInsertID Lib "SQLiteningS.Dll" () As Double
-    Public Declare Auto Function slsGetRow Lib "SQLiteningS.Dll" (Optional ByVal rlSetNumber As Integer = 0, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsGetTableNames Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsDataBase As String = "") As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slsOpen Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsFileName As String = "", <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsPutFile Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsFileName As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsFileData As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsRunProc Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByVal rsProcName As String, ByVal blParm1 As Integer, ByVal blParm2 As Integer, <MarshalAs(UnmanagedType.AnsiBStr)> ByVal bsParm3 As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByVal bsParm4 As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsSel Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsStatement As String, Optional ByVal rlSetNumber As Integer = 0, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "") As Integer
-    Public Declare Auto Function slsSetRelNamedLocks Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsLockNames As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "", <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsSelStatement As String = "", Optional ByVal rsSelSetNumber As Integer = 0, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rlSelModChars As String = "") As Integer
+    Public Declare Auto Function slsGetRow Lib "SQLiteningS.Dll" (Optional ByVal rlSetNumber As Integer = 0, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsGetTableNames Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsDataBase As String = "") As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slsOpen Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsFileName As String = "", <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsPutFile Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsFileName As String, <MarshalAs(UnmanagedType.LPStr)> ByRef rsFileData As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsRunProc Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal rsProcName As String, ByVal blParm1 As Integer, ByVal blParm2 As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal bsParm3 As String, <MarshalAs(UnmanagedType.LPStr)> ByVal bsParm4 As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsSel Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsStatement As String, Optional ByVal rlSetNumber As Integer = 0, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "") As Integer
+    Public Declare Auto Function slsSetRelNamedLocks Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsLockNames As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "", <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsSelStatement As String = "", Optional ByVal rsSelSetNumber As Integer = 0, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rlSelModChars As String = "") As Integer
 
     ''' <summary>
     ''' This group comes from SQLitening.Dll, a different library from the one above, even though
@@ -39,28 +39,28 @@ Public Class SQLitening
     Public Declare Auto Sub slClose Lib "SQLitening.Dll" ()
     Public Declare Auto Sub slCloseSet Lib "SQLitening.Dll" (Optional ByVal rlSetNumber As Integer = 0)
     Public Declare Auto Sub slDisconnect Lib "SQLitening.Dll" ()
-    Public Declare Auto Function slF Lib "SQLitening.Dll" (ByVal rlColumnNumber As Integer, Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slFN Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsColumnName As String, Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.AnsiBStr)> String
+    Public Declare Auto Function slF Lib "SQLitening.Dll" (ByVal rlColumnNumber As Integer, Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slFN Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsColumnName As String, Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.LPStr)> String
     Public Declare Auto Function slGetColumnCount Lib "SQLitening.Dll" (Optional ByVal rlSetNumber As Integer = 0) As Integer
-    Public Declare Auto Function slGetColumnName Lib "SQLitening.Dll" (Optional ByVal rlColumnNumber As Integer = 0, Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slGetColumnNumber Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsColumnName As String, Optional ByVal rlSetNumber As Integer = 0) As Integer
-    Public Declare Auto Function slGetError Lib "SQLitening.Dll" () As <MarshalAs(UnmanagedType.AnsiBStr)> String
+    Public Declare Auto Function slGetColumnName Lib "SQLitening.Dll" (Optional ByVal rlColumnNumber As Integer = 0, Optional ByVal rlSetNumber As Integer = 0) As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slGetColumnNumber Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsColumnName As String, Optional ByVal rlSetNumber As Integer = 0) As Integer
+    Public Declare Auto Function slGetError Lib "SQLitening.Dll" () As <MarshalAs(UnmanagedType.LPStr)> String
     Public Declare Auto Function slGetErrorNumber Lib "SQLitening.Dll" () As Integer
-    Public Declare Auto Function slGetStatus Lib "SQLitening.Dll" (ByVal rlRequest As Integer) As <MarshalAs(UnmanagedType.AnsiBStr)> String
-    Public Declare Auto Function slGetTableColumnNames Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsTable As String) As <MarshalAs(UnmanagedType.AnsiBStr)> String
+    Public Declare Auto Function slGetStatus Lib "SQLitening.Dll" (ByVal rlRequest As Integer) As <MarshalAs(UnmanagedType.LPStr)> String
+    Public Declare Auto Function slGetTableColumnNames Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsTable As String) As <MarshalAs(UnmanagedType.LPStr)> String
     Public Declare Auto Function slGetUnusedSetNumber Lib "SQLitening.Dll" () As Integer
-    Public Declare Auto Function slIsColumnNameValid Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsColumnName As String, Optional ByVal rlSetNumber As Integer = 0) As Integer
+    Public Declare Auto Function slIsColumnNameValid Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsColumnName As String, Optional ByVal rlSetNumber As Integer = 0) As Integer
     Public Declare Auto Function slIsColumnNumberValid Lib "SQLitening.Dll" (ByVal rlColumnNumber As Integer, Optional ByVal rlSetNumber As Integer = 0) As Integer
     Public Declare Auto Function slIsOpen Lib "SQLitening.Dll" () As Integer
     Public Declare Auto Function slIsFieldNull Lib "SQLitening.Dll" (ByVal rlColumnNumber As Integer, Optional ByVal rlSetNumber As Integer = 0) As Integer
     Public Declare Auto Function slIsSetNumberValid Lib "SQLitening.Dll" (Optional ByVal rlSetNumber As Integer = 0) As Integer
-    Public Declare Auto Sub slPopDatabase Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> Optional ByVal rsSave As String = "")
-    Public Declare Auto Sub slPopSet Lib "SQLitening.Dll" (Optional ByVal rlSetNumber As Integer = 0, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByVal rsSave As String = "")
-    Public Declare Auto Sub slPushDatabase Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> Optional ByVal wsSave As String = "")
-    Public Declare Auto Sub slPushSet Lib "SQLitening.Dll" (Optional ByVal rlSetNumber As Integer = 0, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByVal wsSave As String = "")
-    Public Declare Auto Sub slSetProcessMods Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsModChars As String)
+    Public Declare Auto Sub slPopDatabase Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.LPStr)> Optional ByVal rsSave As String = "")
+    Public Declare Auto Sub slPopSet Lib "SQLitening.Dll" (Optional ByVal rlSetNumber As Integer = 0, <MarshalAs(UnmanagedType.LPStr)> Optional ByVal rsSave As String = "")
+    Public Declare Auto Sub slPushDatabase Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.LPStr)> Optional ByVal wsSave As String = "")
+    Public Declare Auto Sub slPushSet Lib "SQLitening.Dll" (Optional ByVal rlSetNumber As Integer = 0, <MarshalAs(UnmanagedType.LPStr)> Optional ByVal wsSave As String = "")
+    Public Declare Auto Sub slSetProcessMods Lib "SQLitening.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsModChars As String)
 
-    Public Declare Auto Function slsCopyDatabase Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef rsDestinationFileName As String, <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsModChars As String = "", <MarshalAs(UnmanagedType.AnsiBStr)> Optional ByRef rsDatabaseName As String = "") As Integer
+    Public Declare Auto Function slsCopyDatabase Lib "SQLiteningS.Dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef rsDestinationFileName As String, <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsModChars As String = "", <MarshalAs(UnmanagedType.LPStr)> Optional ByRef rsDatabaseName As String = "") As Integer
 
     Private Function connect(ByVal server As String, ByVal port As Integer, ByVal smode As String) As Integer
         ' A null character is appended to the server and mode strings before they reach the native

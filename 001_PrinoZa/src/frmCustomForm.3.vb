@@ -483,7 +483,7 @@ Partial Public Class frmCustomForm
     ''' Totals the quantity, debit and credit fields of the current group service, optionally
     ''' limited to one resource.
     ''' </summary>
-    Public Sub TotalGroupService(ByRef U() As String, ByVal Resource As String)
+    Public Sub TotalGroupService(ByRef U() As String, Optional ByVal Resource As String = "")
         On Error Resume Next
 
         Dim FieldKey As String

@@ -229,7 +229,7 @@ Partial Public Class frmCustomForm
 
         ' A group entry with its main record selected only hides here and is not saved by this
         ' call.
-        If gEditMode = 0 And FormType() = 2 And chkGroup.Checked = True Then ' if group is entered and main record is selected 
+        If gEditMode = 0 And FormType = 2 And chkGroup.Checked = True Then ' if group is entered and main record is selected 
             Me.Hide()
         Else
             ' The form stays open when the save fails.

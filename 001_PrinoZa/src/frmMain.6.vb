@@ -1,19 +1,6 @@
 Partial Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Public Class RecordTest
-        Public ID As Object
-        Public VouchNumber As String
-        Public ModDate As String
-        Public ClientID As String
-        Public SessionID As String
-        Public CaseID As String
-        Public EmpID As String
-        Public Used As Boolean
-        Public Amount As String
-        Public Resource As String
-    End Class
-
     Public Class ClientDexImport
         Public FirstName As String
         Public LastName As String

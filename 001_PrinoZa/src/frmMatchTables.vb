@@ -244,7 +244,7 @@ Public Class frmMatchTables
             If idcode <> "tclientdetails" Then
                 SelQuery("SELECT id FROM tclientdetails", 0, 0, True)
                 Do While slsGetRow(0)
-                    Dim idt As Long = Val(InputGet("id", Normal, False, 0))
+                    Dim idt As Long = Val(InputGet("id", EncrptChar.Normal, False, 0))
                     If Not ExistingClients.Contains(idt) Then
                         ExistingClients.Add(idt)
                     End If
@@ -358,7 +358,7 @@ Public Class frmMatchTables
                                     MsgBox("Wrong Match Up")
                                 End If
                                 Dim nvalue As String = CorrectDataInput(Trim(Data(i)), False)
-                                If nArrayEncrypted(rid) = Normal Then
+                                If nArrayEncrypted(rid) = EncrptChar.Normal Then
                                     nvalue = Replace(nvalue, "$", "")
                                 End If
 

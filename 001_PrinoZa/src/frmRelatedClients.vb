@@ -36,7 +36,7 @@ Public Class frmRelatedClients
         End If
 
     End Sub
-    Public Function GetLinkGroup(ID As Long, ByRef kID As Long)
+    Public Function GetLinkGroup(ID As Long, Optional ByRef kID As Long = 0)
         On Error Resume Next
         Dim tID As Long
 

@@ -27,7 +27,7 @@ Partial Module mdlAutoReport
 
     End Function
 
-    Public Sub AddToGlobalList(ByRef nList As ListView, Name As String, SubItem As String, TotalClients As String, NewClients As String, Occurences As String)
+    Public Sub AddToGlobalList(ByRef nList As ListView, Name As String, Optional SubItem As String = "", Optional TotalClients As String = "", Optional NewClients As String = "", Optional Occurences As String = "")
         Try
             If IsNothing(nList) Then Exit Sub
 

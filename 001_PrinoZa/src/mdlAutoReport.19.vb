@@ -1,7 +1,5 @@
 Partial Module mdlAutoReport
 
-    Private gLineGraphCount As Long
-
     Public Class statItem
         Public itemName As String
         Public Total As Long

@@ -179,7 +179,7 @@ Partial Module mdlAutoReport
         End If
     End Function
 
-    Public Sub FillListView(ByVal StrQuery As String, ByRef lvList As ListView, Optional ArrayColumn() As ColumnInfo = Nothing)
+    Public Sub FillListView(ByVal StrQuery As String, ByRef lvList As ListView, Optional ArrayColumn() As CustomForm.ColumnInfo = Nothing)
         On Error Resume Next
         Dim FilterStreet As Boolean = False
         Dim StreetList() As String = gStreetFilter.Split(",")

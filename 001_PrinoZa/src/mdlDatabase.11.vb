@@ -442,6 +442,7 @@ HanlerErr:
         Return ch 'Return the modified string.
 
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function NoSpace(S As String)
 
         On Error Resume Next

@@ -49,8 +49,8 @@ Partial Module mdlDatabase
                     If InputSelectID("torganisation") = True Then
                         mStr = gMainSite & "gcd_getreg.php?rc="
                         mStr = mStr + "&orgname=" & NoSpace(ToHex(InputGet("organisation_name")))
-                        mStr = mStr + "&username=" & NoSpace(ToHex(GetUserName))
-                        mStr = mStr + "&regorg=" & NoSpace(ToHex(GetCompanyName))
+                        mStr = mStr + "&username=" & NoSpace(ToHex(cMSI.GetUserName))
+                        mStr = mStr + "&regorg=" & NoSpace(ToHex(cMSI.GetCompanyName))
                         mStr = mStr + "&email=" & NoSpace(ToHex(InputGet("email")))
                         mStr = mStr + "&phone=" & NoSpace(ToHex(InputGet("phone_number")))
                         mStr = mStr + "&fax=" & NoSpace(ToHex(InputGet("fax_number")))
@@ -158,8 +158,8 @@ Partial Module mdlDatabase
                         End If
 
                         mStr = mStr + "&version=" & NoSpace(ToHex(JStrD(2.7692) + "," + JStrD(gVersionDatabase) + "," + JStrD(gVersionServer) + ",")) 'added gVersionServer Ver 2.7692
-                        mStr = mStr + "&username=" & NoSpace(ToHex("cuser: " & GetUserName() & " suser: " & mAdmin))
-                        mStr = mStr + "&regorg=" & NoSpace(ToHex(GetCompanyName))
+                        mStr = mStr + "&username=" & NoSpace(ToHex("cuser: " & cMSI.GetUserName() & " suser: " & mAdmin))
+                        mStr = mStr + "&regorg=" & NoSpace(ToHex(cMSI.GetCompanyName))
                         If CheckTableExsists("tclientdetails") Then
                             mStr = mStr + "&ccount=" & NoSpace(ToHex(JStrL(GetTotal("tclientdetails"))))
                         Else

@@ -216,7 +216,7 @@ Partial Module mdlDatabase
         End If
 
     End Function
-    Public Function InputEncrypt(fieldValue As String, Encrypt As Integer, Optional ByVal Compress As Boolean = False)
+    Public Function InputEncrypt(fieldValue As String, Optional Encrypt As Integer = 2, Optional ByVal Compress As Boolean = False)
         On Error Resume Next
         Dim Cmd As String
         Cmd = ""
@@ -406,7 +406,7 @@ Partial Module mdlDatabase
         Return utf8.GetString(results)
     End Function
 
-    Public Sub InputAdd(ByVal fieldValue As String, ByVal fieldName As String, Encrypt As Integer, Optional ByVal Compress As Boolean = False)
+    Public Sub InputAdd(ByVal fieldValue As String, ByVal fieldName As String, Optional Encrypt As Integer = 0, Optional ByVal Compress As Boolean = False)
         On Error Resume Next
         Dim Cmd As String = ""
         If Compress = True Then Cmd = "C"
@@ -543,7 +543,7 @@ Partial Module mdlDatabase
 
 
     End Function
-    Public Function InputSelectID(ByVal TableName As String, ByVal ID As Long, Optional ByVal SetNumber As Integer = 0, Optional ByVal Database As Integer = 0)
+    Public Function InputSelectID(ByVal TableName As String, Optional ByVal ID As Long = 1, Optional ByVal SetNumber As Integer = 0, Optional ByVal Database As Integer = 0)
         On Error Resume Next
         Call SelQuery("Select * FROM " & TableName & " WHERE id='" & Trim(Str(ID)) & "'", SetNumber, Database, True)
 
@@ -557,7 +557,7 @@ Partial Module mdlDatabase
         On Error Resume Next
         Call SQLitening.slCloseSet(SetNumber)
     End Sub
-    Public Function InputGet(fieldName As String, Encrypted As Integer, Optional ByVal Compress As Boolean = False, Optional ByVal SetNumber As Integer = 0) As String
+    Public Function InputGet(fieldName As String, Optional Encrypted As Integer = 0, Optional ByVal Compress As Boolean = False, Optional ByVal SetNumber As Integer = 0) As String
         On Error Resume Next
         Dim ReturnStr As String
         Dim Cmd As String

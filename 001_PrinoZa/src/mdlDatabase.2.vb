@@ -69,7 +69,7 @@ Partial Module mdlDatabase
             Return ""
         End Try
     End Function
-    Public Sub SendSyncFile(IsLastSend As Boolean)
+    Public Sub SendSyncFile(Optional IsLastSend As Boolean = False)
         On Error Resume Next
 
         If gWebMode = 0 Then Exit Sub

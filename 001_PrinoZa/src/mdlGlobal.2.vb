@@ -453,7 +453,7 @@ Partial Module mdlGlobal
     ''' FoundActivity accepts. NoER removes the emergency-relief activity, matched by exact name,
     ''' and repeated names appear once.
     ''' </summary>
-    Public Sub OutletActivitiesDropDown(ByRef combo As ComboBox, ByVal NoER As Boolean)
+    Public Sub OutletActivitiesDropDown(ByRef combo As ComboBox, Optional ByVal NoER As Boolean = False)
         combo.Items.Clear()
         For Each a As mdlGlobal.OutletActivity In OutletActivityList
             If OutletXML_Loaded = False Or FoundActivity(a) = True Then

@@ -29,7 +29,7 @@ Partial Module mdlGlobal
     Dim TimeBefore As Long
 
     Public Function GetServiceID(ID As Long, nService As String) As Object
-        For Each data In OutletActivityList
+        For Each data As OutletActivity In OutletActivityList
             ' The first matching activity and service win, and 0 means no match.
             If data.ID = ID Then
                 For Each sTD In data.ServiceList
@@ -43,7 +43,7 @@ Partial Module mdlGlobal
     End Function
 
     Public Function GetActivityID(nActivity As String) As Object
-        For Each data In OutletActivityList
+        For Each data As OutletActivity In OutletActivityList
             If data.ActivityName = nActivity Then
                 Return data.ID
             End If
@@ -55,7 +55,7 @@ Partial Module mdlGlobal
         ' The box is cleared even when no activity matches, and only the first activity with the
         ' name is used.
         combo.Items.Clear()
-        For Each data In OutletActivityList
+        For Each data As OutletActivity In OutletActivityList
             If data.ActivityName = Name Then
                 For Each sr In data.ServiceList
                     combo.Items.Add(sr.Name)
@@ -180,7 +180,7 @@ Partial Module mdlGlobal
         LogOutTime = DateTime.Now
     End Sub
 
-    Public Sub LaunchHelp(Name As String, FormID As String)
+    Public Sub LaunchHelp(Name As String, Optional FormID As String = "")
         On Error Resume Next
         Process.Start("microsoft-edge:" & gMainSite & "csmflex_help.php?rc=" & "&idrs=" & NoSpace(ToHex((gRSID))) & "&name=" + NoSpace(ToHex(Name)) & "&formid=" & NoSpace(ToHex(FormID)))
     End Sub

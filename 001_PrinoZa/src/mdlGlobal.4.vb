@@ -190,7 +190,7 @@ Partial Module mdlGlobal
 
     End Function
 
-    Public Sub ShowWaitMessage(strLabel As String, Show As Boolean, Optional SubLabel As String = "")
+    Public Sub ShowWaitMessage(Optional strLabel As String = "", Optional Show As Boolean = False, Optional SubLabel As String = "")
         On Error Resume Next
 
         If Show = True Then
@@ -235,7 +235,7 @@ Partial Module mdlGlobal
         Return IDCode
 
     End Function
-    Public Sub ShowSearchForm(Type As Integer, IDCode As String, ID As Long, Optional LinkType As Integer = 0)
+    Public Sub ShowSearchForm(Type As Integer, IDCode As String, Optional ID As Long = 0, Optional LinkType As Integer = 0)
         On Error Resume Next
 
         ' Clears copy-client and design mode so the search window never opens with either left

@@ -311,7 +311,7 @@ Partial Module mdlGlobal
         Next i
         IsUniqueComboItemD = True
     End Function
-    Public Sub AutoFill(ByRef sender As ComboBox, ByVal nTable As String, ByVal nField As String, ByVal Encrypt As Integer)
+    Public Sub AutoFill(ByRef sender As ComboBox, ByVal nTable As String, ByVal nField As String, Optional ByVal Encrypt As Integer = 1)
         On Error Resume Next
         Dim nColor As String
         Dim nColor2 As String

@@ -566,7 +566,7 @@ Partial Module mdlGlobal
         Public DSS_RefFieldType As Integer
     End Structure
 
-    Public Structure DatabaseForm
+    Public Class DatabaseForm
 
         Public Data As String
         Public FormType As Integer
@@ -577,7 +577,7 @@ Partial Module mdlGlobal
         Public ReadPermission As String
         Public ClientFields As String
 
-    End Structure
+    End Class
 
     Public Structure ALDef
 

@@ -12,7 +12,7 @@ Module mdlLog
     ''' Nothing is buffered unless gLogIsOn is 1, and any error is swallowed, so logging never
     ''' throws to the caller.
     ''' </summary>
-    Sub WriteLog(Action As String, Description As String, Client_ID As Long, Service_ID As Long)
+    Sub WriteLog(Action As String, Description As String, Optional Client_ID As Long = 0, Optional Service_ID As Long = 0)
         On Error Resume Next
 
         If gLogIsOn = 1 Then
