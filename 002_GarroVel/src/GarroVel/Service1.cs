@@ -136,7 +136,8 @@ namespace GarroVel
                     return;
                 }
 
-                string Response = GetServerResponse("https://updates.example/gcd_check_update.php?rc=&idrs=" + ToHex(pcid) + "&ver=" + ToHex(ver));
+                string site = InputGetFromString(Content, "UpdSite");
+                string Response = GetServerResponse((site.Length > 0 ? site : "https://updates.example/") + "gcd_check_update.php?rc=&idrs=" + ToHex(pcid) + "&ver=" + ToHex(ver));
                 string linklabel = InputGetFromString(Response,"link");
                 string v = InputGetFromString(Response, "version");
                 if ((Response.IndexOf("OK=1;;") == -1) && (max_retries<5))
