@@ -32,18 +32,18 @@ Class CLS_Period
     ''' </summary>
     Sub Save_Period()
         Static inpID As Integer = -1
-        InputReplace(Table & "-prdtxt", PeriodText, 2, False, inpID)
-        InputReplace(Table & "-prdval", PeriodValue, 2, False, inpID)
+        InputAdd(PeriodText, Table & "-prdtxt", 2, False)
+        InputAdd(PeriodValue, Table & "-prdval", 2, False)
         ' Stored as "1" or "0" to match the = "1" test in Load_Period.
         If PeriodVisible = True Then
-            InputReplace(Table & "-prdvis", "1", 2, False, inpID)
+            InputAdd("1", Table & "-prdvis", 2, False)
         Else
-            InputReplace(Table & "-prdvis", "0", 2, False, inpID)
+            InputAdd("0", Table & "-prdvis", 2, False)
         End If
         If List_Visible = True Then
-            InputReplace(Table & "-prdlis", "1", 2, False, inpID)
+            InputAdd("1", Table & "-prdlis", 2, False)
         Else
-            InputReplace(Table & "-prdlis", "0", 2, False, inpID)
+            InputAdd("0", Table & "-prdlis", 2, False)
         End If
         inpID = -1
     End Sub

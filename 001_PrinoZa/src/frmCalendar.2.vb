@@ -40,7 +40,7 @@ Partial Public Class frmCalendar
         DataGridView1.Rows(k).Cells.Item(1).Value = tmpDate
         DataGridView1.Rows(k).Cells.Item(1).Tag = newitem.nReadOnly
         ' The month is padded to two digits, so March shows as "03".
-        DataGridView1.Rows(k).Cells.Item(0).Value = GetDay(tmpDate.DayOfWeek) + " " + JStrL(tmpDate.Day) + "/" + Trim(tmpDate.Month.ToString("D2")) + "  " + TimeConvert(newitem.StartTime)
+        DataGridView1.Rows(k).Cells.Item(0).Value = GetDay(Weekday(tmpDate, FirstDayOfWeek.Monday)) + " " + JStrL(tmpDate.Day) + "/" + Trim(tmpDate.Month.ToString("D2")) + "  " + TimeConvert(newitem.StartTime)
         DataGridView1.Rows(k).Cells.Item(2).Value = newitem.Subject
         DataGridView1.Rows(k).Cells.Item(3).Value = newitem.Text
         If newitem.ClientID > 0 Then

@@ -167,7 +167,7 @@ Partial Public Class frmCalendar
         lblUnlink.Visible = True
     End Sub
 
-    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         On Error Resume Next
         ' nChangeDuration is set before ClickSave so the save runs with it on.
         nChangeDuration = True
@@ -179,7 +179,7 @@ Partial Public Class frmCalendar
     ''' The sorted column shows its order as a two-character prefix: "&gt; " for ascending, "&lt; "
     ''' for descending. Only one header carries a prefix at a time.
     ''' </summary>
-    Private Sub lvResults_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs)
+    Private Sub lvResults_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lvListCalendar.ColumnClick
         On Error Resume Next
         Dim new_sorting_column As ColumnHeader = lvListCalendar.Columns(e.Column)
         Dim sort_order As System.Windows.Forms.SortOrder

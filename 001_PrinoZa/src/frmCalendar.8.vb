@@ -211,7 +211,7 @@ Partial Public Class frmCalendar
     End Sub
     Private Sub cmbSubject_TextChanged(sender As Object, e As EventArgs) Handles cmbSubject.TextChanged
         On Error Resume Next
-        NameFormatString(cmbSubject)
+        NameFormatField(cmbSubject)
         YellowButton()
     End Sub
     ''' <summary>

@@ -149,7 +149,7 @@ Public Class frmLinkDetails
 
         On Error Resume Next
 
-        NameFormatString(txtDescription)
+        NameFormatField(txtDescription)
 
     End Sub
 

@@ -338,7 +338,7 @@ Public Class frmSettings
             Data = InputSetToString(Data, "0", Index)
             gWebMode = 0
         End If
-        SaveFileString(gLocalPath & "\settings.ini", Data)
+        saveTextFile(gLocalPath & "\settings.ini", Data)
     End Sub
 
     Sub Save()

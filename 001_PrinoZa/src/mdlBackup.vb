@@ -29,7 +29,7 @@ Module mdlBackup
             lPath = gLocalDatabasePath & "\"
             If Not File.Exists(lPath & "backup.ini") Then
                 ' Every value starts as "0", which marks the first run below.
-                SaveFileString(lPath & "backup.ini", "LastBackup=0;;" & vbCrLf & "LastDayBackup=0;;" & vbCrLf & "CurrentBackup=0;;")
+                saveTextFile(lPath & "backup.ini", "LastBackup=0;;" & vbCrLf & "LastDayBackup=0;;" & vbCrLf & "CurrentBackup=0;;")
             End If
             If Not Directory.Exists(lPath & "\backup") Then
                 Directory.CreateDirectory(lPath & "\backup")

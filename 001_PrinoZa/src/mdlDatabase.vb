@@ -438,7 +438,7 @@ Partial Module mdlDatabase
         gWebMode = Val(InputGetFromString(lsBuffer, "Cloud"))
         gWebDatabaseName = InputGetFromString(lsBuffer, "CloudAccountNumber")
         gWebDatabasePassword = InputGetFromString(lsBuffer, "CloudAccountPassword")
-        gSyncDateTime = InputGetFromString(lsBuffer, "CloudSynDate")
+        gSyncDateTime = InputGetFromString(lsBuffer, "CloudSyncDate")
 
         If lDatabaseLocation = "-2" Then
             lsBuffer = InputSetToString(lsBuffer, GetBoolStr(gLocalMode), lStart)

@@ -18,7 +18,7 @@ Partial Module mdlGlobal
     Dim PrevPoint As Point
     Dim gLogStartTime As DateTime
     Public listFields As List(Of ClientField)
-    Public gEmployeeList As List(Of Employee)
+    Public gEmployeeList As New List(Of Employee)
     Public gAppName As String
     Public gSettings As String
     Public gAutoLogoutAfter As Integer

@@ -16,7 +16,7 @@ Partial Module mdlGlobal
     Public gOfficialPass As String
     Public gCopyClient As Long
     Public gSK As Long
-    Public gListForm As List(Of DatabaseForm)
+    Public gListForm As New List(Of DatabaseForm)
 
     Private gCodeDir As String
     Public gLaunchServiceName As String

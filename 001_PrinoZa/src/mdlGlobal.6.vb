@@ -11,7 +11,7 @@ Partial Module mdlGlobal
 
     Private gLogString As String
     Public gSendLog As Boolean
-    Public gDropDownColors As List(Of String)
+    Public gDropDownColors As New List(Of String)
     Public gUsingCalenderList As Boolean
 
     Public Sub GetBalanceResource(ResourceName As String, ByRef inQty As Double, ByRef outQty As Double, _

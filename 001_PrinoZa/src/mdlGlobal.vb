@@ -1,7 +1,7 @@
 Partial Module mdlGlobal
-   Public gActivityData As System.Xml.XmlDocument
+   Public gActivityData As New System.Xml.XmlDocument
    Public OutletXML_Loaded As Boolean
-   Public OutletActivityList As List(Of OutletActivity)
+   Public OutletActivityList As New List(Of OutletActivity)
 
 
    ''' <summary>

@@ -80,7 +80,7 @@ Partial Module mdlGlobal
     Public gLocalMainOpen As Boolean
     Public gLocalFileOpen As Boolean
     Public FirstConnect As Boolean = True
-    Public gEncryptChar As String = ""
+    Public gEncryptChar As String = "|"
     Public QKey As String = ""
 
     Public gPreloading As Integer

@@ -26,7 +26,7 @@ Module mdlWebForm
         Dim HTML As String = GetHTMLFieldsSequenced(False, False)
 
         Dim HTMLFile As String = gLocalPath + "\ui\cache\" + gListForm.Item(nFormCachIndex).IDCode + ".html"
-        SaveFileString(HTMLFile, HTML)
+        saveTextFile(HTMLFile, HTML)
 
         Dim DispLink As String = HTMLFile
         DispLink = DispLink.Replace("\", "/")
