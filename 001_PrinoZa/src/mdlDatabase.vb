@@ -439,6 +439,7 @@ Partial Module mdlDatabase
         gWebDatabaseName = InputGetFromString(lsBuffer, "CloudAccountNumber")
         gWebDatabasePassword = InputGetFromString(lsBuffer, "CloudAccountPassword")
         gSyncDateTime = InputGetFromString(lsBuffer, "CloudSyncDate")
+        gMainSite = InputGetFromString(lsBuffer, "MainSite")
 
         If lDatabaseLocation = "-2" Then
             lsBuffer = InputSetToString(lsBuffer, GetBoolStr(gLocalMode), lStart)
