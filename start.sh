@@ -1,0 +1,42 @@
+#!/usr/bin/env bash
+# Starts a program of the suite as its installer would set it up on this machine.
+#   bash start.sh prinoza  [DATA]   PrinoZa (needs a display: DISPLAY, or run under xvfb-run)
+#   bash start.sh backup   [DATA]   Backup, the recovery program
+#   bash start.sh garrovel [DATA]   GarroVel under mono-service (stop: kill $(cat DATA/garrovel.lock))
+#   bash start.sh server   [DATA]   the SQLitening stand-in server for network mode (port 47011)
+# DATA is the data folder (default ~/prinoza-data): settings.ini and the database live there.
+# The vendor-site stand-in is started on 127.0.0.1:8765 when nothing listens there yet.
+set -eu
+cd "$(dirname "$0")"
+prog=${1:?prinoza, backup, garrovel or server}
+data=$(realpath -m "${2:-$HOME/prinoza-data}")
+export MONO_IOMAP=all MONO_REGISTRY_PATH="$data/registry"
+mkdir -p "$data"
+[ -f "$data/settings.ini" ] || cp 001_PrinoZa/data/* "$data/"
+# The installer's registry values: both programs read the data folder from HKLM (Mono keeps it in files).
+for k in csmflex obriro; do
+  mkdir -p "$MONO_REGISTRY_PATH/LocalMachine/software/$k"
+  printf '<values><value name="DatabasePath" type="string">%s</value></values>\n' "$data" \
+    > "$MONO_REGISTRY_PATH/LocalMachine/software/$k/values.xml"
+done
+# The vendor's site is the stand-in on this machine.
+sed -i 's|^MainSite=;;|MainSite=http://127.0.0.1:8765/;;|' "$data/settings.ini"
+if ! (exec 3<>/dev/tcp/127.0.0.1/8765) 2>/dev/null; then
+  nohup python3 stubs/VendorSite/vendorsite.py 8765 "$data/site" >"$data/vendorsite.log" 2>&1 &
+fi
+case $prog in
+  prinoza)  dotnet build -v q -nologo 001_PrinoZa/src/PrinoZa.vbproj >/dev/null
+            exec mono 001_PrinoZa/src/bin/Debug/net48/PrinoZa.exe ;;
+  backup)   dotnet build -v q -nologo 003_Backup/src/Backup.vbproj >/dev/null
+            exec mono 003_Backup/src/bin/Debug/net48/Backup.exe ;;
+  garrovel) dotnet build -v q -nologo 002_GarroVel/src/GarroVel.csproj >/dev/null
+            # The update site is the stand-in on 127.0.0.1:8766, serving the files in DATA/updates.
+            grep -q '^UpdSite=' "$data/settings.ini" || printf 'UpdSite=http://127.0.0.1:8766/;;\r\n' >> "$data/settings.ini"
+            mkdir -p "$data/updates"
+            (exec 3<>/dev/tcp/127.0.0.1/8766) 2>/dev/null ||
+              nohup python3 stubs/UpdateSite/update_site.py "$data/updates" 8766 >"$data/updatesite.log" 2>&1 &
+            exec mono-service -l:"$data/garrovel.lock" 002_GarroVel/src/bin/Debug/net48/GarroVel.exe ;;
+  server)   make -s -C stubs/SQLitening
+            exec stubs/SQLitening/sqlitening-server --port 47011 --dir "$data/server" ;;
+  *) echo "unknown program: $prog"; exit 2 ;;
+esac
