@@ -19,6 +19,10 @@ for k in csmflex obriro; do
   printf '<values><value name="DatabasePath" type="string">%s</value></values>\n' "$data" \
     > "$MONO_REGISTRY_PATH/LocalMachine/software/$k/values.xml"
 done
+# What Windows keeps in its registry and the registration code reads.
+mkdir -p "$MONO_REGISTRY_PATH/LocalMachine/software/microsoft/windows nt/currentversion"
+printf '<values><value name="RegisteredOwner" type="string">%s</value></values>\n' "$(id -un)" \
+  > "$MONO_REGISTRY_PATH/LocalMachine/software/microsoft/windows nt/currentversion/values.xml"
 # The vendor's site is the stand-in on this machine.
 sed -i 's|^MainSite=;;|MainSite=http://127.0.0.1:8765/;;|' "$data/settings.ini"
 if ! (exec 3<>/dev/tcp/127.0.0.1/8765) 2>/dev/null; then

@@ -16,12 +16,7 @@ Public Class cMSI
     End Function
 
     Public Shared Function GetUserName() As String
-        Dim strBuff As String = New String(" "c, 50)
-        Dim lSize As Integer = 50
-        GetUserName(strBuff, lSize)
-
-        ' The name ends at the first null character the API writes. Everything from that point in
-        ' the 50-character buffer is dropped.
-        Return strBuff.Substring(0, strBuff.IndexOf(Chr(0)))
+        ' advapi32's GetUserNameA can't be had under Mono; the framework gives the same name.
+        Return Environment.UserName
     End Function
 End Class

@@ -62,17 +62,17 @@ Public Class frmOrganisationDetails
         Call InputClear("torganisation")
         ' The modification time is stored with each save, along with the entered fields.
         Call InputAdd(DateTimeNow, "mod_date")
-        Call InputAdd(txtOrgName.Text, "organisation_name")
-        Call InputAdd(txtStreetAddress.Text, "street_address")
-        Call InputAdd(txtSuburb.Text, "suburb")
-        Call InputAdd(txtState.Text, "state")
-        Call InputAdd(txtPostcode.Text, "postcode")
+        Call InputAdd(txtOrgName.Text, "organisation_name", 2)
+        Call InputAdd(txtStreetAddress.Text, "street_address", 2)
+        Call InputAdd(txtSuburb.Text, "suburb", 2)
+        Call InputAdd(txtState.Text, "state", 2)
+        Call InputAdd(txtPostcode.Text, "postcode", 2)
 
-        Call InputAdd(cmbCountry.Text, "country")
-        Call InputAdd(txtemail.Text, "email")
-        Call InputAdd(txtPhone.Text, "phone_number")
-        Call InputAdd(txtFax.Text, "fax_number")
-        Call InputAdd(txtWebsite.Text, "website")
+        Call InputAdd(cmbCountry.Text, "country", 2)
+        Call InputAdd(txtemail.Text, "email", 2)
+        Call InputAdd(txtPhone.Text, "phone_number", 2)
+        Call InputAdd(txtFax.Text, "fax_number", 2)
+        Call InputAdd(txtWebsite.Text, "website", 2)
 
         ' With no stored row, the fields built above are inserted locally. With an existing row,
         ' the changes go to the server first and are stored locally only if the server accepts
@@ -131,8 +131,8 @@ Public Class frmOrganisationDetails
         ' with single quotes doubled for the SQL literal. A new outlet starts with used = "0".
         If GetTotal("toutlet WHERE name='" + Replace(InputEncrypt(cmbOutlet.Text), "'", "''") + "'") = 0 And Len(Trim(cmbOutlet.Text)) > 0 Then
             Call InputClear("toutlet")
-            Call InputAdd(cmbOutlet.Text, "name")
-            Call InputAdd("0", "used")
+            Call InputAdd(cmbOutlet.Text, "name", 2)
+            Call InputAdd("0", "used", 2)
             Call InputUpdate()
         End If
 
@@ -172,7 +172,7 @@ Public Class frmOrganisationDetails
         Call SelQuery("SELECT * FROM toutlet")
 
         Do While slsGetRow()
-            cmbOutlet.Items.Add(InputGet("name"))
+            cmbOutlet.Items.Add(InputGet("name", 2))
         Loop
 
         cmbOutlet.Text = GetSetting("Outlet")
@@ -435,19 +435,19 @@ Public Class frmOrganisationDetails
         ' are then locked, because the server update does not carry them.
         If InputSelectID("torganisation") = True Then
 
-            txtOrgName.Text = InputGet("organisation_name")
+            txtOrgName.Text = InputGet("organisation_name", 2)
             txtOrgName.Enabled = False
-            txtStreetAddress.Text = InputGet("street_address")
-            txtSuburb.Text = InputGet("suburb")
+            txtStreetAddress.Text = InputGet("street_address", 2)
+            txtSuburb.Text = InputGet("suburb", 2)
             ' The stored state passes through FixState before being placed in the state combo.
-            txtState.Text = FixState(InputGet("state"))
-            txtPostcode.Text = InputGet("postcode")
-            cmbCountry.Text = InputGet("country")
+            txtState.Text = FixState(InputGet("state", 2))
+            txtPostcode.Text = InputGet("postcode", 2)
+            cmbCountry.Text = InputGet("country", 2)
             cmbCountry.Enabled = False
-            txtemail.Text = InputGet("email")
-            txtPhone.Text = InputGet("phone_number")
-            txtFax.Text = InputGet("fax_number")
-            txtWebsite.Text = InputGet("website")
+            txtemail.Text = InputGet("email", 2)
+            txtPhone.Text = InputGet("phone_number", 2)
+            txtFax.Text = InputGet("fax_number", 2)
+            txtWebsite.Text = InputGet("website", 2)
 
             ' The selection is closed only after every field has been read from it.
             Call InputCloseSelect()

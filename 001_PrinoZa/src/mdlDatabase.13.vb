@@ -21,7 +21,7 @@ Partial Module mdlDatabase
             Dim LookBack As Boolean = False
 
             If InputSelectID("trwd") = True Then
-                gVersionDatabase = InputGet("ver")
+                gVersionDatabase = InputGet("ver", 2)
                 Dim mSTG = InputGet("stg", 2, True)
                 If mSTG.IndexOf("AutoLogOut") = -1 Then mSTG = mSTG & "AutoLogOut=10;;" & vbNewLine
                 If mSTG.IndexOf("DefaultShareService") = -1 Then mSTG = mSTG & "DefaultShareService=1;;" & vbNewLine
@@ -44,22 +44,22 @@ Partial Module mdlDatabase
                     gVersionServer = 0
                 End If
 
-                If InputGet("idrs") = "0" Then
+                If InputGet("idrs", 2) = "0" Then
                     InputCloseSelect()
                     If InputSelectID("torganisation") = True Then
                         mStr = gMainSite & "gcd_getreg.php?rc="
-                        mStr = mStr + "&orgname=" & NoSpace(ToHex(InputGet("organisation_name")))
+                        mStr = mStr + "&orgname=" & NoSpace(ToHex(InputGet("organisation_name", 2)))
                         mStr = mStr + "&username=" & NoSpace(ToHex(cMSI.GetUserName))
                         mStr = mStr + "&regorg=" & NoSpace(ToHex(cMSI.GetCompanyName))
-                        mStr = mStr + "&email=" & NoSpace(ToHex(InputGet("email")))
-                        mStr = mStr + "&phone=" & NoSpace(ToHex(InputGet("phone_number")))
-                        mStr = mStr + "&fax=" & NoSpace(ToHex(InputGet("fax_number")))
-                        mStr = mStr + "&address=" & NoSpace(ToHex(InputGet("street_address")))
-                        mStr = mStr + "&suburb=" & NoSpace(ToHex(InputGet("suburb")))
-                        mStr = mStr + "&state=" & NoSpace(ToHex(InputGet("state")))
-                        mStr = mStr + "&postcode=" & NoSpace(ToHex(InputGet("postcode")))
-                        mStr = mStr + "&country=" & NoSpace(ToHex(InputGet("country")))
-                        mStr = mStr + "&website=" & NoSpace(ToHex(InputGet("website")))
+                        mStr = mStr + "&email=" & NoSpace(ToHex(InputGet("email", 2)))
+                        mStr = mStr + "&phone=" & NoSpace(ToHex(InputGet("phone_number", 2)))
+                        mStr = mStr + "&fax=" & NoSpace(ToHex(InputGet("fax_number", 2)))
+                        mStr = mStr + "&address=" & NoSpace(ToHex(InputGet("street_address", 2)))
+                        mStr = mStr + "&suburb=" & NoSpace(ToHex(InputGet("suburb", 2)))
+                        mStr = mStr + "&state=" & NoSpace(ToHex(InputGet("state", 2)))
+                        mStr = mStr + "&postcode=" & NoSpace(ToHex(InputGet("postcode", 2)))
+                        mStr = mStr + "&country=" & NoSpace(ToHex(InputGet("country", 2)))
+                        mStr = mStr + "&website=" & NoSpace(ToHex(InputGet("website", 2)))
                         Dim mPassword As String = GeneratePassword()
                         mStr = mStr + "&temp=" & NoSpace(ToHex(mPassword))
                         mStr = mStr + "&language=" & NoSpace(ToHex(gLanguage))
@@ -67,16 +67,16 @@ Partial Module mdlDatabase
 
                         InputCloseSelect()
                         If InputSelectID("trwd") = True Then
-                            mStr = mStr + "&startdate=" & NoSpace(ToHex(InputGet("dts")))
-                            mStr = mStr + "&enddate=" & NoSpace(ToHex(InputGet("dtlk")))
+                            mStr = mStr + "&startdate=" & NoSpace(ToHex(InputGet("dts", 2)))
+                            mStr = mStr + "&enddate=" & NoSpace(ToHex(InputGet("dtlk", 2)))
                             mStr = mStr + "&version=" & NoSpace(ToHex(Trim(Str(2.7692))))
                             InputCloseSelect()
 
                             SelQuery("SELECT * FROM temployee WHERE accesslevel='" & InputEncrypt("1") & "'")
                             If slsGetRow() Then
-                                mStr = mStr + "&cname=" & NoSpace(ToHex(InputGet("firstname") & " " & InputGet("lastname")))
-                                mStr = mStr + "&cnumber=" & NoSpace(ToHex(InputGet("phone")))
-                                mStr = mStr + "&cemail=" & NoSpace(ToHex(InputGet("email")))
+                                mStr = mStr + "&cname=" & NoSpace(ToHex(InputGet("firstname", 2) & " " & InputGet("lastname", 2)))
+                                mStr = mStr + "&cnumber=" & NoSpace(ToHex(InputGet("phone", 2)))
+                                mStr = mStr + "&cemail=" & NoSpace(ToHex(InputGet("email", 2)))
                             End If
                             InputCloseSelect()
 
@@ -92,8 +92,8 @@ Partial Module mdlDatabase
 
                                     InputClear("trwd")
                                     InputAdd(DateTimeNow, "mod_date", 0)
-                                    InputAdd(DateNow, "dtint")
-                                    InputAdd(Trim(mIDRS), "idrs")
+                                    InputAdd(DateNow, "dtint", 2)
+                                    InputAdd(Trim(mIDRS), "idrs", 2)
                                     InputUpdate(1)
 
                                     UpdateRegistryCheck()
@@ -102,14 +102,14 @@ Partial Module mdlDatabase
                                     InputAdd(DateTimeNow, "mod_date", 0)
                                     InputAdd(DateNow(), "date", 0)
                                     InputAdd(DateTimeNow, "mod_date", 0)
-                                    InputAdd("admin", "firstname")
-                                    InputAdd("admin", "lastname")
-                                    InputAdd("admin", "displayname")
-                                    InputAdd("admin999", "username")
+                                    InputAdd("admin", "firstname", 2)
+                                    InputAdd("admin", "lastname", 2)
+                                    InputAdd("admin", "displayname", 2)
+                                    InputAdd("admin999", "username", 2)
                                     InputAddPassword(mPassword, "admin999", "pass_word")
                                     InputAddPassword(mPassword, g2ndKey, "nx")
-                                    InputAdd("-1", "accesslevel")
-                                    InputAdd("-1", "active")
+                                    InputAdd("-1", "accesslevel", 2)
+                                    InputAdd("-1", "active", 2)
                                     InputUpdate()
 
 
@@ -122,7 +122,7 @@ Partial Module mdlDatabase
                     Dim ClientMessage = ""
                     mStr = gMainSite & "gcd_getresponse.php?rc="
 
-                    gRSID = InputGet("idrs")
+                    gRSID = InputGet("idrs", 2)
                     SetSetting2("Update", gRSID, "Version", 2.7692)
 
 
@@ -132,7 +132,7 @@ Partial Module mdlDatabase
                     mDateServer = Date.Now
 
 
-                    mDate1 = InputGet("dtscmp")
+                    mDate1 = InputGet("dtscmp", 2)
                     If Len(mDate1) > 0 Then
                         If mDate1 = "0000-00-00" Then mDate1 = "2000-01-01"
                         mDateServer = Date.Parse(mDate1)
@@ -143,7 +143,7 @@ Partial Module mdlDatabase
 
 
                     If gTimeBetweenServerResonse >= 24 Then
-                        ClientMessage = InputGet("cmsg")
+                        ClientMessage = InputGet("cmsg", 2)
                         InputCloseSelect()
 
                         frmLog.DeleteOldLog()
@@ -153,7 +153,7 @@ Partial Module mdlDatabase
                         SelQuery("SELECT * FROM temployee WHERE active='" & InputEncrypt("-1") & "' AND accesslevel='" & InputEncrypt("1") & "'")
                         Dim mAdmin = ""
                         If slsGetRow() Then
-                            mAdmin = InputGet("firstname") & " " & InputGet("lastname")
+                            mAdmin = InputGet("firstname", 2) & " " & InputGet("lastname", 2)
                             InputCloseSelect()
                         End If
 
@@ -170,7 +170,7 @@ Partial Module mdlDatabase
                         Dim mSev As String = ""
                         SelQuery("SELECT * FROM tform")
                         Do While slsGetRow()
-                            mSev = mSev + InputGet("formname") & "(" & ConvertCodeToNumber(InputGet("idcode")) & "),"
+                            mSev = mSev + InputGet("formname", 2) & "(" & ConvertCodeToNumber(InputGet("idcode", 2)) & "),"
                         Loop
                         mStr = mStr + NoSpace(ToHex(mSev))
                         If gLocalMode = True Then
@@ -249,36 +249,36 @@ Partial Module mdlDatabase
 
                         InputClear("trwd")
                         InputAdd(DateTimeNow, "mod_date", 0)
-                        InputAdd(DateNow(), "dtint")
+                        InputAdd(DateNow(), "dtint", 2)
 
                         mDate1 = InputGetFromString(mResponse, "dtns")
                         If (mDate1 <> "0000-00-00") And Len(mDate1) > 0 Then
-                            InputAdd(mDate1, "dtns")
+                            InputAdd(mDate1, "dtns", 2)
                         End If
 
                         mDate1 = InputGetFromString(mResponse, "dtne")
                         If (mDate1 <> "0000-00-00") And Len(mDate1) > 0 Then
-                            InputAdd(mDate1, "dtne")
+                            InputAdd(mDate1, "dtne", 2)
                         End If
 
                         mDate1 = InputGetFromString(mResponse, "wmsg")
                         If Len(mDate1) > 0 Then
-                            InputAdd(mDate1, "wmsg")
+                            InputAdd(mDate1, "wmsg", 2)
                         End If
 
                         mDate1 = InputGetFromString(mResponse, "dtlk")
                         If (mDate1 <> "0000-00-00") And Len(mDate1) > 0 Then
-                            InputAdd(mDate1, "dtlk")
+                            InputAdd(mDate1, "dtlk", 2)
                         End If
 
                         mDate1 = InputGetFromString(mResponse, "lkmsg")
                         If Len(mDate1) > 0 Then
-                            InputAdd(mDate1, "lkmsg")
+                            InputAdd(mDate1, "lkmsg", 2)
                         End If
 
                         mDate1 = InputGetFromString(mResponse, "cmsg")
                         If Len(mDate1) > 0 Then
-                            InputAdd(mDate1, "cmsg")
+                            InputAdd(mDate1, "cmsg", 2)
                         End If
 
                         gRegStr = InputGetFromString(mResponse, "reg")
@@ -307,7 +307,7 @@ Partial Module mdlDatabase
 
 
                         If (Len(mResponse) > 0) And (gTimeBetweenServerResonse >= 24) Then
-                            InputAdd(DateTimeNow(), "dtscmp")
+                            InputAdd(DateTimeNow(), "dtscmp", 2)
                         End If
 
                         InputCloseSelect()
@@ -337,26 +337,26 @@ Partial Module mdlDatabase
 
 
             If InputSelectID("torganisation") = True Then
-                gOrgName = InputGet("organisation_name")
-                gCountry = InputGet("country")
-                gState = InputGet("state")
+                gOrgName = InputGet("organisation_name", 2)
+                gCountry = InputGet("country", 2)
+                gState = InputGet("state", 2)
                 gState = FixState(gState)
-                gPostcode = InputGet("postcode")
-                gSuburb = InputGet("suburb")
+                gPostcode = InputGet("postcode", 2)
+                gSuburb = InputGet("suburb", 2)
             End If
             InputCloseSelect()
 
             If InputSelectID("trwd") = True Then
-                mV = Val(InputGet("ver"))
+                mV = Val(InputGet("ver", 2))
                 InputCloseSelect()
                 If 2.7692 > (mV) Then
                     InputClear("trwd")
                     InputAdd(DateTimeNow(), "mod_date", 0)
 
-                    InputAdd(Trim(Str(2.7692)), "ver")
+                    InputAdd(Trim(Str(2.7692)), "ver", 2)
                     InputUpdate(1)
                     If InputSelectID("trwd") = True Then
-                        mV = Val(InputGet("ver"))
+                        mV = Val(InputGet("ver", 2))
                         InputCloseSelect()
                     End If
                 End If
@@ -368,7 +368,7 @@ Partial Module mdlDatabase
                 If InputSelectID("trwd") = True Then
                     Dim mds As String
                     Dim newDate As Date
-                    mds = InputGet("dts")
+                    mds = InputGet("dts", 2)
                     If (mds <> "0000-00-00") And Len(mds) > 0 Then
                         newDate = Date.Parse(mds)
 
@@ -381,7 +381,7 @@ Partial Module mdlDatabase
 
                     LookBack = False
 
-                    mds = InputGet("dtlk")
+                    mds = InputGet("dtlk", 2)
                     If (mds <> "0000-00-00") And Len(mds) > 0 Then
                         newDate = Date.Parse(mds)
 
@@ -391,24 +391,24 @@ Partial Module mdlDatabase
                     End If
 
                     Dim mDateV As String
-                    mDateV = InputGet("dtint")
+                    mDateV = InputGet("dtint", 2)
 
                     If LookBack = True Then
-                        MsgBox(InputGet("lkmsg"))
+                        MsgBox(InputGet("lkmsg", 2))
                         InputCloseSelect()
                         TestReg()
                         gInitCheck = Nothing
                         Return False
                     End If
 
-                    mDate1 = InputGet("dtns")
-                    mDate2 = InputGet("dtne")
+                    mDate1 = InputGet("dtns", 2)
+                    mDate2 = InputGet("dtne", 2)
 
                     If ((mDate1 <> "0000-00-00") And Len(mDate1) > 0) And ((mDate2 <> "0000-00-00") And Len(mDate2) > 0) Then
                         mDateB = Date.Parse(mDate1)
                         mDateE = Date.Parse(mDate2)
                         If (DateDiff(DateInterval.Day, mDateB, Date.Now) >= 0) And (DateDiff(DateInterval.Day, mDateE, Date.Now) <= 0) Then
-                            MsgBox(InputGet("wmsg"))
+                            MsgBox(InputGet("wmsg", 2))
                         End If
                     End If
 
@@ -438,8 +438,8 @@ Partial Module mdlDatabase
                 If gAccessLevel = 1 Then
 
                     If InputSelectID("trwd") = True Then
-                        gBackupPassword2 = InputGet("backp")
-                        If (Len(gBackupPassword2) > 0) AndAlso InputGet("backv") <> "1" Then
+                        gBackupPassword2 = InputGet("backp", 2)
+                        If (Len(gBackupPassword2) > 0) AndAlso InputGet("backv", 2) <> "1" Then
                             InputCloseSelect()
                             frmCloudDetails.ShowDialog(frmMain)
                         End If

@@ -550,6 +550,7 @@ TryAgain:
         ' Otherwise the session is logged out.
         If gEmployeeID > 0 And CheckSendRegister() = True Then
             LoadAccessLevelList()
+            EnableFeatures()
         Else
             frmMain.Logout(False)
         End If
