@@ -1,6 +1,8 @@
 #!/usr/bin/env bash
 # Starts a program of the suite as its installer would set it up on this machine.
 #   bash start.sh prinoza  [DATA]   PrinoZa (needs a display: DISPLAY, or run under xvfb-run)
+#   bash start.sh try      [DATA]   PrinoZa's try harness (001_PrinoZa/tests/Try.vb): the same start, and
+#                                   where the licence check logs out, the login continues behind it
 #   bash start.sh backup   [DATA]   Backup, the recovery program
 #   bash start.sh garrovel [DATA]   GarroVel under mono-service (stop: kill $(cat DATA/garrovel.lock))
 #   bash start.sh server   [DATA]   the SQLitening stand-in server for network mode (port 47011)
@@ -31,6 +33,8 @@ fi
 case $prog in
   prinoza)  dotnet build -v q -nologo 001_PrinoZa/src/PrinoZa.vbproj >/dev/null
             exec mono 001_PrinoZa/src/bin/Debug/net48/PrinoZa.exe ;;
+  try)      dotnet build -v q -nologo 001_PrinoZa/tests/PrinoZa.Tests.vbproj >/dev/null
+            exec mono 001_PrinoZa/tests/bin/Debug/net48/PrinoZa.Tests.exe ;;
   backup)   dotnet build -v q -nologo 003_Backup/src/Backup.vbproj >/dev/null
             exec mono 003_Backup/src/bin/Debug/net48/Backup.exe ;;
   garrovel) dotnet build -v q -nologo 002_GarroVel/src/GarroVel.csproj >/dev/null

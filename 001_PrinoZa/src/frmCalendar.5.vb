@@ -407,7 +407,7 @@ Partial Public Class frmCalendar
                             p2 = New Point(14, 12)
                             nPictureBoxDrawing1.DrawLine(myPen, p, p2)
                         End If
-                        ImageList1.Images.Add(img)
+                        ImageList1.Images.Add(New Bitmap(img))
                         lv.Text = ""
                         lv.Tag = InputGet("emp_id")
                         ' Points at the image just added for this row.

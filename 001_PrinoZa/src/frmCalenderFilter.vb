@@ -73,7 +73,8 @@ Public Class frmCalenderFilter
         End If
 
         ' Hide keeps this instance and its chosen values for the next showing.
-        Me.Hide() 'Close the control window
+        ' DialogResult hides the modal window as Hide does, and under Mono also enables its owner again.
+        DialogResult = DialogResult.OK 'Close the control window
     End Sub
 
     Private Sub chkStartDate_CheckedChanged(sender As Object, e As EventArgs) Handles chkStartDate.CheckedChanged
