@@ -36,7 +36,7 @@ Public Class CalendarListItem
     ''' <summary>Marks a message that is not read yet; the first click on it reads it.</summary>
     Public Sub TurnOnViewer()
         Viewer = True
-        lblSubject.Font = New Font(lblSubject.Font, FontStyle.Bold Or FontStyle.Underline)
+        lblFrom.Text &= " (New)"
     End Sub
 
     Public Sub SelectRectangle(Selected As Boolean)
@@ -46,7 +46,7 @@ Public Class CalendarListItem
     Private Sub Item_Click(sender As Object, e As EventArgs)
         If Viewer Then
             Viewer = False
-            lblSubject.Font = New Font(lblSubject.Font, FontStyle.Bold)
+            lblFrom.Text = lblFrom.Text.Replace(" (New)", "")
             RaiseEvent Read(Me)
         End If
         RaiseEvent DetailsClick(Me)

@@ -174,6 +174,7 @@ Partial Public Class frmCalendar
         ClickSave()
         ' NewClick runs even when ClickSave exits early.
         NewClick()
+        nChangeDuration = False
     End Sub
     ''' <summary>
     ''' The sorted column shows its order as a two-character prefix: "&gt; " for ascending, "&lt; "

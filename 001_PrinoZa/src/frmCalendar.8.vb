@@ -402,7 +402,7 @@ Partial Public Class frmCalendar
     End Sub
     Private Sub Label2_Click(sender As Object, e As EventArgs) Handles Label2.Click
         On Error Resume Next
-        If CurrentListItem.nReadOnly = 1 Then
+        If Not IsNothing(CurrentListItem) AndAlso CurrentListItem.nReadOnly = 1 Then
             MsgBox("Read Only")
             Exit Sub
         End If

@@ -209,7 +209,7 @@ Partial Public Class frmMain
 
         ' Calendar changes are only looked for while the calendar is open or unread messages are
         ' pending. Otherwise the select slot 0 is closed and nothing else is queried.
-        If Not frmCalendar.Visible And Not gViewedMessages Then
+        If Not frmCalendar.Visible And gViewedMessages Then
             InputCloseSelect(0)
             Exit Sub
         End If

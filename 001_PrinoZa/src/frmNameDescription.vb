@@ -21,7 +21,8 @@ Public Class frmNameDescription
         On Error Resume Next
 
         If CheckIfOK() = True Then
-            Hide()
+            ' Under Mono, Hide leaves a modal dialog's owner disabled; this ends the dialog the same way.
+            DialogResult = DialogResult.OK
         End If
     End Sub
 

@@ -24,6 +24,7 @@ Module TryHarness
             EnableFeatures()
             Forms.frmMain.InitSoftware()
             Forms.frmMain.LaunchDefault()
+            Forms.frmMain.CheckMessage()
         End If
     End Sub
 
