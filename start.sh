@@ -15,6 +15,7 @@ data=$(realpath -m "${2:-$HOME/prinoza-data}")
 export MONO_IOMAP=all MONO_REGISTRY_PATH="$data/registry"
 mkdir -p "$data"
 [ -f "$data/settings.ini" ] || cp 001_PrinoZa/data/* "$data/"
+mkdir -p "$data/database/backup"   # the installer's database folder: Sync mode's first run downloads into it
 # The installer's registry values: both programs read the data folder from HKLM (Mono keeps it in files).
 for k in csmflex obriro; do
   mkdir -p "$MONO_REGISTRY_PATH/LocalMachine/software/$k"
@@ -30,6 +31,8 @@ sed -i 's|^MainSite=;;|MainSite=http://127.0.0.1:8765/;;|' "$data/settings.ini"
 if ! (exec 3<>/dev/tcp/127.0.0.1/8765) 2>/dev/null; then
   nohup python3 stubs/VendorSite/vendorsite.py 8765 "$data/site" >"$data/vendorsite.log" 2>&1 &
 fi
+# The update site (GarroVel, PrinoZa's Update Now) is the stand-in on 127.0.0.1:8766 (garrovel starts it).
+grep -q '^UpdSite=' "$data/settings.ini" || printf 'UpdSite=http://127.0.0.1:8766/;;\r\n' >> "$data/settings.ini"
 case $prog in
   prinoza)  dotnet build -v q -nologo 001_PrinoZa/src/PrinoZa.vbproj >/dev/null
             exec mono 001_PrinoZa/src/bin/Debug/net48/PrinoZa.exe ;;
@@ -38,8 +41,6 @@ case $prog in
   backup)   dotnet build -v q -nologo 003_Backup/src/Backup.vbproj >/dev/null
             exec mono 003_Backup/src/bin/Debug/net48/Backup.exe ;;
   garrovel) dotnet build -v q -nologo 002_GarroVel/src/GarroVel.csproj >/dev/null
-            # The update site is the stand-in on 127.0.0.1:8766, serving the files in DATA/updates.
-            grep -q '^UpdSite=' "$data/settings.ini" || printf 'UpdSite=http://127.0.0.1:8766/;;\r\n' >> "$data/settings.ini"
             mkdir -p "$data/updates"
             (exec 3<>/dev/tcp/127.0.0.1/8766) 2>/dev/null ||
               nohup python3 stubs/UpdateSite/update_site.py "$data/updates" 8766 >"$data/updatesite.log" 2>&1 &

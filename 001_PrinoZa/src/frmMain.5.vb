@@ -15,8 +15,11 @@ Partial Public Class frmMain
     Function CheckUpdateVersion(ByRef link As String)
 
         Dim re As String
+        ' The update site is the UpdSite setting, which GarroVel reads too, or the vendor's own.
+        Dim site As String = GetSetting("UpdSite")
+        If site = "" Then site = "https://updates.example/"
 
-        re = GetServerResponse("https://updates.example/gcd_check_update.php?rc=&idrs=" & ToHex(gRSID) & "&ver=" & ToHex(2.7692)) 'Get version information
+        re = GetServerResponse(site & "gcd_check_update.php?rc=&idrs=" & ToHex(gRSID) & "&ver=" & ToHex(2.7692)) 'Get version information
         link = InputGetFromString(re, "link")
         If Val(InputGetFromString(re, "version")) > 2.7692 Then
             Return True 'Update is available
@@ -35,10 +38,10 @@ Partial Public Class frmMain
 
             If MsgBox("VELMERIX Flex will be closed do you wish to proceed?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 
-                If File.Exists(gLocalPath & "\velmerix_flex_update.exe") Then File.Delete(gLocalPath & "\velmerix_flex_update.exe")
-                DownloadFile(link, gLocalPath & "\velmerix_flex_update.exe")
+                If File.Exists(gLocalPath & "\csm_flex_update.exe") Then File.Delete(gLocalPath & "\csm_flex_update.exe")
+                DownloadFile(link, gLocalPath & "\csm_flex_update.exe")
 
-                If File.Exists(gLocalPath & "\velmerix_flex_update.exe") Then
+                If File.Exists(gLocalPath & "\csm_flex_update.exe") Then
                     gLaunchUpdate = 1
                     Application.Exit()
                 Else
@@ -66,12 +69,12 @@ Partial Public Class frmMain
             Dim link As String = ""
             CheckUpdateVersion(link)
 
-            If File.Exists(gLocalPath & "\velmerix_flex_update.exe") Then File.Delete(gLocalPath & "\velmerix_flex_update.exe")
+            If File.Exists(gLocalPath & "\csm_flex_update.exe") Then File.Delete(gLocalPath & "\csm_flex_update.exe")
 
 
-            DownloadFile(link, gLocalPath & "\velmerix_flex_update.exe")
+            DownloadFile(link, gLocalPath & "\csm_flex_update.exe")
 
-            If File.Exists(gLocalPath & "\velmerix_flex_update.exe") Then
+            If File.Exists(gLocalPath & "\csm_flex_update.exe") Then
                 File.AppendAllText(gLocalPath & "\tempu.dat", "UD")
                 UpdateSatusLabel("Please restart the computer to Update VELMERIX Flex")
             Else
@@ -87,10 +90,10 @@ Partial Public Class frmMain
         Dim link As String = ""
         If CheckUpdateVersion(link) = True Then
 
-            If File.Exists(gLocalPath & "\velmerix_flex_update.exe") Then File.Delete(gLocalPath & "\velmerix_flex_update.exe")
-            DownloadFile(link, gLocalPath & "\velmerix_flex_update.exe")
+            If File.Exists(gLocalPath & "\csm_flex_update.exe") Then File.Delete(gLocalPath & "\csm_flex_update.exe")
+            DownloadFile(link, gLocalPath & "\csm_flex_update.exe")
 
-            If File.Exists(gLocalPath & "\velmerix_flex_update.exe") Then
+            If File.Exists(gLocalPath & "\csm_flex_update.exe") Then
                 File.AppendAllText(gLocalPath & "\tempu.dat", "UD")
                 gLaunchUpdate = 2
                 MsgBox("Please close VELMERIX Flex & restart the computer")

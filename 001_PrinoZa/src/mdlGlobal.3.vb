@@ -182,12 +182,12 @@ Partial Module mdlGlobal
 
     Public Sub LaunchHelp(Name As String, Optional FormID As String = "")
         On Error Resume Next
-        Process.Start("microsoft-edge:" & gMainSite & "csmflex_help.php?rc=" & "&idrs=" & NoSpace(ToHex((gRSID))) & "&name=" + NoSpace(ToHex(Name)) & "&formid=" & NoSpace(ToHex(FormID)))
+        Process.Start(gMainSite & "csmflex_help.php?rc=" & "&idrs=" & NoSpace(ToHex((gRSID))) & "&name=" + NoSpace(ToHex(Name)) & "&formid=" & NoSpace(ToHex(FormID)))
     End Sub
 
     Public Sub LaunchWebsite(Name As String)
         On Error Resume Next
-        Process.Start("microsoft-edge:" & gMainSite & Name)
+        Process.Start(gMainSite & Name)
     End Sub
 
 

@@ -25,6 +25,7 @@ Module TryHarness
             Forms.frmMain.InitSoftware()
             Forms.frmMain.LaunchDefault()
             Forms.frmMain.CheckMessage()
+            Forms.frmMain.TimerCheckCalendar.Enabled = True
         End If
     End Sub
 

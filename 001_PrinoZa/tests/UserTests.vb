@@ -1,0 +1,88 @@
+' Jobs 2, 3 and 18: users, their access levels and passwords (frmAccessLevels, frmEmployee), auto
+' logout, and Update Now against the update-site stand-in.
+Imports System.Diagnostics
+Imports System.Reflection
+
+Public Class UserTests
+
+    Sub New()
+        NewLocalDatabase()
+        AddAdministrator("admin", "secret1")
+        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+    End Sub
+
+    <Fact>
+    Sub UserCreatedWithAnAccessLevelLogsInWithItsRights()
+        Dim levels As New frmAccessLevels
+        levels.Show()
+        levels.txtAccessLevelName.Text = "Staff"
+        levels.btnCreate.PerformClick()
+        levels.lstAccessLevel.SelectedItem = "Staff"
+        levels.chkPermission.SetItemChecked(0, True) ' Search clients, A001
+        levels.chkPermission.SelectedIndex = 0
+        levels.btnSave.PerformClick()
+
+        gEmployeeMode = 1
+        Dim f As New frmEmployee
+        f.Show()
+        f.txtFirstName.Text = "Bob"
+        f.txtLastName.Text = "Baker"
+        f.txtUsername.Text = "bob"
+        f.txtPassword.Text = "bobpass1"
+        f.txtCPassword.Text = "bobpass1"
+        f.cmbAccessLevel.Text = "Staff"
+        f.cmbCreate.PerformClick()
+        f.Dispose()
+
+        Assert.Equal(1, CInt(CheckLogin("bob", "bobpass1")))
+        Assert.True(AccessLevelCheck("A001"))
+        Assert.False(AccessLevelCheck("A008"))
+    End Sub
+
+    <Fact>
+    Sub ChangedPasswordRefusesTheOldOne()
+        gEmployeeMode = 2
+        Dim f As New frmEmployee
+        f.Show()
+        f.txtOldPassword.Text = "secret1"
+        f.txtNPassword.Text = "secret2"
+        f.txtCPassword2.Text = "secret2"
+        f.btnSave.PerformClick()
+        f.Dispose()
+
+        Assert.Equal(0, CInt(CheckLogin("admin", "secret1")))
+        Assert.Equal(1, CInt(CheckLogin("admin", "secret2")))
+    End Sub
+
+    <Fact>
+    Sub IdleSessionIsLoggedOut()
+        EnableFeatures()
+        gAutoLogoutAfter = 1
+        ' The cursor has stood still for two minutes.
+        Dim idle = Function(name As String) GetType(mdlGlobal).GetField(name, BindingFlags.NonPublic Or BindingFlags.Static)
+        idle("PrevPoint").SetValue(Nothing, Cursor.Position)
+        idle("LogOutTime").SetValue(Nothing, Date.Now.AddMinutes(-2))
+        AutoLogout()
+        Assert.Equal(0L, gEmployeeID)
+        Assert.Equal("Login", Forms.frmMain.LogToolStripMenuItem.Text)
+    End Sub
+
+    <Fact>
+    Sub UpdateNowFindsTheNewerVersionOnTheUpdateSite()
+        Dim updates As String = Path.Combine(gLocalPath, "updates")
+        Directory.CreateDirectory(updates)
+        File.WriteAllText(Path.Combine(updates, "9.5.exe"), "setup")
+        Dim site = Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/UpdateSite/update_site.py") & """ """ & updates & """ 0") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Try
+            File.AppendAllText(gLocalPath & "\settings.ini", "UpdSite=" & site.StandardOutput.ReadLine() & ";;" & vbCrLf)
+            gRSID = "TEST00000001" ' the update site answers registered copies only
+            Dim link As String = ""
+            Assert.True(Forms.frmMain.CheckUpdateVersion(link))
+            Assert.EndsWith("/files/9.5.exe", link)
+        Finally
+            gRSID = ""
+            site.Kill()
+        End Try
+    End Sub
+
+End Class
