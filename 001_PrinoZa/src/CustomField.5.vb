@@ -295,6 +295,38 @@ Partial Public Class CustomField
     End Sub
     Private Sub CustomField_MouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown
     End Sub
+    ''' <summary>
+    ''' The buttons are drawn on picButtons, and UpdateButtons keeps the span of each: a click on a
+    ''' visible one does its work. Button 2 picks the services of a Service field, or the access
+    ''' levels of a group; the others are design buttons. Button 5 holds move up, move down, other
+    ''' side and delete, one quarter each.
+    ''' </summary>
+    Private Sub picButtons_MouseDown(sender As Object, e As MouseEventArgs) Handles picButtons.MouseDown
+        On Error Resume Next
+        For i As Integer = 1 To 5
+            If button_image_list(i).visible And e.X >= button_image_list(i).xStart And e.X < button_image_list(i).xEnd And (i = 2 Or gEditMode = 1) Then
+                Select Case i
+                    Case 1 : RaiseEvent AddButton(Me)
+                    Case 2
+                        frmServicesCheckList.IsGroup = (nType = "Start Group")
+                        frmServicesCheckList.ListString = txtEdit.Text
+                        frmServicesCheckList.ShowDialog()
+                        txtEdit.Text = frmServicesCheckList.ListString
+                        If nType = "Start Group" Then RaiseEvent SaveGroup(Me)
+                    Case 3 : RaiseEvent Activate(Me) : Delete = 0
+                    Case 4 : UpdateClickEdit()
+                    Case 5
+                        Select Case (e.X - button_image_list(5).xStart) * 4 \ 90
+                            Case 0 : RaiseEvent MoveUp(Me, e)
+                            Case 1 : RaiseEvent MoveDown(Me, e)
+                            Case 2 : RaiseEvent SwapSides(Me, e)
+                            Case Else : RaiseEvent DeleteClick(Me)
+                        End Select
+                End Select
+                Exit Sub
+            End If
+        Next
+    End Sub
     Private Sub CustomField_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown
         If nType = "Image Menu" Then
             If e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down Or e.KeyCode = Keys.Left Or e.KeyCode = Keys.Right Then

@@ -1,7 +1,7 @@
 Partial Public Class CustomForm
     Inherits System.Windows.Forms.UserControl
 
-    Public Sub LoadDropDownCombo(ByVal sender As Object)
+    Public Sub LoadDropDownCombo(ByVal sender As CustomField)
         On Error Resume Next
         sender.cmbEdit.Items.Clear()
         sender.CheckedListBox1.Items.Clear()
@@ -38,7 +38,7 @@ Partial Public Class CustomForm
         CType(Me.Parent, CustomContainer).lvDropDown.Items.Item(CType(Me.Parent, CustomContainer).lvDropDown.Items.Count - 1).BackColor = Color.PaleGreen
     End Sub
 
-    Public Sub ShowListEdit(ByVal sender As Object)
+    Public Sub ShowListEdit(ByVal sender As CustomField)
         On Error Resume Next
         ' Clicking the field that already owns the open list saves the list instead of reloading
         ' it.

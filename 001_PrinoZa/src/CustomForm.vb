@@ -250,7 +250,8 @@ Partial Public Class CustomForm
     Public strAddress As String
     Public nPrevHeight As Int32
     Public nFormCachIndex As Int32
-    Private TempForm As DatabaseForm
+    ' There from the start: LoadData gives it a list, as InitDefaultTable and others call it on a new form.
+    Private TempForm As New DatabaseForm
     Public nReadFromCacheList As Boolean = False
     Private FieldPositionChanged As Boolean
     Private IsResetField As Boolean = False

@@ -46,9 +46,11 @@ Partial Public Class frmCustomForm
 
    Private Sub frmCustomForm_FormClosing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
       On Error Resume Next
-      ' The close is always cancelled, so the form stays alive; it is hidden only when gPreloading
-      ' is 1 and otherwise stays on screen.
-      e.Cancel = True 'Never unload the form.
+      ' The close of a showing form is cancelled, so the form stays alive; it is hidden only when
+      ' gPreloading is 1 and otherwise stays on screen. Mono also raises Closing when a dialog has
+      ' ended by Hide, and enables the owner again only if that close goes through with a result.
+      e.Cancel = Visible 'Never unload the form.
+      If Not Visible Then DialogResult = DialogResult.Cancel
 
       If gPreloading = 1 Then
          Me.Hide()

@@ -8,7 +8,10 @@ Partial Public Class frmCustomForm
 
 #End Region
 
-    Private Sub frmCustomForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    ' On the window's HandleCreated: that comes before the Load of the custom form inside it
+    ' (CustomForm_Load loads the fields with what is set here) under .NET and Mono alike, while
+    ' Mono raises a UserControl's Load before its form's Load.
+    Private Sub frmCustomForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.HandleCreated
 
         ' Any failing step is skipped and loading continues, so a control can keep its designer
         ' state when a lookup fails.

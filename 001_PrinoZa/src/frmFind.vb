@@ -41,6 +41,14 @@ Public Class frmFind
   ''' Toggles between 1 and 0 on every showing, see frmFind_VisibleChanged.
   ''' </summary>
   Dim SplitChnage As Integer = 1
+  ''' <summary>
+  ''' The window opens on Client Details for clients (type 1), the entry LoadForm selects, so the
+  ''' first load of its fields shows those of that type.
+  ''' </summary>
+  Public Sub New()
+    InitializeComponent()
+    CustomContainer1.CustomForm1.ClientFilterID = 1
+  End Sub
   Private Sub Panel1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
 
   End Sub

@@ -160,6 +160,7 @@ Partial Public Class frmMain
 
         If gWebMode = 1 Then
             TimerWebSync.Enabled = True
+            AccountToolStripMenuItem.Visible = True
             ' The last sync time is read from row 1 of trwd, and only when that table exists.
             If CheckTableExsists("trwd", 0) Then
                 SelQuery("SELECT sync_datetime FROM trwd WHERE id='1'", 0, 0, True)
@@ -833,7 +834,7 @@ Partial Public Class frmMain
 
         On Error Resume Next
 
-        Process.Start("IExplore.exe", gMainSite + "gcd_login.php?rc=&idrs=" + NoSpace(ToHex(gRSID)))
+        Process.Start(gMainSite + "gcd_login.php?rc=&idrs=" + NoSpace(ToHex(gRSID)))
         ' Sets the check time far in the past, as Nothing does at startup.
         gInitCheck = DateTime.Parse("2000-01-01")
 

@@ -87,7 +87,7 @@ Module mdlBackup
         If (Last = "0") Or (ts >= 15) Or Force Then
             If gLocalMode Then
                 File.Delete(lPath & "backup\Database00.bak")
-                File.Copy(gLocalDatabasePath & "\Database.Sld", lPath & "backup\Database00.bak")
+                File.Copy(gLocalDatabasePath & "\database.sld", lPath & "backup\Database00.bak")
             Else
                 slGetStatus(999)
             End If

@@ -395,7 +395,7 @@ L0:
                 Client.UploadFile((gMainSite & "gcd_upload_db_sync.php"), ReceivedTempSyncPath)
                 Client.Dispose()
             End Using
-            DeleteFile(ReceivedTempSyncPath)
+            File.Delete(ReceivedTempSyncPath)
             UpdateSatusLabel("")
         Catch ex As Exception
             UpdateSatusLabel("")

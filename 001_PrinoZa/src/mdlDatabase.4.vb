@@ -158,7 +158,7 @@ Re:
                 End If
 
                 gLocalMainOpen = True
-                slsOpen(gLocalDatabasePath & "\Database.Sld", "C")
+                slsOpen(gLocalDatabasePath & "\database.sld", "C")
                 gPrevDatabase = 0
             ElseIf Database = 1 And gLocalFileOpen = False Then
                 If gLocalMainOpen Then

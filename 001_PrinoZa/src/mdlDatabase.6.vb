@@ -188,6 +188,7 @@ Partial Module mdlDatabase
         If CheckTableExsists("tis_open", 0) = False Then ExeQuery("Create Table If Not Exists tis_open (id INTEGER PRIMARY KEY,date NUMERIC,emp_id,service_id,client_id,session)", 0)
         If CheckTableExsists("tgroups", 0) = False Then ExeQuery("Create Table If Not Exists tgroups (id INTEGER PRIMARY KEY,date NUMERIC,group_name,client_list,unidentified_clients)", 0)
         If CheckTableExsists("tremap", 0) = False Then ExeQuery("Create Table If Not Exists tremap (id INTEGER PRIMARY KEY,date NUMERIC,activity_id,activity_name,remap_case,remap_session)", 0)
+        If CheckTableExsists("tsynclog", 0) = False Then ExeQuery("Create Table If Not Exists tsynclog (id INTEGER PRIMARY KEY,date NUMERIC,sync_file_name)", 0)
 
         ' gVersionDatabase is read once above and never changed in this method, so every block is
         ' tested against the starting version. Blocks run in file order, not in version order.

@@ -306,6 +306,9 @@ Partial Module mdlGlobal
         If gEditMode = 1 Then WriteLog("DESIGN MODE", "", 0, 0)
 
         If LoadFromDatabase(Type, IDCode, frmCustomForm.CustomContainer1.CustomForm1, "", "") = False Then
+            ' A form not found starts from an empty layout, not from the one shown before it.
+            frmCustomForm.CustomContainer1.CustomForm1.nReadFromCacheList = False
+            frmCustomForm.CustomContainer1.CustomForm1.InitTempForm()
             frmCustomForm.CustomContainer1.CustomForm1.FormName = IDCode
             frmCustomForm.CustomContainer1.CustomForm1.FormLoad = False
         Else

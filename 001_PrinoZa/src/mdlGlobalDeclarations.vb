@@ -149,9 +149,12 @@ Partial Module mdlGlobal
         emEditmode = 1
     End Enum
 
+    ''' <summary>
+    ''' The same values of gEditMode: CustomForm shows the design buttons on Search.
+    ''' </summary>
     Public Enum EnumEditMode
         Add = 0
-        Search = 2
+        Search = 1
     End Enum
 
     ''' <summary>

@@ -3,6 +3,8 @@
 ' Only the members that PrinoZa's designers and code use are here.
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
+Imports System.Linq
+Imports System.Reflection
 Imports System.Windows.Forms
 
 Namespace Microsoft.VisualBasic.PowerPacks
@@ -30,6 +32,20 @@ Namespace Microsoft.VisualBasic.PowerPacks
             For Each s As Shape In Shapes
                 If s.Visible Then s.Draw(e.Graphics)
             Next
+        End Sub
+
+        ''' <summary>The real container lets a click through where it has no shape: here a mouse
+        ''' press goes on to the control beneath it.</summary>
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            Dim below As IEnumerable(Of Control) = If(Parent Is Nothing, {}, Parent.Controls.Cast(Of Control).Skip(Parent.Controls.GetChildIndex(Me) + 1))
+            For Each c As Control In below
+                If c.Visible AndAlso c.Bounds.Contains(Left + e.X, Top + e.Y) Then
+                    Dim args As New MouseEventArgs(e.Button, e.Clicks, Left + e.X - c.Left, Top + e.Y - c.Top, e.Delta)
+                    GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, {args})
+                    Return
+                End If
+            Next
+            MyBase.OnMouseDown(e)
         End Sub
     End Class
 

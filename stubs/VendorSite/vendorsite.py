@@ -1,12 +1,15 @@
 # Stand-in for the vendor's web site that PrinoZa and Backup call at gMainSite: registration and
 # licence check (always refused), cloud sync of statements, files, tables and databases per
 # account, form export and import, the log and the help pages. Standard library only.
+# Besides the forms uploaded to it, it serves the default forms in forms/<FormID>/ (info.txt and the
+# form's client.txt / service.txt in the program's own form-definition lines), zipped on request.
 # Usage: python3 vendorsite.py PORT DATAFOLDER   (listens on 127.0.0.1 only)
-import html, json, os, re, secrets, sys, threading, time, zlib
+import html, io, json, os, re, secrets, sys, threading, time, zipfile, zlib
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, urlsplit
 
 DATA = ''
+CATALOGUE = os.path.join(os.path.dirname(os.path.abspath(__file__)), 'forms')
 LOCK = threading.Lock()
 PENDING = {}  # (kind, file name) -> what the info call announced, until the upload comes
 REFUSED = 'OK=0;;Error=Registration refused;;'
@@ -150,6 +153,35 @@ def load_forms():
         return json.load(f)
 
 
+def catalogue():
+    """The default forms, each a folder named by its FormID, listed as the uploaded ones are."""
+    forms = []
+    for fid in sorted(os.listdir(CATALOGUE)) if os.path.isdir(CATALOGUE) else []:
+        with open(os.path.join(CATALOGUE, fid, 'info.txt'), encoding='latin-1') as f:
+            info = dict(re.findall(r'(\w+)=([^;\r\n]*);;', f.read()))
+        forms.append(dict(IDCode=info.get('IDCode', ''), FormID=fid, FormName=info.get('FormName', ''),
+                          Category='General', file=fid + '.zip'))
+    return forms
+
+
+def catalogue_zip(name):
+    """The zip of a default form: its files with the CRLF line ends that the program reads."""
+    folder = os.path.join(CATALOGUE, name[:-4])
+    if not name.endswith('.zip') or not os.path.isdir(folder):
+        return None
+    buf = io.BytesIO()
+    with zipfile.ZipFile(buf, 'w', zipfile.ZIP_DEFLATED) as z:
+        for fn in sorted(os.listdir(folder)):
+            with open(os.path.join(folder, fn), 'rb') as f:
+                z.writestr(fn, f.read().replace(b'\r\n', b'\n').replace(b'\n', b'\r\n'))
+    return buf.getvalue()
+
+
+def all_forms():  # an uploaded form stands before the default form of the same FormID
+    forms = load_forms()
+    return forms + [f for f in catalogue() if f['FormID'] not in {u['FormID'] for u in forms}]
+
+
 def send_form_info(q):
     name = 'form' + secrets.token_hex(16) + '.zip'
     general = unhex(q.get('general', '')) in ('1', '-1', 'True')
@@ -160,7 +192,7 @@ def send_form_info(q):
 
 
 def import_forms(q):
-    forms = load_forms()
+    forms = all_forms()
     cats = sorted({f['Category'] for f in forms})
     out = f'OK=1;;TotalCategory={len(cats)};;' + ''.join(f'Category{i}={c};;' for i, c in enumerate(cats))
     out += f'TotalForms={len(forms)};;'
@@ -171,7 +203,7 @@ def import_forms(q):
 
 def get_form(q, host):
     idcode, formid = unhex(q.get('idcode', '')), unhex(q.get('formid', ''))
-    for f in load_forms():
+    for f in all_forms():
         if (idcode and f['IDCode'] == idcode) or (formid and f['FormID'] == formid):
             return f"OK=1;;link=http://{host}/gcd_form/{f['file']};;"
     return 'OK=0;;'
@@ -228,6 +260,9 @@ class Site(BaseHTTPRequestHandler):
                 for p in filter(os.path.isfile, (os.path.join(d, parts[1]) for d in folders)):
                     with open(p, 'rb') as f:
                         return self.answer(f.read(), ctype='application/octet-stream')
+                data = catalogue_zip(parts[1]) if parts[0] == 'gcd_form' else None
+                if data:
+                    return self.answer(data, ctype='application/octet-stream')
             calls = {'gcd_sendforminfo.php': send_form_info, 'gcd_importforms.php': import_forms,
                      'gcd_sendlog.php': send_log, 'gcd_getform.php': lambda q: get_form(q, self.headers['Host'])}
             if parts[0] in calls:
