@@ -26,6 +26,8 @@ Module TryHarness
             Forms.frmMain.LaunchDefault()
             Forms.frmMain.CheckMessage()
             Forms.frmMain.TimerCheckCalendar.Enabled = True
+            ' Sync mode runs only for a registered copy; TRY_RSID stands for the registration id it holds.
+            If Environment.GetEnvironmentVariable("TRY_RSID") <> "" Then gRSID = Environment.GetEnvironmentVariable("TRY_RSID")
         End If
     End Sub
 
