@@ -13,6 +13,7 @@ cd "$(dirname "$0")"
 prog=${1:?prinoza, backup, garrovel or server}
 data=$(realpath -m "${2:-$HOME/prinoza-data}")
 export MONO_IOMAP=all MONO_REGISTRY_PATH="$data/registry"
+case ${LANG:-C} in C|C.*|POSIX) export LANG=en_AU.UTF-8 ;; esac   # the program's own locale (currency, dates)
 mkdir -p "$data"
 [ -f "$data/settings.ini" ] || cp 001_PrinoZa/data/* "$data/"
 mkdir -p "$data/database/backup"   # the installer's database folder: Sync mode's first run downloads into it
