@@ -16,6 +16,7 @@ export MONO_IOMAP=all MONO_REGISTRY_PATH="$data/registry"
 case ${LANG:-C} in C|C.*|POSIX) export LANG=en_AU.UTF-8 ;; esac   # the program's own locale (currency, dates)
 mkdir -p "$data"
 [ -f "$data/settings.ini" ] || cp 001_PrinoZa/data/* "$data/"
+mkdir -p "$HOME/Desktop"   # the DSS and OASIS files are saved to the desktop
 mkdir -p "$data/database/backup"   # the installer's database folder: Sync mode's first run downloads into it
 # The installer's registry values: both programs read the data folder from HKLM (Mono keeps it in files).
 for k in csmflex obriro; do

@@ -20,7 +20,7 @@ Partial Module mdlAutoReport
 
     Public Function CountFoundInList(itemA As Long, ServiceClientList As List(Of Long))
 
-        Dim nRet As Long = 1
+        Dim nRet As Long = 0
         For Each itemB In ServiceClientList
             If itemA = itemB Then
                 nRet += 1

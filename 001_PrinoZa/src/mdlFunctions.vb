@@ -381,7 +381,7 @@ Module mdlFunctions
     End Function
 
     Public Function PatchEDUCEMPL(ByVal Reasons As String) As String
-        Return Replace(Reasons, "EDUCEMPL", "EMPLOYMENT")
+        Return If(Reasons, "").Replace("EDUCEMPL", "EMPLOYMENT")
     End Function
 
     ''' <summary>

@@ -2,6 +2,130 @@
 ' built by the program's own code from a database that holds a client and a service record.
 Public Class ReportTests
 
+    Const ClientID As Long = 30001, CaseID As Long = 40001, GroupID As Long = 50001
+
+    ''' <summary>Installs a default form of the vendor-site stand-in's catalogue as ImportForm does.</summary>
+    Private Shared Sub ImportDefaultForm(FormID As String, FileName As String)
+        Dim Folder As String = Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "VendorSite", "forms", FormID)
+        Dim Info As String = File.ReadAllText(Path.Combine(Folder, "info.txt"))
+        Dim cf As New CustomForm
+        cf.InitTempForm()
+        gDownloadSave = 1
+        LoadFromDatabase(Val(InputGetFromString(Info, "FormType")), InputGetFromString(Info, "IDCode"), cf, File.ReadAllText(Path.Combine(Folder, FileName)).Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf), "")
+        SaveToDatabase(cf, True)
+        gDownloadSave = 0
+    End Sub
+
+    ''' <summary>Writes one row from column and value pairs; a column marked "*" is encrypted as the forms
+    ''' keep their text, one marked "#" as tgservice keeps its form code.</summary>
+    Private Shared Sub AddRow(Table As String, ID As Long, ParamArray Fields() As String)
+        InputClear(Table)
+        For i As Integer = 0 To Fields.Length - 1 Step 2
+            InputAdd(Fields(i + 1), Fields(i).TrimStart("*"c, "#"c), InStr("*#", Fields(i)(0)))
+        Next
+        InputUpdate(ID, True)
+    End Sub
+
+    ''' <summary>
+    ''' The default Client Details and Emergency Relief forms, and client Bruno Clarke with one
+    ''' Emergency Relief record of today (50.00, a food parcel, no reason for assistance ticked) in the DSS activity of Emergency Relief (7), service type 2,
+    ''' saved in the rows the service form writes.
+    ''' </summary>
+    Private Shared Sub NewDatabaseWithClientAndService()
+        NewLocalDatabase()
+        AddAdministrator("admin", "secret1")
+        CheckLogin("admin", "secret1")
+        ImportDefaultForm("A50456", "client.txt")
+        ImportDefaultForm("B47618", "service.txt")
+        Dim Now As String = DateTimeNow(), Emp As String = CStr(gEmployeeID)
+        AddRow("tclientdetails", ClientID, "*f_c4f58ac347409", "Bruno", "*f_c4f58b67f8629", "Clarke", "f_c4f58c79dc989", "1980-03-04",
+               "*f_c4f782901bf10", "Male", "*f_c4f58fb876629", "5 Low Rd", "*f_c4f590e37f1e9", "Hobart", "*f_c4f591d3057a9", "TAS",
+               "*f_c4f591195a3a9", "7000", "f_c4f58e80c8589", "1.00", "date", Now, "emp_id", Emp, "client_type", "1")
+        AddRow("tlink_client", 0, "group_id", GroupID, "client_id", ClientID)
+        AddRow("tgservice", CaseID, "date", Now, "emp_id", Emp, "client_id", ClientID, "#form_idcode", "cid_c4f8151a57020",
+               "*description", "Food parcel", "outqty", "1.00", "debit", "50.00", "shared_id", GroupID, "dss_outlet_activity", "7",
+               "ref_source", "SELF")
+        AddRow("cid_c4f8151a57020", 0, "date", Now, "emp_id", Emp, "client_id", ClientID, "group_id", CaseID, "case_id", CaseID,
+               "session_id", "1000001", "shared_id", GroupID, "dss_outlet_activity", "7", "dss_service", "2",
+               "f_c4f7f54882000", "50.00", "f_c4f7f1e2555a0", "1.00", "*f_c4f7f9a0b1c20", "Food parcel")
+        GetOrganisationActivitData()
+        gReportStartDate = Format(Today, "yyyy-MM-dd")
+        gReportEndDate = gReportStartDate & " 23:59:59"
+    End Sub
+
+    <Fact>
+    Sub ServiceClientDataReportHoldsTheClientsRow()
+        NewDatabaseWithClientAndService()
+        ResetReport()
+        GenerateClientServiceData(New WebBrowser, "cid_c4f8151a57020", True, 0)
+        Assert.Contains("Total Clients:" & vbTab & vbTab & "1", gExcelReport)
+        Assert.Contains(">" & ClientID & "</td><td align=""Left"">Bruno</td><td align=""Left"">Clarke</td><td align=""Left"">1980-03-04</td>", gExcelReport)
+    End Sub
+
+    <Fact>
+    Sub StatisticsCountOneCaseForAClientWithOneRecord()
+        NewDatabaseWithClientAndService()
+        ResetReport()
+        GenerateAutoReportStats(New WebBrowser, "cid_c4f8151a57020")
+        Dim Repeats As String = gExcelReport.Substring(gExcelReport.IndexOf("Case Repeats"))
+        Assert.StartsWith("<tr><td align=""Left"">1</td><td align=""Left"">1</td><td align=""Left"">1</td></tr>", Repeats.Substring(Repeats.IndexOf("<tr><td")))
+    End Sub
+
+    <Fact>
+    Sub DexFileOfAClientWithAServiceRecordValidatesAndHoldsIt()
+        NewDatabaseWithClientAndService()
+        ' The DSS client fields, which the DSS forms bring to the client details form.
+        For Each Column As String In Split("f_c5456d54c35b0 f_fe94518c0a1d9 f_c54567555b640 f_caf751c54a8b6 f_fec55ef6929c7 f_fec55eeba70a8 f_fec55edd7fc97 f_fec55ec5b1b04 f_c4f58edecea89 f_cb03495ac9ecd f_cd185af47c980 f_cd031c87d1b7a f_cd031d0e52d6d f_fed2e0cde115c f_fe944f46b1af7 f_fe9447149871d f_fe944d9e6b131 f_fe945056fe432 f_fe94565c0c21b f_fe94593ae7af4 f_fe9459d65a70f")
+            ExeQuery("ALTER TABLE tclientdetails ADD " & Column)
+        Next
+        For Each Name As String In {"DEXReferenceData.xml", "OrganisationData.xml", "DEXFileUpload.xsd"}
+            File.Copy(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "data", Name), Path.Combine(gLocalPath, Name))
+        Next
+        gDEXReferenceData.Load(Path.Combine(gLocalPath, "DEXReferenceData.xml"))
+        gActivityData.Load(Path.Combine(gLocalPath, "OrganisationData.xml"))
+        GetActivitData()
+        ' What Setup Outlet Activity/Organisation Data stores for the chosen file and the one office.
+        ExeQuery("Create Table If Not Exists toutletactivity (id INTEGER PRIMARY KEY AUTOINCREMENT,date NUMERIC,mod_date NUMERIC,outlet_activity_data,prefix)")
+        InputClear("toutletactivity")
+        InputAdd("[FILEPATH]" & Path.Combine(gLocalPath, "OrganisationData.xml"), "outlet_activity_data", 1, True)
+        InputUpdate()
+        AddRow("toutlet", 1, "#name", "Main Office", "#dss_outlet_name", "Outlet 1")
+        gOutletName = "Main Office"
+        GetOrganisationActivitData()
+        Dim Dex As String = Path.Combine(gLocalPath, "dex.xml")
+        With Forms.frmDSS_ReportSettings
+            .Show()
+            .txtPath.Text = Dex
+            .btnOK.PerformClick()
+        End With
+        GenerateXML_DSS_Data(New WebBrowser)
+        Assert.Equal("", LoadValidatedXmlDocument(Dex, Path.Combine(gLocalPath, "DEXFileUpload.xsd")))
+        Dim Xml As String = Replace(Replace(Replace(File.ReadAllText(Dex), vbCr, ""), vbLf, ""), " ", "")
+        Assert.Contains("<Client><ClientId>" & ClientID & "</ClientId>", Xml)
+        Assert.Contains("<Case><CaseId>" & CaseID & "</CaseId>", Xml)
+        Assert.Contains("<Session><SessionId>1000001</SessionId><CaseId>" & CaseID & "</CaseId>", Xml)
+    End Sub
+
+    <Fact>
+    Sub OasisFileHoldsTheClientsRecord()
+        NewDatabaseWithClientAndService()
+        File.Copy(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "data", "Conversion.csv"), Path.Combine(gLocalPath, "Conversion.csv"))
+        ImportDefaultForm("A67048", "service.txt")
+        Dim Csv As String = Path.Combine(gLocalPath, "ccmds.csv")
+        With Forms.frmOASIS
+            .Show()
+            .txtID.Text = "12345"
+            .txtPath.Text = Csv
+            .btnOK.PerformClick()
+        End With
+        ' Two hours of Domestic Assistance on the first day of the quarter chosen.
+        AddRow("cid_1193ef367d37c1", 0, "date", gReportStartDate, "client_id", ClientID, "group_id", CaseID, "*f_1193ecb22809d2", "Domestic Assistance", "f_1193edb3001d00", "120")
+        GenerateOASIS(New WebBrowser)
+        Dim Lines() As String = File.ReadAllLines(Csv)
+        Assert.StartsWith("STARTHEADER2,12345," & gOASIS_report_period & ",1,1,1,ENDHEADER2", Lines(0))
+        Assert.StartsWith("STARTCLIENT2,LAKRU,04/03/1980,2,1,1101,1201,4,6,HOBART,7000,", Lines(1))
+    End Sub
+
     <Fact>
     Sub UserLogListsALoggedAction()
         NewLocalDatabase()
