@@ -56,7 +56,9 @@ Partial Public Class CustomForm
         FieldType = 4725
         Format = 60411
         FType = 4580
-        glbClientFilter = 3710
+        ' A field's client types are stored as "ClientFilter" (UpdateSettings); the callers name
+        ' them glbClientFilter with that key's nKey, as GetSummaryColumns does.
+        glbClientFilter = 39988
         LabelName = 23645
         OnChangeUpdateForm = 8064
         RightSide = 25221

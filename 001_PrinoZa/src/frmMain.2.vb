@@ -291,6 +291,8 @@ Partial Public Class frmMain
         End If
 
         InitDefaultModules()
+        ' The forms' cache (gListForm) and the search window's list of forms are filled from tform.
+        PreloadForms()
 
         If gEmployeeID > 0 Then
 

@@ -1,58 +1,120 @@
-' Jobs 4 to 7: the client record with its client details form, search, service records and their
-' history, case notes. The forms come from the vendor-site stand-in's catalogue of default forms.
+' Jobs 4 to 6: a client added through the client details form and found again by the search
+' window; a service record in the client's history; a case note saved and loaded back. The forms
+' are the vendor-site stand-in's default forms, installed as ImportForm installs its download.
 Public Class ClientTests
 
-    ''' <summary>Installs a default form of the stand-in's catalogue as ImportForm does with its zip.</summary>
     Private Shared Sub ImportDefaultForm(FormID As String)
         Dim Folder As String = Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "VendorSite", "forms", FormID)
         Dim Info As String = File.ReadAllText(Path.Combine(Folder, "info.txt"))
-        Dim FileName As String = IIf(Val(InputGetFromString(Info, "FormType")) = 1, "client.txt", "service.txt")
+        Dim FormType As Integer = Val(InputGetFromString(Info, "FormType"))
+        Dim Data As String = File.ReadAllText(Path.Combine(Folder, IIf(FormType = 1, "client.txt", "service.txt")))
         Dim cf As New CustomForm
         cf.InitTempForm()
         gDownloadSave = 1
-        LoadFromDatabase(Val(InputGetFromString(Info, "FormType")), InputGetFromString(Info, "IDCode"), cf, File.ReadAllText(Path.Combine(Folder, FileName)).Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf), "")
+        LoadFromDatabase(FormType, InputGetFromString(Info, "IDCode"), cf, Data.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf), "")
         SaveToDatabase(cf, True)
         gDownloadSave = 0
     End Sub
 
-    Private Shared Sub NewDatabaseWithForms()
+    Private Shared Function Field(c As Control, Label As String) As CustomField
+        For Each x As Control In c.Controls
+            If TypeOf x Is CustomField AndAlso CType(x, CustomField).Label1.Text = Label AndAlso CType(x, CustomField).ID >= 0 Then Return x
+            Dim f As CustomField = Field(x, Label)
+            If f IsNot Nothing Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>A new database with the default forms, and a client typed into the client details
+    ''' form and saved, as Add Client does (the form shown without its dialog).</summary>
+    Private Shared Function NewClient(FirstName As String, LastName As String) As Long
         NewLocalDatabase()
         AddAdministrator("admin", "secret1")
         Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
         ImportDefaultForm("A50456")
         ImportDefaultForm("B47618")
+        gEditMode = 0
+        gClientID = 0
+        gCopyFromSearch = True
+        gCopyClient = -1
+        gCreatedFromFind = True
+        ' A new window, as each ShowDialog of the program's makes the window's handle anew.
+        Forms.frmCustomForm = Nothing
+        Dim f As frmCustomForm = Forms.frmCustomForm
+        f.CustomContainer1.CustomForm1.GroupID = 0
+        f.CustomContainer1.CustomForm1.ID = 0
+        Assert.True(LoadFromDatabase(1, "tclientdetails", f.CustomContainer1.CustomForm1, "", ""))
+        f.CustomContainer1.CustomForm1.FormLoad = True
+        f.CustomContainer1.CustomForm1.FormType = 1
+        f.Show()
+        Field(f, "First Name").SetValue(FirstName)
+        Field(f, "Last Name").SetValue(LastName)
+        Field(f, "Gender").SetValue("Female")
+        f.btnSave.PerformClick()
+        Assert.False(f.Visible)
+        Return gClientID
+    End Function
+
+    <Fact>
+    Sub ClientAddedThroughDetailsFormIsFoundBySearch()
+        Dim ID As Long = NewClient("Jane", "Citizen")
+        Dim host As New Form With {.IsMdiContainer = True}
+        host.Show()
+        Forms.frmFind.MdiParent = host
+        ShowSearchForm(1, "tclientdetails", 0, 0)
+        Field(Forms.frmFind, "Last Name").SetValue("Citizen")
+        Forms.frmFind.btnFind.PerformClick()
+        Dim Found = Forms.frmFind.lvResults.Items.Cast(Of ListViewItem).Single()
+        Dim Columns = Forms.frmFind.lvResults.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text).ToList()
+        Assert.Equal(JStrL(ID), Found.Text)
+        Assert.Equal("Jane", Found.SubItems(Columns.IndexOf("First Name")).Text)
+        Assert.Equal("Female", Found.SubItems(Columns.IndexOf("Gender")).Text)
+        Forms.frmFind.Hide()
+        host.Dispose()
     End Sub
 
     <Fact>
-    Sub Probe()
-        NewDatabaseWithForms()
-        gEditMode = 0
-        ShowSearchForm(1, "tclientdetails", 0, 0)
-        Application.DoEvents()
-        Console.WriteLine("== first show filter=" & Forms.frmFind.CustomContainer1.CustomForm1.ClientFilterID & " combo=" & Forms.frmFind.cmbSearchOptions.Text & " contvis=" & Forms.frmFind.CustomContainer1.Visible)
-        Walk(Forms.frmFind)
-        Forms.frmFind.cmbSearchOptions.SelectedIndex = -1
-        Forms.frmFind.cmbSearchOptions.Text = "Client Details"
-        Application.DoEvents()
-        Console.WriteLine("== after select filter=" & Forms.frmFind.CustomContainer1.CustomForm1.ClientFilterID)
-        Walk(Forms.frmFind)
-        Forms.frmFind.Hide()
-        ShowSearchForm(1, "tclientdetails", 0, 0)
-        Application.DoEvents()
-        Console.WriteLine("== second show filter=" & Forms.frmFind.CustomContainer1.CustomForm1.ClientFilterID)
-        Walk(Forms.frmFind)
-        Forms.frmFind.Hide()
+    Sub ServiceRecordSavedForClientShowsInHistory()
+        NewClient("Ann", "Lee")
+        Forms.frmCustomForm = Nothing
+        Dim f As frmCustomForm = Forms.frmCustomForm
+        f.CustomContainer1.CustomForm1.GroupID = 0
+        f.CustomContainer1.CustomForm1.ID = 0
+        Assert.True(LoadFromDatabase(2, "cid_c4f8151a57020", f.CustomContainer1.CustomForm1, "", ""))
+        f.CustomContainer1.CustomForm1.FormLoad = True
+        f.CustomContainer1.CustomForm1.FormType = 2
+        f.Show()
+        Field(f, "Amount").SetValue("50")
+        f.txtDescription.Text = "Food Parcel"
+        f.btnSave.PerformClick()
+        Forms.frmClient.UpdateHistory()
+        Dim Row = Forms.frmClient.lvHistory.Items.Cast(Of ListViewItem).Single()
+        Assert.Equal("Emergency Relief", Row.SubItems(1).Text)
+        Assert.Equal("Food Parcel", Row.SubItems(2).Text)
+        Assert.Equal(50.0, Val(Row.SubItems(7).Text))
     End Sub
 
-    Private Shared Sub Walk(c As Control)
-        For Each x As Control In c.Controls
-            If TypeOf x Is CustomField AndAlso CType(x, CustomField).Label1.Text <> "" Then
-                Dim cf As CustomField = x
-                Console.WriteLine(cf.Label1.Text & " type=" & cf.Type & " id=" & cf.ID & " visible=" & cf.Visible & " items=" & cf.cmbEdit.Items.Count & " style=" & cf.cmbEdit.DropDownStyle.ToString & " cmbvis=" & cf.cmbEdit.Visible & " lblvis=" & cf.Label1.Visible & " bounds=" & cf.Bounds.ToString)
-            Else
-                Walk(x)
-            End If
-        Next
+    <Fact>
+    Sub CaseNoteSavedIsLoadedBack()
+        NewClient("Bob", "Ray")
+        Dim n As frmNote = Forms.frmNote
+        n.FormType = frmNote.FormTypeEnum.CaseNote
+        n.CaseNoteID = 0
+        n.Show()
+        n.cmbNoteTitle.Text = "Home visit"
+        n.rtbNote.Text = "The client received the parcel."
+        n.btnSave.PerformClick()
+        SelQuery("SELECT id FROM tcasenote WHERE client_id='" & JStrL(gClientID) & "'")
+        Assert.True(CBool(slsGetRow()))
+        Dim NoteID As Long = Val(InputGet("id"))
+        InputCloseSelect()
+        n = Forms.frmNote
+        n.FormType = frmNote.FormTypeEnum.CaseNote
+        n.CaseNoteID = NoteID
+        n.Show()
+        Assert.Equal("Home visit", n.cmbNoteTitle.Text)
+        Assert.Equal("The client received the parcel.", n.rtbNote.Text)
+        n.Close()
     End Sub
 
 End Class

@@ -9,7 +9,8 @@
    to stderr unless E is set (slSetProcessMods) or in the call's mod chars.
    Mod chars: slSetProcessMods takes E/e (errors quiet/reported) and K<key> (the key for field
    encryption). slsBuildBindDat: C compresses (zlib), N encrypts (AES-256 under the key); the
-   result is base64 text. slsFNX/slsConvertDat: D decrypts, U uncompresses. */
+   result is base64 text, after N the text's first character before it, as the program's
+   searches find an encrypted field by its first letter (LIKE 'C%') and then decrypt. slsFNX/slsConvertDat: D decrypts, U uncompresses. */
 #include <ctype.h>
 #include <dirent.h>
 #include <netdb.h>
@@ -670,13 +671,22 @@ static buf aes(buf b, int enc)
     return o;
 }
 
+static int first(const char *s)   /* bytes of the first (UTF-8) character of s */
+{
+    int n = *s ? 1 : 0;
+    while (n && (s[n] & 0xC0) == 0x80) n++;
+    return n;
+}
+
 static char *encode(const char *s, const char *mods)
 {
     buf b = { (unsigned char *)ret(s, -1), strlen(s) };
+    int n = strchr(mods, 'N') ? (*s ? first(s) : 1) : 0;
     if (strchr(mods, 'C')) b = zip(b);
     if (strchr(mods, 'N')) b = aes(b, 1);
-    char *t = malloc(4 * (b.n / 3) + 8);
-    EVP_EncodeBlock((unsigned char *)t, b.p, b.n);
+    char *t = malloc(4 * (b.n / 3) + 8 + n);
+    memcpy(t, *s ? s : "_", n);
+    EVP_EncodeBlock((unsigned char *)t + n, b.p, b.n);
     free(b.p);
     return t;
 }
@@ -687,6 +697,11 @@ static buf decode(const char *s, int len, const char *mods)
 {
     buf b = { (unsigned char *)ret(s, len), len < 0 ? 0 : len };
     if (!s || !strpbrk(mods, "DU")) return b;
+    if (strchr(mods, 'D') && b.n > 0) {   /* the first character that encode put before it */
+        int f = first(s);
+        s += f;
+        b.n -= f;
+    }
     int pad = b.n > 0 && s[b.n - 1] == '=' ? (b.n > 1 && s[b.n - 2] == '=' ? 2 : 1) : 0;
     int n = b.n ? EVP_DecodeBlock(b.p, (unsigned char *)s, b.n) : 0;
     if (n < 0) { free(b.p); b.p = NULL; return b; }
