@@ -444,10 +444,9 @@ Partial Public Class CustomField
                 ' previous picker value in place.
                 dateEdit.Value = Date.Parse(Value)
             Else
+                ' An empty date is held as 1900-01-01 (NoDate gives it back as ""), shown blank by a
+                ' single-space custom format.
                 dateEdit.Value = Date.Parse("1900-01-01")
-                dateEdit.Value = Now
-                ' A single-space custom format makes the picker look blank while its Value still
-                ' holds the current time.
                 dateEdit.CustomFormat = " "
                 dateEdit.Format = DateTimePickerFormat.Custom
             End If

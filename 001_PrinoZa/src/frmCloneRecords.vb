@@ -75,7 +75,9 @@ Public Class frmCloneRecords
         For i = 0 To frmEditMode.DataGridView2.RowCount - 1
             CaseID = Val(frmEditMode.DataGridView2.Rows(i).Cells(0).Value)
             GroupID = Val(frmEditMode.DataGridView2.Rows(i).Cells(2).Value)
-            TempCaseDate = Trim(Format(frmEditMode.DataGridView2.Rows(i).Cells(3).Value, "yyyy-MM-dd"))
+            ' Table View's service grid: case, record, client, DSS service type, then the search's
+            ' columns from office (4): date created (5), first and last name, the form's fields.
+            TempCaseDate = Trim(Format(frmEditMode.DataGridView2.Rows(i).Cells(5).Value, "yyyy-MM-dd"))
 
 
             ' Each case is cloned once, only for the chosen clients, and never when it already
@@ -119,7 +121,7 @@ Public Class frmCloneRecords
                 InputAdd(InputGet("ref_source"), "ref_source")
                 InputAdd(InputGet("reasons_for_assistance"), "reasons_for_assistance")
                 InputCloseSelect()
-                InputUpdate(ListIDCase(i))
+                InputUpdate(ListIDCase(i), True)
 
             End If
 
@@ -174,9 +176,9 @@ Public Class frmCloneRecords
                     Dim ColTempName As String
                     Dim ColIsEncrypt As Integer
 
-                    ' Columns from index 6 on are copied by the field name held in each column's
-                    ' Tag, with its encryption flag.
-                    For II = 6 To frmEditMode.DataGridView2.ColumnCount - 1
+                    ' The form's columns, from index 8 on, are copied by the field name held in each
+                    ' column's Tag, with its encryption flag.
+                    For II = 8 To frmEditMode.DataGridView2.ColumnCount - 1
                         ColTempName = frmEditMode.DataGridView2.Columns(II).Tag
                         ColIsEncrypt = frmEditMode.FL_Service.IsEncryptedName(frmEditMode.DataGridView2.Columns(II).Tag)
                         InputAdd(InputGet(ColTempName, ColIsEncrypt), ColTempName, ColIsEncrypt)

@@ -34,6 +34,47 @@ Namespace Microsoft.VisualBasic.PowerPacks
             Next
         End Sub
 
+        ''' <summary>The real container shows the controls beneath it where it has no shape: here it
+        ''' paints them under its shapes (a label sent to the back stays readable).</summary>
+        Protected Overrides Sub OnPaintBackground(e As PaintEventArgs)
+            MyBase.OnPaintBackground(e)
+            If Parent Is Nothing Then Return
+            For i As Integer = Parent.Controls.Count - 1 To Parent.Controls.GetChildIndex(Me) + 1 Step -1
+                Dim c As Control = Parent.Controls(i)
+                If Not c.Visible OrElse Not c.Bounds.IntersectsWith(Bounds) Then Continue For
+                Dim state As GraphicsState = e.Graphics.Save()
+                e.Graphics.TranslateTransform(c.Left - Left, c.Top - Top)
+                e.Graphics.IntersectClip(New Rectangle(Point.Empty, c.Size))
+                Dim pe As New PaintEventArgs(e.Graphics, New Rectangle(Point.Empty, c.Size))
+                InvokePaintBackground(c, pe)
+                InvokePaint(c, pe)
+                e.Graphics.Restore(state)
+            Next
+        End Sub
+
+        ''' <summary>A change to a control beneath it, or to their order, repaints the container.</summary>
+        Protected Overrides Sub OnParentChanged(e As EventArgs)
+            MyBase.OnParentChanged(e)
+            If Parent Is Nothing Then Return
+            For Each c As Control In Parent.Controls
+                Watch(c)
+            Next
+            AddHandler Parent.ControlAdded, Sub(s, a) Watch(a.Control)
+            AddHandler Parent.Layout, Sub(s, a) Invalidate()
+        End Sub
+
+        Private Sub Watch(c As Control)
+            If c Is Me Then Return
+            AddHandler c.Invalidated, Sub(s, a) Changed(c)
+            AddHandler c.LocationChanged, Sub(s, a) Changed(c)
+            AddHandler c.SizeChanged, Sub(s, a) Changed(c)
+            AddHandler c.VisibleChanged, Sub(s, a) Changed(c)
+        End Sub
+
+        Private Sub Changed(c As Control)
+            If Parent IsNot Nothing AndAlso c.Parent Is Parent AndAlso Parent.Controls.GetChildIndex(c) > Parent.Controls.GetChildIndex(Me) Then Invalidate()
+        End Sub
+
         ''' <summary>The real container lets a click through where it has no shape: here a mouse
         ''' press goes on to the control beneath it.</summary>
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)

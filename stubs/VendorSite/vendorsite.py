@@ -132,6 +132,10 @@ def upload(kind, name, data):
         if acc is None:
             return 'OK=0;;'
         folder = os.path.join(acc['folder'], kind)
+        stem, n = name[:-len('.sync')], 1
+        while kind == 'sync' and os.path.exists(os.path.join(folder, name)):  # a later send in the same minute
+            n += 1                                                             # keeps the earlier one
+            name = f'{stem}-{n}.sync'
         acc['files'].append(dict(kind=kind, name=name, cid=p['cid'], crc=p['crc'],
                                  time=p.get('time') or now(), fid=p.get('fid', '')))
     os.makedirs(folder, exist_ok=True)
