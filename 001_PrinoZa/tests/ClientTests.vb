@@ -117,4 +117,14 @@ Public Class ClientTests
         n.Close()
     End Sub
 
+    <Fact>
+    Sub EmptyDateStaysEmptyWhenTheRecordIsSavedAgain()
+        ' A client loaded for editing with no date of birth must not save today's date.
+        Dim f As New CustomField With {.Type = "Date"}
+        f.SetValue("")
+        Assert.Equal("", f.GetValue())
+        f.SetValue("2001-02-03")
+        Assert.Equal("2001-02-03", f.GetValue())
+    End Sub
+
 End Class
