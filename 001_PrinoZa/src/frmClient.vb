@@ -49,7 +49,7 @@ Public Class frmClient
         LoadFilters()
         ApplyFilter()
         UpdateHistory()
-        LoadRelated()
+        LoadRelated(False)
         UpdateSplitter()
         WaitCursor(False)
         gInClient = False
@@ -294,14 +294,16 @@ Public Class frmClient
     End Sub
 
     ''' <summary>
-    ''' Shows whether the client has related clients, and refreshes the related window if open.
+    ''' Shows whether the client has related clients, and refreshes the related window if open and
+    ''' Refresh. LoadSummary doesn't refresh it: the related window opens a client from its own list
+    ''' and keeps that list, with its selection, for Edit and Remove Relationship.
     ''' </summary>
-    Public Sub LoadRelated()
+    Public Sub LoadRelated(Optional ByVal Refresh As Boolean = True)
         On Error Resume Next
         Dim nLink As Long
         gRelatedGroupID = frmRelatedClients.GetLinkGroup(gClientID, nLink)
         picActive.Visible = gRelatedGroupID > 0 And GetTotal("tlink_client WHERE group_id='" & JStrL(gRelatedGroupID) & "'", 0, 0, True) >= 2
-        If frmRelatedClients.Visible Then frmRelatedClients.UpdateRList()
+        If Refresh And frmRelatedClients.Visible Then frmRelatedClients.UpdateRList()
     End Sub
 
     ''' <summary>
