@@ -196,8 +196,8 @@ Partial Module mdlAutoReport
             List.Items.Add(listitem)
             Count = Count + 1
         Next
-        AddTotals(List)
         If CheckBox Then
+            AddTotals(List)
             If gGraphOn = 1 And Num = 0 Then
                 Colour = GenerateRandomColor(Colour)
                 LineGraph.AddPieSlice(Val(List.Items.Item(0).SubItems(Num + 1).Text), Colour, 0.0, "Checked")
@@ -392,7 +392,6 @@ Partial Module mdlAutoReport
                             For count = 1 To gIncCount + 1
                                 listitem.SubItems.Add("0")
                             Next
-                            List.Items.Add(listitem)
                         Loop
                         InputCloseSelect(0)
                     Else
