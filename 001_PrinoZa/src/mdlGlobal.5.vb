@@ -130,6 +130,7 @@ Partial Module mdlGlobal
             End If
             cf.UpdateFieldKey(-1, "glbIDCode", IDCode, True)
         End If
+        cf.IDCode = IDCode
 
         ' Each save adds 0.001 to the version. For example, 1.004 becomes 1.005, and a missing
         ' version (Val gives 0) becomes 0.001.

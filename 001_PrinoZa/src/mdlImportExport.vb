@@ -213,8 +213,6 @@ http_retry:
     Public Sub ImportForm(ByVal IDCode As String, Optional ByVal FormID As String = "", Optional ByVal AccountNumber As String = "", Optional ByVal SkipResources As Boolean = False)
         On Error Resume Next
 
-        gDownloadSave = 1
-
         Dim InstallFile As String
         Dim z, url As String
         InstallFile = gTempPath + "form.zip"
@@ -231,6 +229,7 @@ http_retry:
 
         z = InputGetFromString(z, "link")
         If Len(z) = 0 Then ShowWaitMessage("", False, "") : MsgBox("The software must have an internet connection to install correctly.") : Exit Sub
+        gDownloadSave = 1
 
         Dim TempListView As New ListView
 
@@ -322,6 +321,7 @@ http_retry:
 
                 If MsgBox(FormName + " already exists. Do you wish to continue?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                     ShowWaitMessage("", False, "")
+                    gDownloadSave = 0
                     Exit Sub
                 End If
 
@@ -366,6 +366,7 @@ http_retry:
             Call SaveToDatabase(CustomForm5, True)
             gDownloadSave = 0
         End If
+        gDownloadSave = 0
 
         System.IO.File.Delete(gTempPath + "info.txt")
         System.IO.File.Delete(gTempPath + "client.txt")
