@@ -276,7 +276,7 @@ http_retry:
                 Call LoadFromDatabase(FormType, IDCode, CustomForm2, z4, "")
 
                 CustomForm2.DeleteNonDefault()
-                CustomForm2.ReOrderFields(0)
+                CustomForm2.ReOrderFieldsAfterDelete(0)
 
 
                 CustomForm2.Merge(CustomForm0)
