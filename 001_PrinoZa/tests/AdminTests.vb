@@ -3,27 +3,15 @@ Public Class AdminTests
 
     <Fact>
     Sub NewServiceAfterAFailedImportIsAClientServiceUnderItsOwnID()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        DesignTests.NewDatabaseLoggedIn()
         Dim Site As String = gMainSite
         gMainSite = "" ' no site answers
         mdlImportExport.ImportForm("", "A00000")
         gMainSite = Site
 
         ' Design > Services > New, after the client details form was shown.
-        gEditMode = 1
-        Dim cf As CustomForm = Forms.frmCustomForm.CustomContainer1.CustomForm1
-        cf.IDCode = "tclientdetails"
-        cf.FormType = 2
-        cf.FullResetFields()
-        cf.nReadFromCacheList = False
-        cf.InitTempForm()
-        Assert.False(LoadFromDatabase(2, "Service", cf, "", ""))
-        cf.FormName = "Service"
-        cf.FormLoad = False
-        Forms.frmCustomForm.Show()
-        cf.LoadForm()
+        Forms.frmCustomForm.CustomContainer1.CustomForm1.IDCode = "tclientdetails"
+        Dim cf As CustomForm = DesignTests.OpenNewServiceForm()
         Forms.frmCustomForm.txtServiceName.Text = "Home Visit"
         Forms.frmCustomForm.chkClient.Checked = True
         Assert.True(cf.Save())

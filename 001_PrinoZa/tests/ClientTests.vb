@@ -25,12 +25,24 @@ Public Class ClientTests
         Return Nothing
     End Function
 
+    ''' <summary>A form of the database shown empty for a new record, in a new window, as each
+    ''' ShowDialog of the program's makes the window's handle anew.</summary>
+    Friend Shared Function ShowNewRecordForm(FormType As Integer, IDCode As String) As frmCustomForm
+        Forms.frmCustomForm = Nothing
+        Dim f As frmCustomForm = Forms.frmCustomForm
+        f.CustomContainer1.CustomForm1.GroupID = 0
+        f.CustomContainer1.CustomForm1.ID = 0
+        Assert.True(LoadFromDatabase(FormType, IDCode, f.CustomContainer1.CustomForm1, "", ""))
+        f.CustomContainer1.CustomForm1.FormLoad = True
+        f.CustomContainer1.CustomForm1.FormType = FormType
+        f.Show()
+        Return f
+    End Function
+
     ''' <summary>A new database with the default forms, and a client typed into the client details
     ''' form and saved, as Add Client does (the form shown without its dialog).</summary>
     Private Shared Function NewClient(FirstName As String, LastName As String) As Long
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        DesignTests.NewDatabaseLoggedIn()
         ImportDefaultForm("A50456")
         ImportDefaultForm("B47618")
         gEditMode = 0
@@ -38,15 +50,7 @@ Public Class ClientTests
         gCopyFromSearch = True
         gCopyClient = -1
         gCreatedFromFind = True
-        ' A new window, as each ShowDialog of the program's makes the window's handle anew.
-        Forms.frmCustomForm = Nothing
-        Dim f As frmCustomForm = Forms.frmCustomForm
-        f.CustomContainer1.CustomForm1.GroupID = 0
-        f.CustomContainer1.CustomForm1.ID = 0
-        Assert.True(LoadFromDatabase(1, "tclientdetails", f.CustomContainer1.CustomForm1, "", ""))
-        f.CustomContainer1.CustomForm1.FormLoad = True
-        f.CustomContainer1.CustomForm1.FormType = 1
-        f.Show()
+        Dim f As frmCustomForm = ShowNewRecordForm(1, "tclientdetails")
         Field(f, "First Name").SetValue(FirstName)
         Field(f, "Last Name").SetValue(LastName)
         Field(f, "Gender").SetValue("Female")
@@ -76,14 +80,7 @@ Public Class ClientTests
     <Fact>
     Sub ServiceRecordSavedForClientShowsInHistory()
         NewClient("Ann", "Lee")
-        Forms.frmCustomForm = Nothing
-        Dim f As frmCustomForm = Forms.frmCustomForm
-        f.CustomContainer1.CustomForm1.GroupID = 0
-        f.CustomContainer1.CustomForm1.ID = 0
-        Assert.True(LoadFromDatabase(2, "cid_c4f8151a57020", f.CustomContainer1.CustomForm1, "", ""))
-        f.CustomContainer1.CustomForm1.FormLoad = True
-        f.CustomContainer1.CustomForm1.FormType = 2
-        f.Show()
+        Dim f As frmCustomForm = ShowNewRecordForm(2, "cid_c4f8151a57020")
         Field(f, "Amount").SetValue("50")
         f.txtDescription.Text = "Food Parcel"
         f.btnSave.PerformClick()

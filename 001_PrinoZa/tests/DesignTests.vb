@@ -2,7 +2,7 @@
 ' their adjustments and balance, and the settings dialog.
 Public Class DesignTests
 
-    Private Shared Sub NewDatabaseLoggedIn()
+    Friend Shared Sub NewDatabaseLoggedIn()
         NewLocalDatabase()
         AddAdministrator("admin", "secret1")
         Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
@@ -11,6 +11,11 @@ Public Class DesignTests
     ''' <summary>A new service form in design mode, as Design > Services > New opens it.</summary>
     Private Shared Function NewServiceForm() As CustomForm
         NewDatabaseLoggedIn()
+        Return OpenNewServiceForm()
+    End Function
+
+    ''' <summary>Design > Services > New on the open database.</summary>
+    Friend Shared Function OpenNewServiceForm() As CustomForm
         gEditMode = 1
         Dim cf As CustomForm = Forms.frmCustomForm.CustomContainer1.CustomForm1
         cf.FormType = 2

@@ -6,22 +6,13 @@ Public Class ImportOrderTests
     Sub ReimportedClientDetailsKeepsFieldOrder()
         Dim Site As Process = Nothing, MainSite As String = gMainSite
         Try
-            NewLocalDatabase()
-            AddAdministrator("admin", "secret1")
-            Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+            DesignTests.NewDatabaseLoggedIn()
             gMainSite = SyncTests.StartSite(Site)
             mdlImportExport.ImportForm("", "A50456") ' the first run's install
             mdlImportExport.ImportForm("", "A50456") ' Design > Import a form
-            Forms.frmCustomForm = Nothing
-            Dim f As frmCustomForm = Forms.frmCustomForm
             gEditMode = 0
             gClientID = 0
-            f.CustomContainer1.CustomForm1.GroupID = 0
-            f.CustomContainer1.CustomForm1.ID = 0
-            Assert.True(LoadFromDatabase(1, "tclientdetails", f.CustomContainer1.CustomForm1, "", ""))
-            f.CustomContainer1.CustomForm1.FormLoad = True
-            f.CustomContainer1.CustomForm1.FormType = 1
-            f.Show()
+            Dim f As frmCustomForm = ClientTests.ShowNewRecordForm(1, "tclientdetails")
             Dim Top = Function(Label As String) Fields(f).First(Function(c) c.Label1.Text = Label AndAlso c.ID >= 0).PointToScreen(Point.Empty).Y
             Assert.True(Top("First Name") < Top("Last Name"))
             Assert.True(Top("Address") < Top("Street"))

@@ -4,9 +4,7 @@ Public Class RelatedTests
 
     <Fact>
     Sub ClientMovedIntoAnotherClientsGroupSharesIt()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        DesignTests.NewDatabaseLoggedIn()
         Dim r As frmRelatedClients = Forms.frmRelatedClients
         gClientID = 1001
         Assert.True(r.CreateRelatedGroup(False))
