@@ -47,7 +47,8 @@ Public Class clsStandardDeviation
         Avg = dblMean
 
 
-        For i = 0 To dblData.Length - 1
+        ' Only the first Count elements are values: the callers size the array one larger.
+        For i = 0 To Count - 1
             dblSquareOfX = dblSquareOfX + (dblData(i) - dblMean) ^ 2
         Next i
 

@@ -5,7 +5,7 @@ Public Class ReportTests
     Const ClientID As Long = 30001, CaseID As Long = 40001, GroupID As Long = 50001
 
     ''' <summary>Installs a default form of the vendor-site stand-in's catalogue as ImportForm does.</summary>
-    Private Shared Sub ImportDefaultForm(FormID As String, FileName As String)
+    Friend Shared Sub ImportDefaultForm(FormID As String, FileName As String)
         Dim Folder As String = Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "VendorSite", "forms", FormID)
         Dim Info As String = File.ReadAllText(Path.Combine(Folder, "info.txt"))
         Dim cf As New CustomForm
@@ -18,7 +18,7 @@ Public Class ReportTests
 
     ''' <summary>Writes one row from column and value pairs; a column marked "*" is encrypted as the forms
     ''' keep their text, one marked "#" as tgservice keeps its form code.</summary>
-    Private Shared Sub AddRow(Table As String, ID As Long, ParamArray Fields() As String)
+    Friend Shared Sub AddRow(Table As String, ID As Long, ParamArray Fields() As String)
         InputClear(Table)
         For i As Integer = 0 To Fields.Length - 1 Step 2
             InputAdd(Fields(i + 1), Fields(i).TrimStart("*"c, "#"c), InStr("*#", Fields(i)(0)))
@@ -31,7 +31,7 @@ Public Class ReportTests
     ''' Emergency Relief record of today (50.00, a food parcel, no reason for assistance ticked) in the DSS activity of Emergency Relief (7), service type 2,
     ''' saved in the rows the service form writes.
     ''' </summary>
-    Private Shared Sub NewDatabaseWithClientAndService()
+    Friend Shared Sub NewDatabaseWithClientAndService()
         NewLocalDatabase()
         AddAdministrator("admin", "secret1")
         CheckLogin("admin", "secret1")
@@ -127,16 +127,16 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Sub UserLogListsALoggedAction()
+    Sub UserLogListsALogin()
         NewLocalDatabase()
         AddAdministrator("admin", "secret1")
-        CheckLogin("admin", "secret1")
         gLogIsOn = 1
-        WriteLog("MODIFY", "Organisation Details")
+        CheckLogin("admin", "secret1")
+        gLogIsOn = 0
         Forms.frmLog.Show()
-        Assert.Equal("Organisation Details", Forms.frmLog.lvLog.Items(0).SubItems(3).Text)
+        Assert.Equal("LOGIN", Forms.frmLog.lvLog.Items(0).SubItems(2).Text)
         GenerateLog(New WebBrowser)
-        Assert.Contains("<td align=""Left"">MODIFY</td><td align=""Left"">Organisation Details</td>", gExcelReport)
+        Assert.Contains("<td align=""Left"">A.Admin</td><td align=""Left"">LOGIN</td><td align=""Left"">START SESSION</td>", gExcelReport)
         Forms.frmLog.Close()
     End Sub
 
