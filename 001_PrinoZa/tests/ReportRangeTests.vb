@@ -2,7 +2,7 @@
 Public Class ReportRangeTests
 
     ''' <summary>
-    ''' ReportTests' database (Bruno Clarke, a record of today) with client Carla Diaz, the resource
+    ''' ReportTests' database (Bruno Clarke, a record of today) with client Carla Diaz (on file since 1 January), the resource
     ''' Food parcel (10 in for 100.00 on 1 February, 5 in for 25.00 on 15 March) and Emergency Relief
     ''' records that give it out: Bruno on 10 March (1, 20.00), Carla on 31 March at 16:00 (2, 30.00)
     ''' and on 28 February (4, 40.00). Then March 2026 is chosen in the settings dialog of report
@@ -36,7 +36,7 @@ Public Class ReportRangeTests
         End With
     End Sub
 
-    ''' <summary>Services report, Statistics: the two March records, of two clients, one of them seen before March.</summary>
+    ''' <summary>Services report, Statistics: the two March records, of two clients; Carla, on file since January, is an existing client.</summary>
     <Fact>
     Sub ServicesStatisticsCountOnlyTheRecordsOfTheRange()
         ChooseMarchOnTwoClients("cid_c4f8151a57020", -100)
