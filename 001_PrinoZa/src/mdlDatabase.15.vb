@@ -273,8 +273,6 @@ L0:
                         End If
 
                         UpdateUserLog()
-                        ' The session's start, which Logout's END SESSION entry closes.
-                        WriteLog("LOGIN", "START SESSION", 0, 0)
 
                         gTempPassKey = ""
 

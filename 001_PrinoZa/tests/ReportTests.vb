@@ -127,16 +127,16 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Sub UserLogListsALogin()
+    Sub UserLogListsALoggedAction()
         NewLocalDatabase()
         AddAdministrator("admin", "secret1")
-        gLogIsOn = 1
         CheckLogin("admin", "secret1")
-        gLogIsOn = 0
+        gLogIsOn = 1
+        WriteLog("MODIFY", "Organisation Details")
         Forms.frmLog.Show()
-        Assert.Equal("LOGIN", Forms.frmLog.lvLog.Items(0).SubItems(2).Text)
+        Assert.Equal("Organisation Details", Forms.frmLog.lvLog.Items(0).SubItems(3).Text)
         GenerateLog(New WebBrowser)
-        Assert.Contains("<td align=""Left"">A.Admin</td><td align=""Left"">LOGIN</td><td align=""Left"">START SESSION</td>", gExcelReport)
+        Assert.Contains("<td align=""Left"">MODIFY</td><td align=""Left"">Organisation Details</td>", gExcelReport)
         Forms.frmLog.Close()
     End Sub
 
