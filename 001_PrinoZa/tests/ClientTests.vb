@@ -16,7 +16,7 @@ Public Class ClientTests
         gDownloadSave = 0
     End Sub
 
-    Private Shared Function Field(c As Control, Label As String) As CustomField
+    Friend Shared Function Field(c As Control, Label As String) As CustomField
         For Each x As Control In c.Controls
             If TypeOf x Is CustomField AndAlso CType(x, CustomField).Label1.Text = Label AndAlso CType(x, CustomField).ID >= 0 Then Return x
             Dim f As CustomField = Field(x, Label)
@@ -25,12 +25,12 @@ Public Class ClientTests
         Return Nothing
     End Function
 
-    ''' <summary>A form of the database shown empty for a new record, in a new window, as each
-    ''' ShowDialog of the program's makes the window's handle anew.</summary>
-    Friend Shared Function ShowNewRecordForm(FormType As Integer, IDCode As String) As frmCustomForm
+    ''' <summary>A form of the database shown empty for a new record (or with the service record
+    ''' GroupID), in a new window, as each ShowDialog of the program's makes the window's handle anew.</summary>
+    Friend Shared Function ShowNewRecordForm(FormType As Integer, IDCode As String, Optional GroupID As Long = 0) As frmCustomForm
         Forms.frmCustomForm = Nothing
         Dim f As frmCustomForm = Forms.frmCustomForm
-        f.CustomContainer1.CustomForm1.GroupID = 0
+        f.CustomContainer1.CustomForm1.GroupID = GroupID
         f.CustomContainer1.CustomForm1.ID = 0
         Assert.True(LoadFromDatabase(FormType, IDCode, f.CustomContainer1.CustomForm1, "", ""))
         f.CustomContainer1.CustomForm1.FormLoad = True
@@ -41,7 +41,7 @@ Public Class ClientTests
 
     ''' <summary>A new database with the default forms, and a client typed into the client details
     ''' form and saved, as Add Client does (the form shown without its dialog).</summary>
-    Private Shared Function NewClient(FirstName As String, LastName As String) As Long
+    Friend Shared Function NewClient(FirstName As String, LastName As String) As Long
         DesignTests.NewDatabaseLoggedIn()
         ImportDefaultForm("A50456")
         ImportDefaultForm("B47618")

@@ -9,7 +9,7 @@ Public Class DesignTests
     End Sub
 
     ''' <summary>A new service form in design mode, as Design > Services > New opens it.</summary>
-    Private Shared Function NewServiceForm() As CustomForm
+    Friend Shared Function NewServiceForm() As CustomForm
         NewDatabaseLoggedIn()
         Return OpenNewServiceForm()
     End Function
@@ -31,24 +31,34 @@ Public Class DesignTests
     End Function
 
     ''' <summary>A press at X on a field's button strip, where the design buttons are drawn.</summary>
-    Private Shared Sub PressButton(Field As CustomField, X As Integer)
+    Friend Shared Sub PressButton(Field As CustomField, X As Integer)
         GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) _
             .Invoke(Field.picButtons, {New MouseEventArgs(MouseButtons.Left, 1, X, 5, 0)})
     End Sub
 
-    ''' <summary>The date field's add button gives a new field in edit, labelled Label.</summary>
-    Private Shared Function AddField(cf As CustomForm, Label As String) As CustomField
-        PressButton(cf.CustomFieldDate, 10)
-        Dim Field As CustomField = cf.btnDummyL.Parent.Controls.OfType(Of CustomField).Single(Function(c) c.Name = "ButtonYes" AndAlso c.ID = 0)
+    ''' <summary>The add button of the last field gives a new field in edit (the last ID), labelled Label.</summary>
+    Friend Shared Function AddField(cf As CustomForm, Label As String) As CustomField
+        Dim Fields = cf.btnDummyL.Parent.Controls.OfType(Of CustomField)
+        PressButton(If(Fields.LastOrDefault(Function(c) c.IsLast), cf.CustomFieldDate), 10)
+        Dim Field As CustomField = Fields.Where(Function(c) c.Name = "ButtonYes").OrderBy(Function(c) c.ID).Last()
         Field.txtLabel.Text = Label
         Return Field
     End Function
 
     <Fact>
     Sub FieldAddedInDesignModeIsSavedAndLoadsAgain()
-        Dim cf As CustomForm = NewServiceForm()
+        ClientTests.NewClient("Ann", "Lee")
+        Dim cf As CustomForm = OpenNewServiceForm()
         Dim Field As CustomField = AddField(cf, "Visit Reason")
         PressButton(Field, Field.txtEdit.Right + 5)
+        Field = AddField(cf, "Contact By")
+        Field.cmbEdit.Text = "Drop Down Menu"
+        PressButton(Field, Field.txtEdit.Right + 5)
+        cf.ShowListEdit(Field)
+        Dim List As ListView = Forms.frmCustomForm.CustomContainer1.lvDropDown
+        List.Items(List.Items.Count - 1).Selected = True ' [ADD TO LIST] adds a row "New"
+        List.Items(0).Text = "Phone"
+        cf.SaveDropDownList()
         Forms.frmCustomForm.txtServiceName.Text = "Home Visit"
         Assert.True(cf.Save())
         Forms.frmCustomForm.Hide()
@@ -56,9 +66,24 @@ Public Class DesignTests
 
         Dim Again As New CustomForm
         Assert.True(LoadFromDatabase(2, "", Again, "", "Home Visit"))
-        Assert.Equal("1", Again.LoadFieldKey(-1, 21230, "glbField_Count"))
-        Assert.Equal("Visit Reason", Again.LoadFieldKey(0, 23645, "LabelName"))
-        Assert.True(ColumnNameExists(Again.IDCode, Again.LoadFieldKey(0, 65172, "FieldName")))
+        Assert.Equal("2", Again.LoadFieldKey(-1, 21230, "glbField_Count"))
+        Assert.Equal({"Visit Reason", "Contact By"}, {Again.LoadFieldKey(0, 23645, "LabelName"), Again.LoadFieldKey(1, 23645, "LabelName")})
+        Assert.Equal("Phone", Again.LoadFieldKey(1, 8918, "DL_", 0))
+        For i = 0 To 1
+            Assert.True(ColumnNameExists(Again.IDCode, Again.LoadFieldKey(i, 65172, "FieldName")))
+        Next
+
+        ' A record of the new form for the client, as frmClient opens it, then opened again from the history.
+        Dim f As frmCustomForm = ClientTests.ShowNewRecordForm(2, Again.IDCode)
+        ClientTests.Field(f, "Visit Reason").SetValue("Follow-up")
+        ClientTests.Field(f, "Contact By").SetValue("Phone")
+        f.btnSave.PerformClick()
+        Forms.frmClient.UpdateHistory()
+        Dim Row As ListViewItem = Forms.frmClient.lvHistory.Items.Cast(Of ListViewItem).Single()
+        Assert.Equal("Home Visit", Row.SubItems(1).Text)
+        f = ClientTests.ShowNewRecordForm(2, Again.IDCode, Val(CStr(Row.Tag).Split(":"c)(1)))
+        Assert.Equal({"Follow-up", "Phone"}, {ClientTests.Field(f, "Visit Reason").GetValue(), ClientTests.Field(f, "Contact By").GetValue()})
+        f.Hide()
     End Sub
 
     <Fact>
