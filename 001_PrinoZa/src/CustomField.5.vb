@@ -364,9 +364,10 @@ Partial Public Class CustomField
             If button_image_list(4).state = 1 Then
                 BackColor = nBackColor
                 picButtons.BackColor = BackColor
-                ' The combo text becomes the type only in edit mode 1. An empty type falls back to
-                ' "Text Box".
-                If Len(cmbEdit.Text) > 0 And gEditMode = 1 Then Type = cmbEdit.Text
+                ' The combo text becomes the type only in edit mode 1, and only a type of its list:
+                ' Mono keeps the last value shown in a list emptied since. An empty type falls back
+                ' to "Text Box".
+                If Len(cmbEdit.Text) > 0 And gEditMode = 1 And cmbEdit.Items.Contains(cmbEdit.Text) Then Type = cmbEdit.Text
                 If nType = "" Then Type = "Text Box"
                 button_image_list(4).state = 0
                 UpdateButtons()

@@ -83,7 +83,17 @@ Public Class DesignTests
         Assert.Equal("Home Visit", Row.SubItems(1).Text)
         f = ClientTests.ShowNewRecordForm(2, Again.IDCode, Val(CStr(Row.Tag).Split(":"c)(1)))
         Assert.Equal({"Follow-up", "Phone"}, {ClientTests.Field(f, "Visit Reason").GetValue(), ClientTests.Field(f, "Contact By").GetValue()})
+
+        ' Design > Services > Edit in that window (ShowCustomForm's load): the drop-down stays one.
+        gEditMode = 1
+        Dim Design As CustomForm = f.CustomContainer1.CustomForm1
+        Design.GroupID = 0
+        Design.ID = 0
+        Assert.True(LoadFromDatabase(2, Again.IDCode, Design, "", ""))
+        Design.LoadForm()
+        gEditMode = 0
         f.Hide()
+        Assert.Equal("Drop Down Menu", ClientTests.Field(f, "Contact By").Type)
     End Sub
 
     <Fact>
