@@ -95,15 +95,4 @@ Public Class SyncTests
         End Try
     End Sub
 
-    ' Job 15: the program's own backup of a local database into the database folder's backup\.
-    <Fact>
-    Sub BackupCopiesTheDatabaseIntoItsBackupFolder()
-        Dim Folder As String = Path.Combine(NewLocalDatabase(), "database")
-        Backup(False)
-        Dim Copy As New FileInfo(Path.Combine(Folder, "backup", "Database00.bak"))
-        Assert.True(Copy.Exists)
-        Assert.Equal(New FileInfo(Path.Combine(Folder, "database.sld")).Length, Copy.Length)
-        Assert.Contains("CurrentBackup=1;;", File.ReadAllText(Path.Combine(Folder, "backup.ini")))
-    End Sub
-
 End Class

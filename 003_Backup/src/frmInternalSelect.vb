@@ -177,8 +177,9 @@ Public Class frmInternalSelect
                     szGameFiles = szGameFiles & "\files"
                 End If
 
-                ' files.sld is restored only when the files folder does not exist.
-                If Not Directory.Exists(szGameFiles) Then
+                ' files.sld is restored only when the files folder does not exist, and not in local
+                ' mode, where PrinoZa's Backup makes no Files backup (its files are in the database).
+                If Not Directory.Exists(szGameFiles) And Not frmMain.gLocalMode Then
 
                     If File.Exists(szFiles) Then
                         If File.Exists(frmMain.gDatabasePath & "\files.sld") Then

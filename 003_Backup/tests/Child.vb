@@ -4,10 +4,11 @@ Imports Backup
 ''' <summary>
 ''' The child process of RecoverTests: Backup's start (frmMain.LoadFromRegistry), then frmRecover
 ''' with one button clicked. A timer answers the dialogs: the folder dialog gets args(1), every
-''' message box is printed and answered Yes, and frmCloudRecover's Recover is clicked once.
+''' message box is printed and answered Yes, and frmCloudRecover's Recover is clicked once, as is
+''' frmInternalSelect's OK with its first (newest) backup selected.
 ''' </summary>
 Module Child
-    Private CloudClicked As Boolean
+    Private CloudClicked, InternalClicked As Boolean
 
     Sub Main(args() As String)
         frmMain.LoadFromRegistry()
@@ -36,6 +37,10 @@ Module Child
                 CloudClicked = True
                 ' Posted: a message box opened inside a Tick would get no more ticks.
                 d.BeginInvoke(New MethodInvoker(AddressOf CType(d.Controls("btnRecover"), Button).PerformClick))
+            ElseIf TypeOf d Is frmInternalSelect And Not InternalClicked Then
+                InternalClicked = True
+                CType(d.Controls("lvFiles"), ListView).Items(0).Selected = True
+                d.BeginInvoke(New MethodInvoker(AddressOf CType(d.Controls("btnOK"), Button).PerformClick))
             End If
         Next
     End Sub

@@ -1,6 +1,10 @@
 Imports System.Net
 Imports System.Net.Sockets
 Imports Backup
+Imports PrinoZa
+Imports PrinoZa.mdlDatabase
+Imports PrinoZa.mdlGlobal
+Imports PrinoZa.SQLitening
 Imports Xunit
 
 Public Class RecoverTests
@@ -81,6 +85,41 @@ Public Class RecoverTests
             Dim Listed = CType(f.Controls("lvFiles"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) Path.GetFileName(i.Tag))
             Assert.Equal({"Database02.bak", "Database01.bak", "Database03.bak"}, Listed)
         End Using
+    End Sub
+
+    ' Job 15: a backup that PrinoZa's own Backup makes, recovered as Recover From Internal Backup does.
+    <Fact>
+    Sub RecoverFromInternalBackupRestoresTheBackupPrinoZaMade()
+        ' PrinoZa's database in the data folder, with its administrator, backed up by PrinoZa.
+        Dim d As String = NewDataFolder()
+        File.Delete(Path.Combine(d, "database", "database.sld"))
+        PrinoZa.mdlDatabase.gLocalPath = d
+        PrinoZa.mdlDatabase.gLocalMode = True
+        gLocalDatabasePath = d & "\database"
+        gWebMode = 0
+        Reconnect(0)
+        Assert.True(CreateDatabase())
+        UpdateTables()
+        g2ndKey = GenerateKey()
+        gEmployeeMode = 1
+        Using f As New frmEmployee
+            f.Show()
+            f.txtFirstName.Text = "Ada"
+            f.txtLastName.Text = "Admin"
+            f.txtUsername.Text = "admin"
+            f.txtPassword.Text = "secret1"
+            f.txtCPassword.Text = "secret1"
+            f.cmbCreate.PerformClick()
+        End Using
+        mdlBackup.Backup(False)
+        slClose()
+        gLocalMainOpen = False
+        File.WriteAllText(Path.Combine(d, "database", "database.sld"), "broken")
+
+        Assert.Contains("Recovery Completed", RunChild(d, "btnRecoverFromInternalBackup"))
+        Assert.Equal("broken", File.ReadAllText(Path.Combine(d, "database", "backup", "database.reverse")))
+        Reconnect(0)
+        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
     End Sub
 
     <Fact>
