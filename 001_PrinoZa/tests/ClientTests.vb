@@ -3,7 +3,7 @@
 ' are the vendor-site stand-in's default forms, installed as ImportForm installs its download.
 Public Class ClientTests
 
-    Private Shared Sub ImportDefaultForm(FormID As String)
+    Friend Shared Sub ImportDefaultForm(FormID As String)
         Dim Folder As String = Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "VendorSite", "forms", FormID)
         Dim Info As String = File.ReadAllText(Path.Combine(Folder, "info.txt"))
         Dim FormType As Integer = Val(InputGetFromString(Info, "FormType"))
@@ -16,7 +16,7 @@ Public Class ClientTests
         gDownloadSave = 0
     End Sub
 
-    Private Shared Function Field(c As Control, Label As String) As CustomField
+    Friend Shared Function Field(c As Control, Label As String) As CustomField
         For Each x As Control In c.Controls
             If TypeOf x Is CustomField AndAlso CType(x, CustomField).Label1.Text = Label AndAlso CType(x, CustomField).ID >= 0 Then Return x
             Dim f As CustomField = Field(x, Label)
