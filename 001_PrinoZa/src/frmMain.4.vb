@@ -342,7 +342,9 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub DSSDataExchangeWebsiteToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DSSDataExchangeWebsiteToolStripMenuItem.Click
-        ' The microsoft-edge: scheme opens the site in Edge whatever the default browser is.
+        On Error Resume Next
+        ' The microsoft-edge: scheme opens the site in Edge whatever the default browser is; where
+        ' nothing opens it, as under Mono, the start fails and is passed over, as LaunchHelp's is.
         Process.Start("microsoft-edge:https://dex.dss.gov.au/")
     End Sub
 
