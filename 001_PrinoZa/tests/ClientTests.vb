@@ -3,7 +3,7 @@
 ' are the vendor-site stand-in's default forms, installed as ImportForm installs its download.
 Public Class ClientTests
 
-    Private Shared Sub ImportDefaultForm(FormID As String)
+    Friend Shared Sub ImportDefaultForm(FormID As String)
         Dim Folder As String = Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "VendorSite", "forms", FormID)
         Dim Info As String = File.ReadAllText(Path.Combine(Folder, "info.txt"))
         Dim FormType As Integer = Val(InputGetFromString(Info, "FormType"))
