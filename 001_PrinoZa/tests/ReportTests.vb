@@ -48,6 +48,15 @@ Public Class ReportTests
         AddRow("cid_c4f8151a57020", 0, "date", Now, "emp_id", Emp, "client_id", ClientID, "group_id", CaseID, "case_id", CaseID,
                "session_id", "1000001", "shared_id", GroupID, "dss_outlet_activity", "7", "dss_service", "2",
                "f_c4f7f54882000", "50.00", "f_c4f7f1e2555a0", "1.00", "*f_c4f7f9a0b1c20", "Food parcel")
+        ' Client Cara Doyle, whose only record, in the same activity and service, is of the day before.
+        Dim Before As String = Format(Today.AddDays(-1), "yyyy-MM-dd") & " 12:00:00"
+        AddRow("tclientdetails", ClientID + 1, "*f_c4f58ac347409", "Cara", "*f_c4f58b67f8629", "Doyle", "f_c4f58c79dc989", "1975-06-07",
+               "*f_c4f782901bf10", "Female", "*f_c4f58fb876629", "9 Hill St", "*f_c4f590e37f1e9", "Hobart", "*f_c4f591d3057a9", "TAS",
+               "*f_c4f591195a3a9", "7000", "f_c4f58e80c8589", "1.00", "date", Before, "emp_id", Emp, "client_type", "1")
+        AddRow("tgservice", CaseID + 1, "date", Before, "emp_id", Emp, "client_id", ClientID + 1, "#form_idcode", "cid_c4f8151a57020",
+               "*description", "Food parcel", "debit", "50.00", "shared_id", "0", "dss_outlet_activity", "7", "ref_source", "SELF")
+        AddRow("cid_c4f8151a57020", 0, "date", Before, "emp_id", Emp, "client_id", ClientID + 1, "group_id", CaseID + 1, "case_id", CaseID + 1,
+               "session_id", "1000002", "shared_id", "0", "dss_outlet_activity", "7", "dss_service", "2", "f_c4f7f54882000", "50.00")
         GetOrganisationActivitData()
         gReportStartDate = Format(Today, "yyyy-MM-dd")
         gReportEndDate = gReportStartDate & " 23:59:59"
@@ -104,6 +113,8 @@ Public Class ReportTests
         Assert.Contains("<Client><ClientId>" & ClientID & "</ClientId>", Xml)
         Assert.Contains("<Case><CaseId>" & CaseID & "</CaseId>", Xml)
         Assert.Contains("<Session><SessionId>1000001</SessionId><CaseId>" & CaseID & "</CaseId>", Xml)
+        Assert.DoesNotContain("<ClientId>" & ClientID + 1 & "</ClientId>", Xml)
+        Assert.DoesNotContain("<SessionId>1000002</SessionId>", Xml)
     End Sub
 
     <Fact>
@@ -120,6 +131,8 @@ Public Class ReportTests
         End With
         ' Two hours of Domestic Assistance on the first day of the quarter chosen.
         AddRow("cid_1193ef367d37c1", 0, "date", gReportStartDate, "client_id", ClientID, "group_id", CaseID, "*f_1193ecb22809d2", "Domestic Assistance", "f_1193edb3001d00", "120")
+        ' And one of Cara Doyle on the day before that quarter, which the file leaves out.
+        AddRow("cid_1193ef367d37c1", 0, "date", Format(CDate(gReportStartDate).AddDays(-1), "yyyy-MM-dd"), "client_id", ClientID + 1, "group_id", CaseID + 1, "*f_1193ecb22809d2", "Domestic Assistance", "f_1193edb3001d00", "60")
         GenerateOASIS(New WebBrowser)
         Dim Lines() As String = File.ReadAllLines(Csv)
         Assert.StartsWith("STARTHEADER2,12345," & gOASIS_report_period & ",1,1,1,ENDHEADER2", Lines(0))
