@@ -196,6 +196,7 @@ Partial Module mdlAutoReport
 
 
       DSSCaseList.Clear()
+      DSSClientListID.Clear()
       ' This collects the client id of every activity row in the range. Both ends are inclusive
       ' because the comparisons are >= and <=. A client with several rows is added once per row.
       mdlDatabase.SelQuery("SELECT * FROM cid_1193ef367d37c1 WHERE date>='" & gReportStartDate & "' AND date<='" & gReportEndDate & "'", 0, 0, True)

@@ -55,7 +55,7 @@ Public Class ReportTests
                "*f_c4f591195a3a9", "7000", "f_c4f58e80c8589", "1.00", "date", Before, "emp_id", Emp, "client_type", "1")
         AddRow("tgservice", CaseID + 1, "date", Before, "emp_id", Emp, "client_id", ClientID + 1, "#form_idcode", "cid_c4f8151a57020",
                "*description", "Food parcel", "debit", "50.00", "shared_id", "0", "dss_outlet_activity", "7", "ref_source", "SELF")
-        AddRow("cid_c4f8151a57020", 0, "date", Before, "emp_id", Emp, "client_id", ClientID + 1, "group_id", CaseID + 1, "case_id", CaseID + 1,
+        AddRow("cid_c4f8151a57020", 2, "date", Before, "emp_id", Emp, "client_id", ClientID + 1, "group_id", CaseID + 1, "case_id", CaseID + 1,
                "session_id", "1000002", "shared_id", "0", "dss_outlet_activity", "7", "dss_service", "2", "f_c4f7f54882000", "50.00")
         GetOrganisationActivitData()
         gReportStartDate = Format(Today, "yyyy-MM-dd")
@@ -132,11 +132,18 @@ Public Class ReportTests
         ' Two hours of Domestic Assistance on the first day of the quarter chosen.
         AddRow("cid_1193ef367d37c1", 0, "date", gReportStartDate, "client_id", ClientID, "group_id", CaseID, "*f_1193ecb22809d2", "Domestic Assistance", "f_1193edb3001d00", "120")
         ' And one of Cara Doyle on the day before that quarter, which the file leaves out.
-        AddRow("cid_1193ef367d37c1", 0, "date", Format(CDate(gReportStartDate).AddDays(-1), "yyyy-MM-dd"), "client_id", ClientID + 1, "group_id", CaseID + 1, "*f_1193ecb22809d2", "Domestic Assistance", "f_1193edb3001d00", "60")
+        AddRow("cid_1193ef367d37c1", 2, "date", Format(CDate(gReportStartDate).AddDays(-1), "yyyy-MM-dd"), "client_id", ClientID + 1, "group_id", CaseID + 1, "*f_1193ecb22809d2", "Domestic Assistance", "f_1193edb3001d00", "60")
         GenerateOASIS(New WebBrowser)
         Dim Lines() As String = File.ReadAllLines(Csv)
         Assert.StartsWith("STARTHEADER2,12345," & gOASIS_report_period & ",1,1,1,ENDHEADER2", Lines(0))
         Assert.StartsWith("STARTCLIENT2,LAKRU,04/03/1980,2,1,1101,1201,4,6,HOBART,7000,", Lines(1))
+        ' The quarter before, generated next, holds Cara Doyle alone.
+        gReportEndDate = Format(CDate(gReportStartDate).AddDays(-1), "yyyy-MM-dd") & " 23:59:59"
+        gReportStartDate = Format(CDate(gReportStartDate).AddMonths(-3), "yyyy-MM-dd")
+        GenerateOASIS(New WebBrowser)
+        Dim Previous As String = File.ReadAllText(Csv)
+        Assert.Contains(",1,ENDHEADER2", Previous)
+        Assert.DoesNotContain("LAKRU", Previous)
     End Sub
 
     <Fact>
