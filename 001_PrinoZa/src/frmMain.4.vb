@@ -342,8 +342,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub DSSDataExchangeWebsiteToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DSSDataExchangeWebsiteToolStripMenuItem.Click
-        ' The microsoft-edge: scheme opens the site in Edge whatever the default browser is.
-        Process.Start("microsoft-edge:https://dex.dss.gov.au/")
+        On Error Resume Next
+        Process.Start("https://dex.dss.gov.au/")
     End Sub
 
     Private Sub picContactType_Click(sender As Object, e As EventArgs) Handles picContactType.Click
