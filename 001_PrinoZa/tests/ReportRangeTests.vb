@@ -11,12 +11,12 @@ Public Class ReportRangeTests
     Private Shared Sub ChooseMarchOnTwoClients(Service As String, ReportID As Long)
         ReportTests.NewDatabaseWithClientAndService()
         Dim Emp As String = CStr(gEmployeeID)
-        ReportTests.AddRow("tclientdetails", 30002, "*f_c4f58ac347409", "Carla", "*f_c4f58b67f8629", "Diaz", "date", "2026-01-01 09:00:00", "emp_id", Emp, "client_type", "1")
-        ReportTests.AddRow("tlink_client", 2, "group_id", "50002", "client_id", "30002")
-        Dim Records() As String = {"2026-03-10 10:00:00 30001 50001 1 20", "2026-03-31 16:00:00 30002 50002 2 30", "2026-02-28 16:00:00 30002 50002 4 40"}
+        ReportTests.AddRow("tclientdetails", 30003, "*f_c4f58ac347409", "Carla", "*f_c4f58b67f8629", "Diaz", "date", "2026-01-01 09:00:00", "emp_id", Emp, "client_type", "1")
+        ReportTests.AddRow("tlink_client", 2, "group_id", "50003", "client_id", "30003")
+        Dim Records() As String = {"2026-03-10 10:00:00 30001 50001 1 20", "2026-03-31 16:00:00 30003 50003 2 30", "2026-02-28 16:00:00 30003 50003 4 40"}
         For i As Integer = 0 To 2
             Dim r() As String = Split(Records(i))
-            ReportTests.AddRow("cid_c4f8151a57020", 41001 + i, "date", r(0) & " " & r(1), "emp_id", Emp, "client_id", r(2), "group_id", "4000" & (i + 3) \ 2,
+            ReportTests.AddRow("cid_c4f8151a57020", 41001 + i, "date", r(0) & " " & r(1), "emp_id", Emp, "client_id", r(2), "group_id", "4100" & (i + 3) \ 2,
                                "shared_id", r(3), "*f_c4f7ef9720280", "Food parcel", "f_c4f7f1e2555a0", r(4), "f_c4f7f54882000", r(5))
         Next
         ExeQuery("Create Table tresources (id INTEGER PRIMARY KEY,date NUMERIC,mod_date NUMERIC,resourcename)")
