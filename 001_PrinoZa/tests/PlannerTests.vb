@@ -1,5 +1,8 @@
 ' Job 14: the Planner saves an appointment typed into its form, and shows it again on its day once
-' the Planner is opened anew and reads its items back from the database.
+' the Planner is opened anew and reads its items back from the database; messages to other users,
+' and the rights on a calendar.
+Imports System.Reflection
+
 Public Class PlannerTests
 
     <Fact>
@@ -25,6 +28,87 @@ Public Class PlannerTests
         Assert.Equal("Check-up", item.Text)
         Assert.Equal(day.AddHours(9), item.StartDate)
         f.Hide()
+    End Sub
+
+    ''' <summary>A second user, made in frmEmployee with the preset access level "Full access".</summary>
+    Private Sub AddUser(First As String, UserName As String, Password As String)
+        gEmployeeMode = 1
+        Dim f As New frmEmployee
+        f.Show()
+        f.txtFirstName.Text = First
+        f.txtLastName.Text = "Test"
+        f.txtUsername.Text = UserName
+        f.txtPassword.Text = Password
+        f.txtCPassword.Text = Password
+        f.cmbAccessLevel.Text = "Full access"
+        f.cmbCreate.PerformClick()
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Sub MessageFlagsItsReceiverUntilTheMessagesAreOpened()
+        NewLocalDatabase()
+        AddAdministrator("admin", "secret1")
+        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        AddUser("Bob", "bob", "bobpass1")
+        Dim f As frmCalendar = Forms.frmCalendar
+        f.Show()
+        f.TabControl2.SelectedIndex = 0 ' Messages
+        f.lvUsers.Items.Cast(Of ListViewItem).Single(Function(u) u.SubItems(1).Text.StartsWith("B.")).Selected = True
+        f.cmbSubject.Text = "Lunch"
+        f.RTMessage.Text = "At noon"
+        f.btnSave.PerformClick()
+        f.Hide()
+        Assert.False(DoCheckMessage())
+
+        Assert.Equal(1, CInt(CheckLogin("bob", "bobpass1")))
+        Assert.True(DoCheckMessage())
+        ' What frmMain.lblNewMessages_Click does: the Planner opens on the user's messages.
+        f.SelectedID = -1
+        f.Show()
+        Assert.Equal("Lunch", f.CalendarList1.pnlMain.Controls.OfType(Of CalendarListItem).Single().lblSubject.Text)
+        Assert.False(DoCheckMessage())
+        f.Hide()
+    End Sub
+
+    <Fact>
+    Sub UserWithoutRightsOnACalendarCannotMoveItsItem()
+        NewLocalDatabase()
+        AddAdministrator("admin", "secret1")
+        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        AddUser("Bob", "bob", "bobpass1")
+        Dim Admin As Long = gEmployeeID
+        Dim f As frmCalendar = Forms.frmCalendar
+        f.Show()
+        f.StartDate.Value = Date.Today.AddDays(1)
+        f.cmbSubject.Text = "Meeting"
+        f.btnSave.PerformClick()
+        f.Hide()
+
+        ' The administrator's calendar has only his own id in its permread and permwrite.
+        Assert.Equal(1, CInt(CheckLogin("bob", "bobpass1")))
+        f.Show()
+        SelQuery("SELECT * FROM tcalitem")
+        Assert.True(CBool(slsGetRow()))
+        Dim ID As Long = Val(InputGet("id"))
+        InputCloseSelect()
+        f.SelectItem(ID)
+        ' Move says "Read Only" in a message box; with rights it would open frmCalendarMove. Both are answered.
+        Dim Said As String = ""
+        Dim Answer As New Timer With {.Interval = 200}
+        AddHandler Answer.Tick, Sub()
+                                    For Each Box As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                        Dim Text = Box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                        If Text IsNot Nothing Then Said &= Text.GetValue(Box)
+                                        If Text IsNot Nothing Or TypeOf Box Is frmCalendarMove Then Box.DialogResult = DialogResult.Cancel
+                                    Next
+                                End Sub
+        Answer.Start()
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.lblMove, {EventArgs.Empty})
+        Answer.Dispose()
+        f.Hide()
+        Assert.Equal("Read Only", Said)
+        Assert.Equal(1, GetTotal("tcalitem WHERE user_id='" & Admin & "' AND type='0'"))
     End Sub
 
 End Class
