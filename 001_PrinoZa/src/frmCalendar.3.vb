@@ -660,10 +660,11 @@ Partial Public Class frmCalendar
                 TabControl2.SelectedIndex = 1
                 SkipUserIndexChange = False
             End If
-
-            SkipUserIndexChange = False
-            UserIndexChange()
         End If
+
+        ' Also for the messages: their tab and row may be selected already, so no change fires.
+        SkipUserIndexChange = False
+        UserIndexChange()
 
     End Sub
 

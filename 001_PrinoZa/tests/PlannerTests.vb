@@ -63,10 +63,14 @@ Public Class PlannerTests
 
         Assert.Equal(1, CInt(CheckLogin("bob", "bobpass1")))
         Assert.True(DoCheckMessage())
-        ' What frmMain.lblNewMessages_Click does: the Planner opens on the user's messages.
+        ' What frmMain.lblNewMessages_Click and ShowCalendar do (but for the MDI parent): the Planner
+        ' opens on the user's messages, here with its Messages tab in front as when it is new.
         f.SelectedID = -1
+        f.SkipUserIndexChange = True
         f.Show()
-        Assert.Equal("Lunch", f.CalendarList1.pnlMain.Controls.OfType(Of CalendarListItem).Single().lblSubject.Text)
+        Dim Message = f.CalendarList1.pnlMain.Controls.OfType(Of CalendarListItem).Single()
+        Assert.Equal("A.Admin (New)", Message.lblFrom.Text)
+        Assert.Equal("Lunch", Message.lblSubject.Text)
         Assert.False(DoCheckMessage())
         f.Hide()
     End Sub
