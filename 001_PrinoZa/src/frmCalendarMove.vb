@@ -20,8 +20,12 @@ Public Class frmCalendarMove
         lvCal.HeaderStyle = ColumnHeaderStyle.None
 
         For i = 0 To frmCalendar.lvUsers.Items.Count - 1
-            ' Cloned because a ListViewItem can belong to only one ListView.
+            ' Cloned because a ListViewItem can belong to only one ListView. Mono's Clone keeps the
+            ' selection (a selected item added to lvCal would raise its SelectedIndexChanged) and
+            ' drops the cells' tags, so both are set as .NET's Clone leaves them.
             lvIt = frmCalendar.lvUsers.Items.Item(i).Clone
+            lvIt.Selected = False
+            lvIt.SubItems(4).Tag = frmCalendar.lvUsers.Items(i).SubItems(4).Tag
             e1 = Val(frmCalendar.lvUsers.Items(i).Tag)
             ' Listed for access level 1, the user's own entry, or an access tag holding "[id]" for
             ' this user or "[-1]", which passes every user.
@@ -34,6 +38,8 @@ Public Class frmCalendarMove
         Next i
         For i = 0 To frmCalendar.lvGroup.Items.Count - 1
             lvIt = frmCalendar.lvGroup.Items.Item(i).Clone
+            lvIt.Selected = False
+            lvIt.SubItems(4).Tag = frmCalendar.lvGroup.Items(i).SubItems(4).Tag
             e1 = Val(frmCalendar.lvGroup.Items(i).Tag)
             If gAccessLevel = 1 Or e1 = gEmployeeID Or InStr(frmCalendar.lvGroup.Items(i).SubItems(3).Tag, "[" + JStrL(gEmployeeID) + "]") > 0 Or InStr(frmCalendar.lvGroup.Items(i).SubItems(3).Tag, "[-1]") > 0 Or gAccessLevel = 1 Then
                 lvIt.SubItems(3).Tag = 1
@@ -43,6 +49,8 @@ Public Class frmCalendarMove
         Next i
         For i = 0 To frmCalendar.lvLocation.Items.Count - 1
             lvIt = frmCalendar.lvLocation.Items.Item(i).Clone
+            lvIt.Selected = False
+            lvIt.SubItems(4).Tag = frmCalendar.lvLocation.Items(i).SubItems(4).Tag
             e1 = Val(frmCalendar.lvLocation.Items(i).Tag)
             If gAccessLevel = 1 Or e1 = gEmployeeID Or InStr(frmCalendar.lvLocation.Items(i).SubItems(3).Tag, "[" + JStrL(gEmployeeID) + "]") > 0 Or InStr(frmCalendar.lvLocation.Items(i).SubItems(3).Tag, "[-1]") > 0 Or gAccessLevel = 1 Then
                 lvIt.SubItems(3).Tag = 2

@@ -75,6 +75,51 @@ Public Class PlannerTests
         f.Hide()
     End Sub
 
+    ''' <summary>The administrator's meeting for tomorrow, saved in the Planner; returns its id.</summary>
+    Private Function MeetingTomorrow(f As frmCalendar) As Long
+        f.Show()
+        f.StartDate.Value = Date.Today.AddDays(1)
+        f.cmbSubject.Text = "Meeting"
+        f.btnSave.PerformClick()
+        f.Hide()
+        SelQuery("SELECT * FROM tcalitem")
+        Assert.True(CBool(slsGetRow()))
+        MeetingTomorrow = Val(InputGet("id"))
+        InputCloseSelect()
+    End Function
+
+    ''' <summary>Clicks Move while a timer hands each open form to Answer, which ends the modal ones.</summary>
+    Private Sub ClickMove(f As frmCalendar, Answer As Action(Of Form))
+        Dim Ticks As New Timer With {.Interval = 200}
+        AddHandler Ticks.Tick, Sub() Application.OpenForms.Cast(Of Form).ToList().ForEach(Answer)
+        Ticks.Start()
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.lblMove, {EventArgs.Empty})
+        Ticks.Dispose()
+    End Sub
+
+    <Fact>
+    Sub OwnerMovesHisItemToAnotherUsersCalendar()
+        NewLocalDatabase()
+        AddAdministrator("admin", "secret1")
+        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        AddUser("Bob", "bob", "bobpass1")
+        Dim f As frmCalendar = Forms.frmCalendar
+        Dim ID As Long = MeetingTomorrow(f)
+        f.Show()
+        f.SelectItem(ID)
+        Dim Bob As Long = 0
+        ClickMove(f, Sub(Box)
+                         If Not TypeOf Box Is frmCalendarMove Then Exit Sub
+                         Dim Row = DirectCast(Box, frmCalendarMove).lvCal.Items.Cast(Of ListViewItem).FirstOrDefault(Function(r) r.SubItems(1).Text.StartsWith("B."))
+                         If Row Is Nothing Then Box.DialogResult = DialogResult.Cancel : Exit Sub
+                         Bob = Val(Row.Tag)
+                         Row.Focused = True
+                         Row.Selected = True
+                     End Sub)
+        f.Hide()
+        Assert.Equal(1, GetTotal("tcalitem WHERE id='" & ID & "' AND user_id='" & Bob & "' AND type='0'"))
+    End Sub
+
     <Fact>
     Sub UserWithoutRightsOnACalendarCannotMoveItsItem()
         NewLocalDatabase()
@@ -83,36 +128,22 @@ Public Class PlannerTests
         AddUser("Bob", "bob", "bobpass1")
         Dim Admin As Long = gEmployeeID
         Dim f As frmCalendar = Forms.frmCalendar
-        f.Show()
-        f.StartDate.Value = Date.Today.AddDays(1)
-        f.cmbSubject.Text = "Meeting"
-        f.btnSave.PerformClick()
-        f.Hide()
+        Dim ID As Long = MeetingTomorrow(f)
 
         ' The administrator's calendar has only his own id in its permread and permwrite.
         Assert.Equal(1, CInt(CheckLogin("bob", "bobpass1")))
         f.Show()
-        SelQuery("SELECT * FROM tcalitem")
-        Assert.True(CBool(slsGetRow()))
-        Dim ID As Long = Val(InputGet("id"))
-        InputCloseSelect()
         f.SelectItem(ID)
         ' Move says "Read Only" in a message box; with rights it would open frmCalendarMove. Both are answered.
         Dim Said As String = ""
-        Dim Answer As New Timer With {.Interval = 200}
-        AddHandler Answer.Tick, Sub()
-                                    For Each Box As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                        Dim Text = Box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                        If Text IsNot Nothing Then Said &= Text.GetValue(Box)
-                                        If Text IsNot Nothing Or TypeOf Box Is frmCalendarMove Then Box.DialogResult = DialogResult.Cancel
-                                    Next
-                                End Sub
-        Answer.Start()
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.lblMove, {EventArgs.Empty})
-        Answer.Dispose()
+        ClickMove(f, Sub(Box)
+                         Dim Text = Box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                         If Text IsNot Nothing Then Said &= Text.GetValue(Box)
+                         If Text IsNot Nothing Or TypeOf Box Is frmCalendarMove Then Box.DialogResult = DialogResult.Cancel
+                     End Sub)
         f.Hide()
         Assert.Equal("Read Only", Said)
-        Assert.Equal(1, GetTotal("tcalitem WHERE user_id='" & Admin & "' AND type='0'"))
+        Assert.Equal(1, GetTotal("tcalitem WHERE id='" & ID & "' AND user_id='" & Admin & "'"))
     End Sub
 
 End Class
