@@ -138,14 +138,15 @@ Partial Public Class frmCalendar
             InputAdd(JStrL(nSharedID), "shared_id")
 
             ' An edit keeps the row's date and emp_id, so the creation date and creator stay as
-            ' they were. Only a new row sets them, under a generated ID.
-            If Not IsNothing(CurrentItem) Then
+            ' they were. Only a new row sets them, under a generated ID. The row edited is the one
+            ' selected in lvListCalendar (its ID in ListID), not an appointment still selected.
+            If Not IsNothing(CurrentListItem) AndAlso CurrentListItem.ListID <> 0 Then
                 InputAdd(JStrL(nCalendarID), "list_id")
                 InputAdd("3", "type")
                 InputAdd(cmbSubject.Text, "subject", 1)
                 InputAdd(RTMessage.Text, "text", 1)
                 InputAdd(JStrL(nSelectedClientID), "client_id")
-                InputUpdate(Val(CurrentItem.Tag))
+                InputUpdate(CurrentListItem.ListID)
             Else
                 InputAdd(DateTimeNow, "date")
                 InputAdd("3", "type")

@@ -146,4 +146,38 @@ Public Class PlannerTests
         Assert.Equal(1, GetTotal("tcalitem WHERE id='" & ID & "' AND user_id='" & Admin & "'"))
     End Sub
 
+    <Fact>
+    Sub ListItemIsAddedAndEditedWithoutTouchingTheSelectedAppointment()
+        NewLocalDatabase()
+        AddAdministrator("admin", "secret1")
+        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        Dim f As frmCalendar = Forms.frmCalendar
+        Dim ID As Long = MeetingTomorrow(f)
+        f.Show()
+        f.SelectItem(ID)
+        f.TabControl2.SelectedIndex = 2 ' List
+        Dim Name As New Timer With {.Interval = 200}
+        AddHandler Name.Tick, Sub()
+                                  If Not Forms.frmNameDescription.Visible Then Exit Sub
+                                  Forms.frmNameDescription.txtName.Text = "Waiting list"
+                                  Forms.frmNameDescription.btnOK.PerformClick()
+                              End Sub
+        Name.Start()
+        f.btnCreateCalendar.PerformClick()
+        Name.Dispose()
+        f.lvList.Items(0).Selected = True
+        f.cmbSubject.Text = "Call"
+        f.btnSave.PerformClick()
+        f.lvListCalendar.Items(0).Selected = True
+        f.cmbSubject.Text = "Called"
+        f.btnSave.PerformClick()
+        f.Hide()
+        Assert.Equal(1, GetTotal("tcalitem WHERE id='" & ID & "' AND type='0'"))
+        Assert.Equal(1, GetTotal("tcalitem WHERE type='3'"))
+        SelQuery("SELECT * FROM tcalitem WHERE type='3'")
+        slsGetRow()
+        Assert.Equal("Called", InputGet("subject", 1))
+        InputCloseSelect()
+    End Sub
+
 End Class
