@@ -440,8 +440,11 @@ Module mdlFunctions
                 If Len(A.OutletName) > 0 And Not g_oulet_name_list.Contains(A.OutletName) Then g_oulet_name_list.Add(A.OutletName)
             Next
         Next
+        ' This computer's office, chosen in the organisation details (setting "Outlet").
+        gOutletName = GetSetting("Outlet")
         SelQuery("SELECT * FROM toutlet WHERE name='" & InputEncrypt(gOutletName, 2) & "'", 0, 0, True)
         If slsGetRow(0) Then
+            gOutletID = Val(InputGet("id", 0, False, 0))
             For Each Name As String In New String() {InputGet("dss_outlet_name", 2, False, 0), InputGet("dss_outlet_name2", 2, False, 0)}
                 If Len(Name) > 0 Then gDSSOutletName.Add(Name)
             Next

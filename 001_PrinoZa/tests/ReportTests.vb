@@ -99,8 +99,12 @@ Public Class ReportTests
         InputAdd("[FILEPATH]" & Path.Combine(gLocalPath, "OrganisationData.xml"), "outlet_activity_data", 1, True)
         InputUpdate()
         AddRow("toutlet", 1, "#name", "Main Office", "#dss_outlet_name", "Outlet 1")
-        gOutletName = "Main Office"
+        SetSetting("Outlet", "Main Office")
         GetOrganisationActivitData()
+        ' The office's activities are what a service record may choose from.
+        Dim Activities As New ComboBox
+        OutletActivitiesDropDown(Activities)
+        Assert.Contains("Financial Crisis and Material Aid - Emergency Relief", Activities.Items.Cast(Of String))
         Dim Dex As String = Path.Combine(gLocalPath, "dex.xml")
         With Forms.frmDSS_ReportSettings
             .Show()
