@@ -18,7 +18,7 @@ Public Class PrintFormTests
         Forms.frmNote.ReportID = -600
         Forms.frmNote.Show()
         Forms.frmNote.Close()
-        f.Close()
+        Forms.frmCustomForm = Nothing ' a record window left open makes a later form's save ask for its name
 
         Assert.Matches("<b>First Name</b>.*?>Ann</td>", gExcelReport)
         Assert.Matches("<b>Last Name</b>.*?>Lee</td>", gExcelReport)

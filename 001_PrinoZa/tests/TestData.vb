@@ -18,6 +18,7 @@ Module TestData
         Dim folder As String = Path.Combine(Path.GetTempPath(), "prinoza-test-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Path.Combine(folder, "database"))
         File.WriteAllText(Path.Combine(folder, "settings.ini"), "LocalDatabase=-1;;" & vbCrLf & "DatabasePath=" & folder & "\database;;" & vbCrLf)
+        Forms.frmCustomForm = Nothing ' no record window of an earlier test stays open
         slClose()
         gLocalMainOpen = False
         gLocalFileOpen = False
