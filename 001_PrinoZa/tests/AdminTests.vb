@@ -3,7 +3,7 @@ Public Class AdminTests
 
     <Fact>
     Sub NewServiceAfterAFailedImportIsAClientServiceUnderItsOwnID()
-        DesignTests.NewDatabaseLoggedIn()
+        NewDatabaseLoggedIn()
         Dim Site As String = gMainSite
         gMainSite = "" ' no site answers
         mdlImportExport.ImportForm("", "A00000")

@@ -42,7 +42,7 @@ Public Class ClientTests
     ''' <summary>A new database with the default forms, and a client typed into the client details
     ''' form and saved, as Add Client does (the form shown without its dialog).</summary>
     Friend Shared Function NewClient(FirstName As String, LastName As String) As Long
-        DesignTests.NewDatabaseLoggedIn()
+        NewDatabaseLoggedIn()
         ImportDefaultForm("A50456")
         ImportDefaultForm("B47618")
         gEditMode = 0

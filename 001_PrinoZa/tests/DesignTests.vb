@@ -2,12 +2,6 @@
 ' their adjustments and balance, and the settings dialog.
 Public Class DesignTests
 
-    Friend Shared Sub NewDatabaseLoggedIn()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
-    End Sub
-
     ''' <summary>A new service form in design mode, as Design > Services > New opens it.</summary>
     Friend Shared Function NewServiceForm() As CustomForm
         NewDatabaseLoggedIn()

@@ -16,7 +16,7 @@ Public Class ExportImportTests
             Forms.frmCustomForm.Hide()
             gEditMode = 0
 
-            DesignTests.NewDatabaseLoggedIn()
+            NewDatabaseLoggedIn()
             Dim Import As frmImportForm = Forms.frmImportForm
             Import.Show()
             Import.lstCategories.SelectedItem = "Organisation"

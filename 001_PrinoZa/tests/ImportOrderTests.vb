@@ -6,7 +6,7 @@ Public Class ImportOrderTests
     Sub ReimportedClientDetailsKeepsFieldOrder()
         Dim Site As Process = Nothing, MainSite As String = gMainSite
         Try
-            DesignTests.NewDatabaseLoggedIn()
+            NewDatabaseLoggedIn()
             gMainSite = SyncTests.StartSite(Site)
             mdlImportExport.ImportForm("", "A50456") ' the first run's install
             mdlImportExport.ImportForm("", "A50456") ' Design > Import a form

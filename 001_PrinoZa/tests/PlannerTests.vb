@@ -7,9 +7,7 @@ Public Class PlannerTests
 
     <Fact>
     Sub AppointmentSavedInPlannerIsOnItsDayAfterReload()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        NewDatabaseLoggedIn()
         Dim day As Date = Date.Today.AddDays(2)
         Dim f As frmCalendar = Forms.frmCalendar
         f.Show()
@@ -47,9 +45,7 @@ Public Class PlannerTests
 
     <Fact>
     Sub MessageFlagsItsReceiverUntilTheMessagesAreOpened()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        NewDatabaseLoggedIn()
         AddUser("Bob", "bob", "bobpass1")
         Dim f As frmCalendar = Forms.frmCalendar
         f.Show()
@@ -99,9 +95,7 @@ Public Class PlannerTests
 
     <Fact>
     Sub OwnerMovesHisItemToAnotherUsersCalendar()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        NewDatabaseLoggedIn()
         AddUser("Bob", "bob", "bobpass1")
         Dim f As frmCalendar = Forms.frmCalendar
         Dim ID As Long = MeetingTomorrow(f)
@@ -122,9 +116,7 @@ Public Class PlannerTests
 
     <Fact>
     Sub UserWithoutRightsOnACalendarCannotMoveItsItem()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        NewDatabaseLoggedIn()
         AddUser("Bob", "bob", "bobpass1")
         Dim Admin As Long = gEmployeeID
         Dim f As frmCalendar = Forms.frmCalendar
@@ -148,9 +140,7 @@ Public Class PlannerTests
 
     <Fact>
     Sub ListItemIsAddedAndEditedWithoutTouchingTheSelectedAppointment()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        NewDatabaseLoggedIn()
         Dim f As frmCalendar = Forms.frmCalendar
         Dim ID As Long = MeetingTomorrow(f)
         f.Show()

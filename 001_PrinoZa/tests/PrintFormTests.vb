@@ -4,7 +4,7 @@ Public Class PrintFormTests
 
     <Fact>
     Sub PrintedFormHoldsItsFieldsWithTheirValues()
-        DesignTests.NewDatabaseLoggedIn()
+        NewDatabaseLoggedIn()
         ClientTests.ImportDefaultForm("A50456")
         gEditMode = 0
         gClientID = 0

@@ -4,7 +4,7 @@ Public Class RelatedTests
 
     <Fact>
     Sub ClientMovedIntoAnotherClientsGroupSharesIt()
-        DesignTests.NewDatabaseLoggedIn()
+        NewDatabaseLoggedIn()
         Dim r As frmRelatedClients = Forms.frmRelatedClients
         gClientID = 1001
         Assert.True(r.CreateRelatedGroup(False))

@@ -32,9 +32,7 @@ Public Class ReportTests
     ''' saved in the rows the service form writes.
     ''' </summary>
     Friend Shared Sub NewDatabaseWithClientAndService()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        CheckLogin("admin", "secret1")
+        NewDatabaseLoggedIn()
         ImportDefaultForm("A50456", "client.txt")
         ImportDefaultForm("B47618", "service.txt")
         Dim Now As String = DateTimeNow(), Emp As String = CStr(gEmployeeID)
@@ -152,9 +150,7 @@ Public Class ReportTests
 
     <Fact>
     Sub UserLogListsALoggedAction()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        CheckLogin("admin", "secret1")
+        NewDatabaseLoggedIn()
         gLogIsOn = 1
         WriteLog("MODIFY", "Organisation Details")
         Forms.frmLog.Show()

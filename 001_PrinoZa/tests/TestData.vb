@@ -32,6 +32,13 @@ Module TestData
         Return folder
     End Function
 
+    ''' <summary>A new local database whose first administrator, admin, is logged in.</summary>
+    Sub NewDatabaseLoggedIn()
+        NewLocalDatabase()
+        AddAdministrator("admin", "secret1")
+        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+    End Sub
+
     ''' <summary>
     ''' Creates the first administrator through frmEmployee, as the first run does.
     ''' </summary>

@@ -6,9 +6,7 @@ Imports System.Reflection
 Public Class UserTests
 
     Sub New()
-        NewLocalDatabase()
-        AddAdministrator("admin", "secret1")
-        Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
+        NewDatabaseLoggedIn()
     End Sub
 
     <Fact>
