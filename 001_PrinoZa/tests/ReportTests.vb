@@ -78,13 +78,38 @@ Public Class ReportTests
         Assert.StartsWith("<tr><td align=""Left"">1</td><td align=""Left"">1</td><td align=""Left"">1</td></tr>", Repeats.Substring(Repeats.IndexOf("<tr><td")))
     End Sub
 
+    ''' <summary>A client typed into the installed client details form and saved, and an Emergency Relief
+    ''' session of the given day typed in for that client, as Add Client and the client's service form do.</summary>
+    Shared Function TypeClientWithSession(FirstName As String, LastName As String, Day As Date) As Long
+        gEditMode = 0
+        gClientID = 0
+        gCopyClient = -1
+        gCreatedFromFind = True
+        Dim f As frmCustomForm = ClientTests.ShowNewRecordForm(1, "tclientdetails")
+        ClientTests.Field(f, "First Name").SetValue(FirstName)
+        ClientTests.Field(f, "Last Name").SetValue(LastName)
+        ClientTests.Field(f, "Date of Birth").SetValue("1980-03-04")
+        ClientTests.Field(f, "Gender").SetValue("Female")
+        ClientTests.Field(f, "Street").SetValue("5 Low Rd")
+        ClientTests.Field(f, "Suburb").SetValue("Hobart")
+        ClientTests.Field(f, "State").SetValue("TAS")
+        ClientTests.Field(f, "Postcode").SetValue("7000")
+        f.btnSave.PerformClick()
+        Assert.False(f.Visible)
+        f = ClientTests.ShowNewRecordForm(2, "cid_c4f8151a57020")
+        f.CustomContainer1.CustomForm1.CustomFieldDate.SetValue(Format(Day, "yyyy-MM-dd"))
+        ClientTests.Field(f, "Resource").SetValue("Food Parcel")
+        ClientTests.Field(f, "Amount").SetValue("50")
+        f.btnSave.PerformClick()
+        Assert.False(f.Visible)
+        Return gClientID
+    End Function
+
     <Fact>
-    Sub DexFileOfAClientWithAServiceRecordValidatesAndHoldsIt()
-        NewDatabaseWithClientAndService()
-        ' The DSS client fields, which the DSS forms bring to the client details form.
-        For Each Column As String In Split("f_c5456d54c35b0 f_fe94518c0a1d9 f_c54567555b640 f_caf751c54a8b6 f_fec55ef6929c7 f_fec55eeba70a8 f_fec55edd7fc97 f_fec55ec5b1b04 f_c4f58edecea89 f_cb03495ac9ecd f_cd185af47c980 f_cd031c87d1b7a f_cd031d0e52d6d f_fed2e0cde115c f_fe944f46b1af7 f_fe9447149871d f_fe944d9e6b131 f_fe945056fe432 f_fe94565c0c21b f_fe94593ae7af4 f_fe9459d65a70f")
-            ExeQuery("ALTER TABLE tclientdetails ADD " & Column)
-        Next
+    Sub DexFileOfClientsTypedInHoldsTheirSessionsAndValidates()
+        NewDatabaseLoggedIn()
+        ImportDefaultForm("A50456", "client.txt")
+        ImportDefaultForm("B47618", "service.txt")
         For Each Name As String In {"DEXReferenceData.xml", "OrganisationData.xml", "DEXFileUpload.xsd"}
             File.Copy(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "data", Name), Path.Combine(gLocalPath, Name))
         Next
@@ -103,6 +128,21 @@ Public Class ReportTests
         Dim Activities As New ComboBox
         OutletActivitiesDropDown(Activities)
         Assert.Contains("Financial Crisis and Material Aid - Emergency Relief", Activities.Items.Cast(Of String))
+        ' The resource that the sessions give, matched with its DSS service type in the resource editor
+        ' (its table made as the program's start makes it).
+        InitDefaultTable(LoadResource("Resources"))
+        Dim r As frmCustomForm = ClientTests.ShowNewRecordForm(3, "Resources", 1)
+        r.btnAdd.PerformClick()
+        ClientTests.Field(r, "Resource Name").SetValue("Food Parcel")
+        ClientTests.Field(r, "Services").SetValue("ALL_SERVICES")
+        r.CustomContainer1.CustomForm1.CF_ServiceType.SetValue("Material aid")
+        r.btnAdd.PerformClick()
+        r.btnCancel.PerformClick()
+        Dim First As Long = TypeClientWithSession("Alice", "Brown", Today)
+        Dim Second As Long = TypeClientWithSession("Bob", "Green", Today)
+        Dim Before As Long = TypeClientWithSession("Cara", "Doyle", Today.AddDays(-1))
+        gReportStartDate = Format(Today, "yyyy-MM-dd")
+        gReportEndDate = gReportStartDate & " 23:59:59"
         Dim Dex As String = Path.Combine(gLocalPath, "dex.xml")
         With Forms.frmDSS_ReportSettings
             .Show()
@@ -112,11 +152,13 @@ Public Class ReportTests
         GenerateXML_DSS_Data(New WebBrowser)
         Assert.Equal("", LoadValidatedXmlDocument(Dex, Path.Combine(gLocalPath, "DEXFileUpload.xsd")))
         Dim Xml As String = Replace(Replace(Replace(File.ReadAllText(Dex), vbCr, ""), vbLf, ""), " ", "")
-        Assert.Contains("<Client><ClientId>" & ClientID & "</ClientId>", Xml)
-        Assert.Contains("<Case><CaseId>" & CaseID & "</CaseId>", Xml)
-        Assert.Contains("<Session><SessionId>1000001</SessionId><CaseId>" & CaseID & "</CaseId>", Xml)
-        Assert.DoesNotContain("<ClientId>" & ClientID + 1 & "</ClientId>", Xml)
-        Assert.DoesNotContain("<SessionId>1000002</SessionId>", Xml)
+        For Each ID As Long In {First, Second}
+            Assert.Contains("<Client><ClientId>" & ID & "</ClientId>", Xml)
+            Assert.Contains("<CaseClient><ClientId>" & ID & "</ClientId>", Xml)
+        Next
+        ' Both sessions, with the service type of their resource.
+        Assert.Equal(2, UBound(Split(Xml, "<ServiceTypeId>2</ServiceTypeId>")))
+        Assert.DoesNotContain("<ClientId>" & Before & "</ClientId>", Xml)
     End Sub
 
     <Fact>
