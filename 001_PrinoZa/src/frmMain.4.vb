@@ -550,6 +550,7 @@ Partial Public Class frmMain
                 InputAdd(item.GetState, "f_c4f591d3057a9", 1) 'lblState
                 InputAdd(item.GetAboriginalStatus, "f_c54567555b640", 1) 'lblClientOriginStatus
                 InputAdd(item.GetLanguageAtHome, "f_c5456d54c35b0", 1) 'lblLanguageAtHome
+                InputAdd(item.GetCountryOfBirth, "f_fe94518c0a1d9", 1) 'lblCountryofbirth
 
                 InputAdd(item.GetEstimatedDateOfBirth, "f_fe945056fe432", 0)
                 InputAdd(item.GetIsPseudonym, "f_fe944f46b1af7", 0)

@@ -162,6 +162,35 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Sub ImportDexDataAddsTheClientsOfTheDexPage()
+        NewDatabaseLoggedIn()
+        ImportDefaultForm("A50456", "client.txt")
+        ' A client's details as the DEX website shows them, in the marks that LoadDexHtmlFile looks for.
+        Dim Page As String = Path.Combine(gLocalPath, "dex.html")
+        Dim Fields As String = ""
+        For Each Pair As String In Split("Nameprovidedisapseudonym=No|Estimateddateofbirth=No|ResidentialAddress=5 Low Rd Hobart TAS 7000|Countryofbirth=Australia|" &
+                "Mainlanguagespokenathome=English|IstheclientofAboriginalorTorresStraitIslanderorigin=Neither|Intellectuallearning=No|Psychiatric=Yes|Sensoryspeech=No|Physicaldiverse=No", "|")
+            Fields &= "<SPAN id=""lbl" & Split(Pair, "=")(0) & """ aria-describedby=""lbl" & Split(Pair, "=")(0) & """ class=""labelmulti"">" & Split(Pair, "=")(1) & "</SPAN>" & vbCrLf
+        Next
+        File.WriteAllText(Page, "<html><body><SPAN class=""h"">Name</SPAN><A href=""#c"">alice BROWN</A>" & vbCrLf &
+            "<H4 class=""h4-heading"">Client ID</H4><SPAN id=""lblClientID"" class=""labelmulti"">1078</SPAN>" & vbCrLf &
+            "<H4 class=""h4-heading"">Date of Birth</H4><SPAN id=""lblDateofBirth"" class=""labelmulti"">1980-03-04</SPAN>" & vbCrLf &
+            "<H4 class=""h4-heading"">Gender</H4><SPAN id=""lblGender"" class=""labelmulti"">Female</SPAN>" & vbCrLf &
+            "<H4 class=""h4-heading"">Created</H4><SPAN id=""lblCreated"" class=""labelmulti"">2024-05-06</SPAN>" & vbCrLf & Fields & "</body></html>")
+        Forms.frmMain.LoadDexHtmlFile(Page)
+        Assert.True(InputSelectID("tclientdetails", 1078, 0, 0))
+        Assert.Equal("Alice", InputGet("f_c4f58ac347409", 1))
+        Assert.Equal("Brown", InputGet("f_c4f58b67f8629", 1))
+        Assert.Equal("1980-03-04", InputGet("f_c4f58c79dc989"))
+        Assert.Equal("5 Low Rd", InputGet("f_c4f58fb876629", 1))
+        Assert.Equal("Hobart", InputGet("f_c4f590e37f1e9", 1))
+        Assert.Equal("Australia", InputGet("f_fe94518c0a1d9", 1))
+        Assert.Equal("1.00", InputGet("f_caf751c54a8b6"))
+        Assert.Equal("1.00", InputGet("f_fec55eeba70a8"))
+        InputCloseSelect()
+    End Sub
+
+    <Fact>
     Sub OasisFileHoldsTheClientsRecord()
         NewDatabaseWithClientAndService()
         File.Copy(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "data", "Conversion.csv"), Path.Combine(gLocalPath, "Conversion.csv"))
