@@ -327,6 +327,24 @@ Partial Public Class CustomField
             End If
         Next
     End Sub
+    ''' <summary>
+    ''' A click on the caption: in design mode it edits the field as its edit button does, and
+    ''' txtLabel takes the caption's place; in a record it puts the focus in the field's input.
+    ''' </summary>
+    Private Sub Label1_Click(sender As Object, e As EventArgs) Handles Label1.Click
+        On Error Resume Next
+        If gEditMode = 1 Then
+            If button_image_list(4).visible Then UpdateClickEdit()
+        Else
+            Select Case nType
+                Case "Text Box", "Service" : txtEdit.Focus()
+                Case "Drop Down Menu" : cmbEdit.Focus()
+                Case "Check List S", "Check List M" : CheckedListBox1.Focus()
+                Case "Date" : dateEdit.Focus()
+                Case "Check Box" : chkEdit.Focus()
+            End Select
+        End If
+    End Sub
     Private Sub CustomField_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown
         If nType = "Image Menu" Then
             If e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down Or e.KeyCode = Keys.Left Or e.KeyCode = Keys.Right Then

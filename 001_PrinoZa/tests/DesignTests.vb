@@ -91,6 +91,28 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Sub ClickOnFieldLabelEditsTheFieldOrFocusesItsInput()
+        Dim Click As Reflection.MethodInfo = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim cf As CustomForm = NewServiceForm()
+        Dim Field As CustomField = AddField(cf, "Hours")
+        PressButton(Field, Field.txtEdit.Right + 5)
+        Click.Invoke(Field.Label1, {EventArgs.Empty})
+        Dim Edited As Boolean() = {Field.txtLabel.Visible, Field.Label1.Visible, Forms.frmCustomForm.CustomContainer1.pnlSettings.Visible}
+        Forms.frmCustomForm.Hide()
+        gEditMode = 0
+        Assert.Equal({True, False, True}, Edited)
+
+        ' In a client record the caption puts the focus in its field's input.
+        ClientTests.ImportDefaultForm("A50456")
+        Dim f As frmCustomForm = ClientTests.ShowNewRecordForm(1, "tclientdetails")
+        Dim Phone As CustomField = ClientTests.Field(f, "Phone")
+        Click.Invoke(Phone.Label1, {EventArgs.Empty})
+        Dim Focused As Boolean = Phone.txtEdit.Focused
+        f.Hide()
+        Assert.True(Focused)
+    End Sub
+
+    <Fact>
     Sub DropDownListOpensUnderItsField()
         Dim cf As CustomForm = NewServiceForm()
         Dim Field As CustomField = AddField(cf, "Visit Reason")
