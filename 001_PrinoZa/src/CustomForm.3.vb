@@ -472,8 +472,7 @@ Partial Public Class CustomForm
         DirectCast(Me.Parent, CustomContainer).cmbFormat.Text = LoadFieldKey(DirectCast(sender, CustomField).ID, 60411, "Format", -1)
 
         CurrentField = LoadFieldKey(DirectCast(sender, CustomField).ID, 65172, "FieldName", -1)
-        ' SaveTotalCalc writes to this ID, so LoadSetting must run for a field before its calc
-        ' strings are saved.
+        ' SaveTotalCalc writes to this ID (ClickEdit sets both for a new field too).
         CurrentFieldID = DirectCast(sender, CustomField).ID
 
         ' if its a default field and not offical disallow editing the format/type

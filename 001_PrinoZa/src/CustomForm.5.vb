@@ -174,6 +174,9 @@ Partial Public Class CustomForm
             If nIndex <> centerChild Then cstField(v).IsEdit = True
 GoNext:
         Next
+        ' A new field (NoLoad) has no settings to load, but its formula is still saved on it.
+        CurrentField = LoadFieldKey(sender.ID, 65172, "FieldName", -1)
+        CurrentFieldID = sender.ID
         If NoLoad = False Then LoadSetting(sender)
     End Sub
 

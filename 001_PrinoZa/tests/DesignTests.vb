@@ -129,6 +129,39 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Sub NewTotalFieldComputesItsFormulaInARecord()
+        Dim cf As CustomForm = NewServiceForm()
+        Dim Settings As CustomContainer = Forms.frmCustomForm.CustomContainer1
+        ' The formula typed into frmMath, as Calculate Total opens it, and saved.
+        Dim Formula As EventHandler = Sub(s, e)
+                                          Forms.frmMath.txtCalcString.Text = "[Hours]*[Rate]"
+                                          Forms.frmMath.btnSave.PerformClick()
+                                      End Sub
+        AddHandler Forms.frmMath.Shown, Formula
+        For Each Label In {"Hours", "Rate", "Cost"}
+            Dim Field As CustomField = AddField(cf, Label)
+            Settings.cmbFormat.Text = If(Label = "Cost", "Total", "Decimal")
+            If Label = "Cost" Then Settings.btnMath.PerformClick()
+            PressButton(Field, Field.txtEdit.Right + 5)
+        Next
+        RemoveHandler Forms.frmMath.Shown, Formula
+        Forms.frmCustomForm.txtServiceName.Text = "Home Visit"
+        Assert.True(cf.Save())
+        Forms.frmCustomForm.Hide()
+        gEditMode = 0
+
+        Dim f As frmCustomForm = ClientTests.ShowNewRecordForm(2, cf.IDCode)
+        Dim Rate As CustomField = ClientTests.Field(f, "Rate")
+        ClientTests.Field(f, "Hours").SetValue("2.5")
+        Rate.txtEdit.Focus()
+        Rate.txtEdit.Text = "40"
+        ClientTests.Field(f, "Hours").txtEdit.Focus() ' Rate is left, as a Tab leaves it
+        Dim Cost As String = ClientTests.Field(f, "Cost").GetValue()
+        f.Hide()
+        Assert.Equal(100.0, Val(Cost))
+    End Sub
+
+    <Fact>
     Sub ResourceBalanceFollowsItsAdjustments()
         NewDatabaseLoggedIn()
         InitDefaultTable(LoadResource("Resources"))
