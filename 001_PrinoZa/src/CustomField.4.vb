@@ -108,6 +108,10 @@ Partial Public Class CustomField
 
         ElseIf nType = "Drop Down Menu" Or nType = "Image Menu" Then
 
+            ' A select-only list with nothing selected is empty: Mono keeps the last text that once
+            ' matched an entry (such as an earlier record's, in this reused field) as its text.
+            If cmbEdit.DropDownStyle = ComboBoxStyle.DropDownList And cmbEdit.SelectedIndex = -1 Then Return ""
+
             'Add to Description
             If Not IsNothing(Description) And Len(Trim(cmbEdit.Text)) > 0 Then
                 Description &= Label1.Text & " = " & cmbEdit.Text & "<br/>"

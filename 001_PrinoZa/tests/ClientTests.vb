@@ -114,6 +114,41 @@ Public Class ClientTests
         n.Close()
     End Sub
 
+    ''' <summary>ShowCustomForm, as the program opens every record and form in its one record window,
+    ''' with Work done in the shown window; Work ends the dialog.</summary>
+    Private Shared Sub InRecordWindow(FormType As Integer, IDCode As String, ID As Long, Work As Action(Of frmCustomForm))
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               Try
+                                   Work(Forms.frmCustomForm)
+                               Finally
+                                   Forms.frmCustomForm.Hide()
+                               End Try
+                           End Sub
+        t.Start()
+        ShowCustomForm(FormType, IDCode, ID)
+    End Sub
+
+    <Fact>
+    Sub NewRecordStartsWithoutTheEarlierRecordsDropDownValue()
+        NewClient("Ann", "Lee")
+        Forms.frmCustomForm = Nothing ' a window that only ShowCustomForm shows from here on
+        Dim Values As New List(Of String)
+        For Each Name In {"Cy", "Bob"}
+            InRecordWindow(1, "tclientdetails", 0, Sub(f)
+                                                       ' Cy's Gender is shown as a list that is not fixed (as another form's Outcome at its place).
+                                                       If Name = "Cy" Then Field(f, "Gender").SetComboReadOnly(False) : Field(f, "Gender").SetValue("Female")
+                                                       Values.Add(Field(f, "Gender").GetValue())
+                                                       Field(f, "First Name").SetValue(Name)
+                                                       Field(f, "Last Name").SetValue("Ng")
+                                                       f.btnSave.PerformClick()
+                                                   End Sub)
+        Next
+        InRecordWindow(1, "tclientdetails", gClientID, Sub(f) Values.Add(Field(f, "First Name").GetValue() & Field(f, "Gender").GetValue()))
+        Assert.Equal({"Female", "", "Bob"}, Values)
+    End Sub
+
     <Fact>
     Sub EmptyDateStaysEmptyWhenTheRecordIsSavedAgain()
         ' A client loaded for editing with no date of birth must not save today's date.
