@@ -306,9 +306,12 @@ Partial Module mdlGlobal
         If gEditMode = 1 Then WriteLog("DESIGN MODE", "", 0, 0)
 
         If LoadFromDatabase(Type, IDCode, frmCustomForm.CustomContainer1.CustomForm1, "", "") = False Then
-            ' A form not found starts from an empty layout, not from the one shown before it.
+            ' A form not found starts from an empty layout, with no id (the title shows it) and no
+            ' description field (its records' description), not from the one shown before it.
             frmCustomForm.CustomContainer1.CustomForm1.nReadFromCacheList = False
             frmCustomForm.CustomContainer1.CustomForm1.InitTempForm()
+            frmCustomForm.CustomContainer1.CustomForm1.IDCode = ""
+            frmCustomForm.CustomContainer1.CustomForm1.DescriptionField = ""
             frmCustomForm.CustomContainer1.CustomForm1.FormName = IDCode
             frmCustomForm.CustomContainer1.CustomForm1.FormLoad = False
         Else

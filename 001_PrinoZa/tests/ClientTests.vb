@@ -150,6 +150,29 @@ Public Class ClientTests
     End Sub
 
     <Fact>
+    Sub NewServiceFormAndItsRecordCarryNothingOfTheEarlierForm()
+        NewClient("Ann", "Lee")
+        Forms.frmCustomForm = Nothing
+        ImportDefaultForm("A67048")
+        InRecordWindow(2, "cid_1193ef367d37c1", 0, Sub(f)
+                                                       Field(f, "Service").SetValue("Personal Care")
+                                                       f.btnSave.PerformClick()
+                                                   End Sub)
+        Dim Title As String = Nothing
+        gEditMode = 1 ' Design > Services > New
+        InRecordWindow(2, "Service", 0, Sub(f)
+                                            Title = f.Text
+                                            f.txtServiceName.Text = "Home Visit"
+                                            f.btnSave.PerformClick()
+                                        End Sub)
+        gEditMode = 0
+        InRecordWindow(2, GetIDCodeFromFN("Home Visit"), 0, Sub(f) f.btnSave.PerformClick())
+        Forms.frmClient.UpdateHistory()
+        Dim Row = Forms.frmClient.lvHistory.Items.Cast(Of ListViewItem).Single(Function(r) r.SubItems(1).Text = "Home Visit")
+        Assert.Equal({"Service - " & ConvertCodeToNumber(""), ""}, {Title, Row.SubItems(2).Text})
+    End Sub
+
+    <Fact>
     Sub EmptyDateStaysEmptyWhenTheRecordIsSavedAgain()
         ' A client loaded for editing with no date of birth must not save today's date.
         Dim f As New CustomField With {.Type = "Date"}
