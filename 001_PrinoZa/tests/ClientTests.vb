@@ -114,6 +114,64 @@ Public Class ClientTests
         n.Close()
     End Sub
 
+    ''' <summary>ShowCustomForm, as the program opens every record and form in its one record window,
+    ''' with Work done in the shown window; Work ends the dialog.</summary>
+    Private Shared Sub InRecordWindow(FormType As Integer, IDCode As String, ID As Long, Work As Action(Of frmCustomForm))
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               Try
+                                   Work(Forms.frmCustomForm)
+                               Finally
+                                   Forms.frmCustomForm.Hide()
+                               End Try
+                           End Sub
+        t.Start()
+        ShowCustomForm(FormType, IDCode, ID)
+    End Sub
+
+    <Fact>
+    Sub NewRecordStartsWithoutTheEarlierRecordsDropDownValue()
+        NewClient("Ann", "Lee")
+        Forms.frmCustomForm = Nothing ' a window that only ShowCustomForm shows from here on
+        Dim Values As New List(Of String)
+        For Each Name In {"Cy", "Bob"}
+            InRecordWindow(1, "tclientdetails", 0, Sub(f)
+                                                       ' Cy's Gender is shown as a list that is not fixed (as another form's Outcome at its place).
+                                                       If Name = "Cy" Then Field(f, "Gender").SetComboReadOnly(False) : Field(f, "Gender").SetValue("Female")
+                                                       Values.Add(Field(f, "Gender").GetValue())
+                                                       Field(f, "First Name").SetValue(Name)
+                                                       Field(f, "Last Name").SetValue("Ng")
+                                                       f.btnSave.PerformClick()
+                                                   End Sub)
+        Next
+        InRecordWindow(1, "tclientdetails", gClientID, Sub(f) Values.Add(Field(f, "First Name").GetValue() & Field(f, "Gender").GetValue()))
+        Assert.Equal({"Female", "", "Bob"}, Values)
+    End Sub
+
+    <Fact>
+    Sub NewServiceFormAndItsRecordCarryNothingOfTheEarlierForm()
+        NewClient("Ann", "Lee")
+        Forms.frmCustomForm = Nothing
+        ImportDefaultForm("A67048")
+        InRecordWindow(2, "cid_1193ef367d37c1", 0, Sub(f)
+                                                       Field(f, "Service").SetValue("Personal Care")
+                                                       f.btnSave.PerformClick()
+                                                   End Sub)
+        Dim Title As String = Nothing
+        gEditMode = 1 ' Design > Services > New
+        InRecordWindow(2, "Service", 0, Sub(f)
+                                            Title = f.Text
+                                            f.txtServiceName.Text = "Home Visit"
+                                            f.btnSave.PerformClick()
+                                        End Sub)
+        gEditMode = 0
+        InRecordWindow(2, GetIDCodeFromFN("Home Visit"), 0, Sub(f) f.btnSave.PerformClick())
+        Forms.frmClient.UpdateHistory()
+        Dim Row = Forms.frmClient.lvHistory.Items.Cast(Of ListViewItem).Single(Function(r) r.SubItems(1).Text = "Home Visit")
+        Assert.Equal({"Service - " & ConvertCodeToNumber(""), ""}, {Title, Row.SubItems(2).Text})
+    End Sub
+
     <Fact>
     Sub EmptyDateStaysEmptyWhenTheRecordIsSavedAgain()
         ' A client loaded for editing with no date of birth must not save today's date.
