@@ -195,6 +195,9 @@ Partial Module mdlAutoReport
         Dim ClientServiceList As New List(Of Long)
 
         ExeQuery("UPDATE tclientdetails SET bool_op='1' WHERE date<'" + gReportStartDate + "'", 0)
+        ' bool_op_b would still hold the clients of the last Statistics report: every client is marked, and the
+        ' tables count only those of tList, so the list below holds the new clients among them.
+        ExeQuery("UPDATE tclientdetails SET bool_op_b='1'", 0)
 
         SelQuery("SELECT id FROM tclientdetails WHERE bool_op!='1' AND bool_op_b='1'", 0, 0, True)
         While slsGetRow(0)

@@ -69,6 +69,18 @@ Public Class ReportTests
         Assert.Contains(">" & ClientID & "</td><td align=""Left"">Bruno</td><td align=""Left"">Clarke</td><td align=""Left"">1980-03-04</td>", gExcelReport)
     End Sub
 
+    ''' <summary>Clients Summary from yesterday: Bruno and Cara are both new, in the header and in the Address check box's table.</summary>
+    <Fact>
+    Sub ClientSummaryCountsTwoNewClientsInItsTables()
+        NewDatabaseWithClientAndService()
+        ResetReport()
+        gReportStartDate = Format(Today.AddDays(-1), "yyyy-MM-dd")
+        GenerateAutoReportClient(New WebBrowser)
+        Assert.Contains("New clients accessing services in the reporting period:" & vbTab & vbTab & "2</p>", gExcelReport)
+        Dim Address As String = gExcelReport.Substring(gExcelReport.IndexOf("<b>Address</b>"))
+        Assert.Contains("<th align=""Left"">Total</th><th align=""Left"">2</th><th align=""Left"">2</th>", Address)
+    End Sub
+
     <Fact>
     Sub StatisticsCountOneCaseForAClientWithOneRecord()
         NewDatabaseWithClientAndService()
