@@ -81,6 +81,35 @@ Public Class ReportTests
         Assert.Contains("<th align=""Left"">Total</th><th align=""Left"">2</th><th align=""Left"">2</th>", Address)
     End Sub
 
+    ''' <summary>Custom Report from yesterday with Report Filters and its Custom Filter ticked, and Define Filter
+    ''' answered with OK and nothing filled in: Emergency Relief still counts both clients.</summary>
+    <Fact>
+    Sub CustomReportWithAnEmptyFilterListsTheRecords()
+        NewDatabaseWithClientAndService()
+        ResetReport()
+        Forms.frmNote.ReportID = -101
+        Forms.frmNote.Service = "tclientdetails"
+        Dim Answer As New Timer With {.Interval = 200}
+        AddHandler Answer.Tick, Sub() If Forms.frmReportFilter.Visible Then Forms.frmReportFilter.btnOK.PerformClick()
+        Answer.Start()
+        With Forms.frmReportGenSettings
+            .ServiceName = "tclientdetails"
+            .Show()
+            .StartDate.Value = Today.AddDays(-1)
+            .chkEndDate.Checked = True
+            .EndDate.Value = Today
+            .chkFilter.Checked = True
+            .chkCustom.Checked = True
+            .btnDefineFilter.PerformClick()
+            .btnOK.PerformClick()
+        End With
+        Answer.Dispose()
+        Dim lvCustom As New ListView, Html As String = ""
+        GenerateAutoReportStats(New WebBrowser, "cid_c4f8151a57020", lvCustom)
+        BuildTable(lvCustom, Html, True)
+        Assert.Contains("[Total Clients]</th><th align=""Left"">2</th>", Html)
+    End Sub
+
     <Fact>
     Sub StatisticsCountOneCaseForAClientWithOneRecord()
         NewDatabaseWithClientAndService()
