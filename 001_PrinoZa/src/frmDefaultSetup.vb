@@ -2,11 +2,11 @@ Public Class frmDefaultSetup
 
 
     ''' <summary>
-    ''' Hides rather than closes, so the form and its selections stay available afterwards.
+    ''' Ends ShowDialog by its DialogResult rather than closing, so the form and its selections stay available afterwards.
     ''' </summary>
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         On Error Resume Next
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub Server_CheckedChanged(sender As Object, e As EventArgs) Handles Server.CheckedChanged

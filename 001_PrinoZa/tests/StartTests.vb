@@ -13,4 +13,21 @@ Public Class StartTests
         Assert.Equal(1L, gAccessLevel)
     End Sub
 
+    ' Issue 21: the setup dialog's OK on a new data folder leaves the open main window enabled.
+    <Fact>
+    Sub SetupDialogOKLeavesMainWindowEnabled()
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "prinoza-test-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "settings.ini"), "LocalDatabase=-2;;" & vbCrLf & "DatabasePath=;;" & vbCrLf)
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Folder, "registry"))
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\CSMFlex").SetValue("DatabasePath", Folder)
+        Using Main As New Form, Click As New Timer With {.Interval = 200, .Enabled = True}
+            AddHandler Click.Tick, Sub() If Forms.frmDefaultSetup.Visible Then Click.Enabled = False : Forms.frmDefaultSetup.btnOK.PerformClick()
+            Main.Show()
+            LoadFromRegistry()
+            Assert.True(gLocalMode)
+            Assert.True(Main.Enabled)
+        End Using
+    End Sub
+
 End Class
