@@ -5,6 +5,7 @@ Public Class cMSI
 
     Public Shared Function GetCompanyName()
         Dim rk As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows NT\CurrentVersion")
+        If rk Is Nothing Then Return ""
         Dim CompanyName As String = rk.GetValue("RegisteredOrganization", "")
 
         ' When no organization is registered, the registered owner name is used instead.

@@ -30,4 +30,27 @@ Public Class StartTests
         End Using
     End Sub
 
+    ' Issue 22: a later login on a database whose registration was refused meets the licence check's
+    ' own end on this machine (no internet, no Windows values in the registry): it stays logged out.
+    <Fact>
+    Sub LaterLoginEndsAtTheLicenceCheck()
+        Dim Folder As String = NewLocalDatabase()
+        AddAdministrator("admin", "secret1")
+        InputClear("torganisation")
+        InputAdd("Helping Hands", "organisation_name", 2)
+        InputUpdate()
+        gMainSite = ""
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Folder, "registry"))
+        Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("Software\Microsoft\Windows NT", False)
+        Using Answer As New Timer With {.Interval = 200, .Enabled = True}
+            AddHandler Answer.Tick, Sub()
+                                        If Forms.frmLogin.Visible Then Forms.frmLogin.txtUsername.Text = "admin" : Forms.frmLogin.txtPassword.Text = "secret1" : Forms.frmLogin.btnOK.PerformClick()
+                                        ' The check's message box is answered.
+                                        For Each Box In Application.OpenForms.OfType(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList : Box.Close() : Next
+                                    End Sub
+            ConnectDatabase()
+        End Using
+        Assert.Equal(0L, gEmployeeID)
+    End Sub
+
 End Class
