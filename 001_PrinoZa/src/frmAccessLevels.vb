@@ -361,6 +361,11 @@ Public Class frmAccessLevels
         ' check states after the click has settled.
         Timer1.Enabled = True
     End Sub
+    Private Sub chkPermission_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles chkPermission.ItemCheck
+        ' A tick that leaves the list's selection raises no SelectedIndexChanged, and ItemCheck comes before
+        ' the new state: the timer pass rebuilds Data once it is set (CheckFromData's ticks come without focus).
+        If chkPermission.Focused Then Timer1.Enabled = True
+    End Sub
     ''' <summary>
     ''' Returns False as soon as any loaded level is marked Changed.
     ''' </summary>

@@ -37,6 +37,22 @@ Public Class UserTests
         Assert.False(AccessLevelCheck("A008"))
     End Sub
 
+    ' Issue 23: the permission ticked last, with no selection change in the list, is saved.
+    <Fact>
+    Sub PermissionTickedLastIsSaved()
+        Dim levels As New frmAccessLevels
+        levels.Show()
+        levels.txtAccessLevelName.Text = "Reception"
+        levels.btnCreate.PerformClick()
+        levels.lstAccessLevel.SelectedItem = "Reception"
+        levels.chkPermission.Focus()
+        levels.chkPermission.SetItemChecked(1, True)
+        Dim Settled As Date = Date.Now.AddSeconds(1)
+        Do While Date.Now < Settled : Application.DoEvents() : Loop
+        levels.btnSave.PerformClick()
+        Assert.Equal(1, GetTotal("tal WHERE al_data='" & InputEncrypt(ALList(1).Code, 2, False) & "'"))
+    End Sub
+
     <Fact>
     Sub ChangedPasswordRefusesTheOldOne()
         gEmployeeMode = 2
