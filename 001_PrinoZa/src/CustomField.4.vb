@@ -68,7 +68,7 @@ Partial Public Class CustomField
                         Description &= Label1.Text & " < " & txtMin.Text & " OR " & Label1.Text & " > " & txtMax.Text & "<br/>"
                     End If
 
-                    Return " " + fieldName + "<'" + JStrD(Val(txtMin.Text)) + "' OR " + fieldName + ">'" + JStrD(Val(txtMax.Text)) + "'"
+                    Return " " + fieldName + "+0<" + JStrD(Val(txtMin.Text)) + " OR " + fieldName + "+0>" + JStrD(Val(txtMax.Text))
 
 
                 ElseIf Len(txtMin.Text) > 0 And Len(txtMax.Text) > 0 Then
@@ -79,19 +79,17 @@ Partial Public Class CustomField
                     End If
 
                     ' Val reads only the leading number, so "12abc" becomes 12. Empty boxes never
-                    ' reach here because of the Len checks.
-                    Return " " + fieldName + ">='" + JStrD(Val(txtMin.Text)) + "' AND " + fieldName + "<='" + JStrD(Val(txtMax.Text)) + "'"
+                    ' reach here because of the Len checks. +0 compares the stored text as a number.
+                    Return " " + fieldName + "+0>=" + JStrD(Val(txtMin.Text)) + " AND " + fieldName + "+0<=" + JStrD(Val(txtMax.Text))
 
                 ElseIf Len(txtMin.Text) > 0 And Len(txtMax.Text) = 0 Then
 
                     'Add to Description
                     If Not IsNothing(Description) Then
-                        Description &= Label1.Text & " = " & txtMin.Text & "<br/>"
+                        Description &= Label1.Text & " >= " & txtMin.Text & "<br/>"
                     End If
 
-                    ' With only Min filled, the condition is an exact match rather than a lower
-                    ' bound, and the description says "=" to match.
-                    Return " " + fieldName + "='" + JStrD(Val(txtMin.Text)) + "'"
+                    Return " " + fieldName + "+0>=" + JStrD(Val(txtMin.Text))
 
                 ElseIf Len(txtMin.Text) = 0 And Len(txtMax.Text) > 0 Then
 
@@ -100,7 +98,7 @@ Partial Public Class CustomField
                         Description &= Label1.Text & " <= " & txtMax.Text & "<br/>"
                     End If
 
-                    Return " " + fieldName + "<='" + JStrD(Val(txtMax.Text)) + "'"
+                    Return " " + fieldName + "+0<=" + JStrD(Val(txtMax.Text))
 
                 End If
 

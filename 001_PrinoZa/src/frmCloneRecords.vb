@@ -72,12 +72,17 @@ Public Class frmCloneRecords
         Dim ListCaseID As List(Of Long) = New List(Of Long)
         Dim ListIDCase As List(Of Long) = New List(Of Long)
 
+        ' Table View's service grid starts with case, record and client; where the date created and
+        ' the form's fields follow depends on whether it was built for a client or from a search.
+        Dim DateColumn As Integer
+        For II = 0 To frmEditMode.DataGridView2.ColumnCount - 1
+            If frmEditMode.DataGridView2.Columns(II).Tag = "date" Then DateColumn = II
+        Next
+
         For i = 0 To frmEditMode.DataGridView2.RowCount - 1
             CaseID = Val(frmEditMode.DataGridView2.Rows(i).Cells(0).Value)
             GroupID = Val(frmEditMode.DataGridView2.Rows(i).Cells(2).Value)
-            ' Table View's service grid: case, record, client, DSS service type, then the search's
-            ' columns from office (4): date created (5), first and last name, the form's fields.
-            TempCaseDate = Trim(Format(frmEditMode.DataGridView2.Rows(i).Cells(5).Value, "yyyy-MM-dd"))
+            TempCaseDate = Trim(Format(frmEditMode.DataGridView2.Rows(i).Cells(DateColumn).Value, "yyyy-MM-dd"))
 
 
             ' Each case is cloned once, only for the chosen clients, and never when it already
@@ -176,12 +181,12 @@ Public Class frmCloneRecords
                     Dim ColTempName As String
                     Dim ColIsEncrypt As Integer
 
-                    ' The form's columns, from index 8 on, are copied by the field name held in each
+                    ' The columns that are the form's fields are copied by the field name held in each
                     ' column's Tag, with its encryption flag.
-                    For II = 8 To frmEditMode.DataGridView2.ColumnCount - 1
+                    For II = 0 To frmEditMode.DataGridView2.ColumnCount - 1
                         ColTempName = frmEditMode.DataGridView2.Columns(II).Tag
                         ColIsEncrypt = frmEditMode.FL_Service.IsEncryptedName(frmEditMode.DataGridView2.Columns(II).Tag)
-                        InputAdd(InputGet(ColTempName, ColIsEncrypt), ColTempName, ColIsEncrypt)
+                        If frmEditMode.FL_Service.FindField(ColTempName) >= 0 Then InputAdd(InputGet(ColTempName, ColIsEncrypt), ColTempName, ColIsEncrypt)
                     Next
 
                     InputCloseSelect()
