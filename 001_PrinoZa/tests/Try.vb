@@ -12,9 +12,9 @@ Module TryHarness
     End Sub
 
     ''' <summary>Once frmMain_Load has run to its end (gAppInitialized), a session that the
-    ''' check logged out logs in behind it.</summary>
+    ''' check logged out logs in behind it (after the program's own login dialog has closed).</summary>
     Sub LoginBehindCheck() Handles Wait.Tick
-        If Not gAppInitialized Then Exit Sub
+        If Not gAppInitialized OrElse Forms.frmLogin.Visible Then Exit Sub
         Wait.Enabled = False
         If gEmployeeID > 0 Then Exit Sub
         Forms.frmLogin.CheckAdmin = False
