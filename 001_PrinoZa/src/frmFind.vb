@@ -1166,8 +1166,9 @@ SkipResult:
         Else
           ShowSearchForm(2, GetIDCodeFromFN(cmbSearchOptions.Text))
         End If
-        ' The container stays at 0x0 while it becomes visible and the form reloads. It gets its
-        ' saved size back only after Reposition. gNoReset is True only around the Visible change.
+        ' The container stays at 0x0 while it becomes visible. It gets its saved size back before
+        ' the form reloads, whose fields and split take their places from its width. gNoReset is
+        ' True only around the Visible change.
         Dim BackUpW As Integer = CustomContainer1.Width
         Dim BackUpH As Integer = CustomContainer1.Height
         CustomContainer1.Width = 0
@@ -1176,10 +1177,10 @@ SkipResult:
         gNoReset = True
         CustomContainer1.Visible = True
         gNoReset = False
-        CustomContainer1.CustomForm1.LoadForm()
-        CustomContainer1.Reposition()
         CustomContainer1.Width = BackUpW
         CustomContainer1.Height = BackUpH
+        CustomContainer1.CustomForm1.LoadForm()
+        CustomContainer1.Reposition()
         Application.DoEvents()
       End If
     End If
