@@ -9,13 +9,19 @@ Public Class UserTests
         NewDatabaseLoggedIn()
     End Sub
 
-    <Fact>
-    Sub UserCreatedWithAnAccessLevelLogsInWithItsRights()
+    ''' <summary>Access Levels open with a new level of that name selected.</summary>
+    Shared Function NewAccessLevel(Name As String) As frmAccessLevels
         Dim levels As New frmAccessLevels
         levels.Show()
-        levels.txtAccessLevelName.Text = "Staff"
+        levels.txtAccessLevelName.Text = Name
         levels.btnCreate.PerformClick()
-        levels.lstAccessLevel.SelectedItem = "Staff"
+        levels.lstAccessLevel.SelectedItem = Name
+        Return levels
+    End Function
+
+    <Fact>
+    Sub UserCreatedWithAnAccessLevelLogsInWithItsRights()
+        Dim levels As frmAccessLevels = NewAccessLevel("Staff")
         levels.chkPermission.SetItemChecked(0, True) ' Search clients, A001
         levels.chkPermission.SelectedIndex = 0
         levels.btnSave.PerformClick()
@@ -40,11 +46,7 @@ Public Class UserTests
     ' Issue 23: the permission ticked last, with no selection change in the list, is saved.
     <Fact>
     Sub PermissionTickedLastIsSaved()
-        Dim levels As New frmAccessLevels
-        levels.Show()
-        levels.txtAccessLevelName.Text = "Reception"
-        levels.btnCreate.PerformClick()
-        levels.lstAccessLevel.SelectedItem = "Reception"
+        Dim levels As frmAccessLevels = NewAccessLevel("Reception")
         levels.chkPermission.Focus()
         levels.chkPermission.SetItemChecked(1, True)
         Dim Settled As Date = Date.Now.AddSeconds(1)
