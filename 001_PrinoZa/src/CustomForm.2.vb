@@ -312,7 +312,11 @@ Partial Public Class CustomForm
                     ' A missing id only produces a message; loading carries on.
                     If Len(strText) = 0 Then MsgBox("Error 0044")
                     ID = InputGet("id", 0, False, 0)
-                    If FormType = 2 Then SessionID = InputGet("session_id", 0, False, 0)
+                    If FormType = 2 Then
+                        ' The ID field was filled before this row was read: it shows the record's own session.
+                        SessionID = InputGet("session_id", 0, False, 0)
+                        CustomFieldID.SetValue(Trim(Str(SessionID)))
+                    End If
                     InputCloseSelect(0)
                 End If
             End If

@@ -357,7 +357,7 @@ Public Class frmEditMode
     End Sub
 
 
-    Private Sub SelectServiceRecords()
+    Private Sub SelectServiceRecords(Optional ByVal RowIndex As Integer = -1)
         On Error Resume Next
 
         Dim nValue As String = ""
@@ -366,12 +366,14 @@ Public Class frmEditMode
         DataGridView2.Rows.Clear()
         If cmbService.Text.Length = 0 And LoadSessionList = False Then Exit Sub
 
-        If DataGridView1.SelectedCells.Count = 0 And LoadSessionList = False Then
+        If DataGridView1.SelectedCells.Count = 0 And LoadSessionList = False And RowIndex < 0 Then
             MsgBox("Please Select Client")
             Exit Sub
         End If
 
-        SelectedClientID = Val(DataGridView1.Rows(DataGridView1.SelectedCells(0).RowIndex).Cells(3).Value)
+        ' RowEnter comes before the selection moves to the entered row, so it hands on that row.
+        If RowIndex < 0 Then RowIndex = DataGridView1.SelectedCells(0).RowIndex
+        SelectedClientID = Val(DataGridView1.Rows(RowIndex).Cells(3).Value)
 
         For i As Integer = 0 To cmbService.Items.Count - 1
             If cmbService.Text = cmbService.Items(i) Then
@@ -1294,7 +1296,7 @@ Public Class frmEditMode
         End If
         ChangeSelectColor = True
         If Mode = 1 Then
-            SelectServiceRecords()
+            SelectServiceRecords(e.RowIndex)
             UpdateCount()
         End If
 

@@ -41,10 +41,12 @@ Public Class ClientTests
 
     ''' <summary>A new database with the default forms, and a client typed into the client details
     ''' form and saved, as Add Client does (the form shown without its dialog).</summary>
-    Friend Shared Function NewClient(FirstName As String, LastName As String) As Long
-        NewDatabaseLoggedIn()
-        ImportDefaultForm("A50456")
-        ImportDefaultForm("B47618")
+    Friend Shared Function NewClient(FirstName As String, LastName As String, Optional InNewDatabase As Boolean = True) As Long
+        If InNewDatabase Then
+            NewDatabaseLoggedIn()
+            ImportDefaultForm("A50456")
+            ImportDefaultForm("B47618")
+        End If
         gEditMode = 0
         gClientID = 0
         gCopyFromSearch = True
@@ -170,6 +172,25 @@ Public Class ClientTests
         Forms.frmClient.UpdateHistory()
         Dim Row = Forms.frmClient.lvHistory.Items.Cast(Of ListViewItem).Single(Function(r) r.SubItems(1).Text = "Home Visit")
         Assert.Equal({"Service - " & ConvertCodeToNumber(""), ""}, {Title, Row.SubItems(2).Text})
+    End Sub
+
+    <Fact>
+    Sub ReopenedRecordShowsItsOwnSessionID()
+        NewClient("Ann", "Lee")
+        Forms.frmCustomForm = Nothing
+        For Each Amount In {"50", "30"} ' the record window keeps the last record's session
+            InRecordWindow(2, "cid_c4f8151a57020", 0, Sub(f)
+                                                          Field(f, "Amount").SetValue(Amount)
+                                                          f.btnSave.PerformClick()
+                                                      End Sub)
+        Next
+        SelQuery("SELECT group_id, session_id FROM cid_c4f8151a57020 ORDER BY id")
+        Assert.True(CBool(slsGetRow()))
+        Dim GroupID As Long = Val(InputGet("group_id")), SessionID As String = InputGet("session_id")
+        InputCloseSelect()
+        Dim Shown As String = Nothing
+        InRecordWindow(2, "cid_c4f8151a57020", GroupID, Sub(f) Shown = f.CustomContainer1.CustomForm1.CustomFieldID.GetValue())
+        Assert.Equal(JStrL(Val(SessionID)), Shown)
     End Sub
 
     <Fact>

@@ -69,7 +69,8 @@ Public Class ReportTests
         Assert.Contains(">" & ClientID & "</td><td align=""Left"">Bruno</td><td align=""Left"">Clarke</td><td align=""Left"">1980-03-04</td>", gExcelReport)
     End Sub
 
-    ''' <summary>Clients Summary from yesterday: Bruno and Cara are both new, in the header and in the Address check box's table.</summary>
+    ''' <summary>Clients Summary from yesterday: Bruno and Cara are both new, in the header and in the Address check box's table,
+    ''' and both are counted in their age bracket (the form's glbAgeBrackets).</summary>
     <Fact>
     Sub ClientSummaryCountsTwoNewClientsInItsTables()
         NewDatabaseWithClientAndService()
@@ -79,6 +80,8 @@ Public Class ReportTests
         Assert.Contains("New clients accessing services in the reporting period:" & vbTab & vbTab & "2</p>", gExcelReport)
         Dim Address As String = gExcelReport.Substring(gExcelReport.IndexOf("<b>Address</b>"))
         Assert.Contains("<th align=""Left"">Total</th><th align=""Left"">2</th><th align=""Left"">2</th>", Address)
+        Dim Age As String = gExcelReport.Substring(gExcelReport.IndexOf("<b>Age</b>"))
+        Assert.Contains("<td align=""Left"">40 to 64</td><td align=""Left"">2</td><td align=""Left"">2</td>", Age) ' born 1980 and 1975
     End Sub
 
     ''' <summary>Custom Report from yesterday with Report Filters and its Custom Filter ticked, and Define Filter

@@ -32,6 +32,35 @@ Public Class TableViewTests
         host.Dispose()
     End Sub
 
+    ''' <summary>Table View of two clients with a record each: the row entered lists its own client's records.</summary>
+    <Fact>
+    Sub EnteredClientRowListsThatClientsRecords()
+        ClientTests.NewClient("Ann", "Lee")
+        AddRecord("50", "2")
+        Dim Bob As Long = ClientTests.NewClient("Bob", "Lee", False)
+        AddRecord("30", "1")
+        Dim host As New Form With {.IsMdiContainer = True}
+        host.Show()
+        Forms.frmFind.MdiParent = host
+        ShowSearchForm(1, "tclientdetails", 0, 0)
+        ClientTests.Field(Forms.frmFind, "Last Name").SetValue("Lee")
+        Forms.frmFind.ClickFind(True)
+        Forms.frmEditMode.ModeAddClient = 0
+        Forms.frmEditMode.Show()
+        Forms.frmEditMode.cmbService.Text = "Emergency Relief"
+        With Forms.frmEditMode.DataGridView1
+            For Each Row As DataGridViewRow In .Rows
+                .CurrentCell = Row.Cells(3)
+                Dim Client As Long = Val(Row.Cells(3).Value)
+                Assert.Equal({JStrL(Client)}, Forms.frmEditMode.DataGridView2.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) JStrL(Val(r.Cells(2).Value))).ToArray())
+            Next
+            Assert.Equal(2, .Rows.Count)
+        End With
+        Forms.frmEditMode.Hide()
+        Forms.frmFind.Hide()
+        host.Dispose()
+    End Sub
+
     <Fact>
     Sub ClonedRecordKeepsAmountQuantityAndResource()
         ClientTests.NewClient("Ann", "Lee")
