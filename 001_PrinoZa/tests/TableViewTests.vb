@@ -32,56 +32,55 @@ Public Class TableViewTests
         host.Dispose()
     End Sub
 
-    ''' <summary>Table View of two clients with a record each: the row entered lists its own client's records.</summary>
-    <Fact>
-    Sub EnteredClientRowListsThatClientsRecords()
-        ClientTests.NewClient("Ann", "Lee")
-        AddRecord("50", "2")
-        Dim Bob As Long = ClientTests.NewClient("Bob", "Lee", False)
-        AddRecord("30", "1")
+    ''' <summary>Table View of the clients named Lee (searched as Table View searches), with Emergency Relief
+    ''' chosen for its service grid; Work done there.</summary>
+    Shared Sub InTableView(Work As Action)
         Dim host As New Form With {.IsMdiContainer = True}
         host.Show()
         Forms.frmFind.MdiParent = host
         ShowSearchForm(1, "tclientdetails", 0, 0)
         ClientTests.Field(Forms.frmFind, "Last Name").SetValue("Lee")
+        Forms.frmEditMode = Nothing ' a new window, as the earlier test's kept its service
         Forms.frmFind.ClickFind(True)
         Forms.frmEditMode.ModeAddClient = 0
         Forms.frmEditMode.Show()
         Forms.frmEditMode.cmbService.Text = "Emergency Relief"
-        With Forms.frmEditMode.DataGridView1
-            For Each Row As DataGridViewRow In .Rows
-                .CurrentCell = Row.Cells(3)
-                Dim Client As Long = Val(Row.Cells(3).Value)
-                Assert.Equal({JStrL(Client)}, Forms.frmEditMode.DataGridView2.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) JStrL(Val(r.Cells(2).Value))).ToArray())
-            Next
-            Assert.Equal(2, .Rows.Count)
-        End With
+        Work()
         Forms.frmEditMode.Hide()
         Forms.frmFind.Hide()
         host.Dispose()
+    End Sub
+
+    ''' <summary>Table View of two clients with a record each: the row entered lists its own client's records.</summary>
+    <Fact>
+    Sub EnteredClientRowListsThatClientsRecords()
+        ClientTests.NewClient("Ann", "Lee")
+        AddRecord("50", "2")
+        ClientTests.NewClient("Bob", "Lee", False)
+        AddRecord("30", "1")
+        InTableView(Sub()
+                        With Forms.frmEditMode.DataGridView1
+                            For Each Row As DataGridViewRow In .Rows
+                                .CurrentCell = Row.Cells(3)
+                                Dim Client As Long = Val(Row.Cells(3).Value)
+                                Assert.Equal({JStrL(Client)}, Forms.frmEditMode.DataGridView2.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) JStrL(Val(r.Cells(2).Value))).ToArray())
+                            Next
+                            Assert.Equal(2, .Rows.Count)
+                        End With
+                    End Sub)
     End Sub
 
     <Fact>
     Sub ClonedRecordKeepsAmountQuantityAndResource()
         ClientTests.NewClient("Ann", "Lee")
         AddRecord("50", "2")
-        Dim host As New Form With {.IsMdiContainer = True}
-        host.Show()
-        Forms.frmFind.MdiParent = host
-        ShowSearchForm(1, "tclientdetails", 0, 0)
-        ClientTests.Field(Forms.frmFind, "Last Name").SetValue("Lee")
-        Forms.frmFind.ClickFind(True) ' as Table View searches
-        Forms.frmEditMode.ModeAddClient = 0
-        Forms.frmEditMode.Show()
-        Forms.frmEditMode.cmbService.Text = "Emergency Relief"
-        Dim c As frmCloneRecords = Forms.frmCloneRecords
-        c.Show()
-        c.DateTimePicker1.Value = Today.AddDays(1)
-        c.btnOK.PerformClick()
-        Forms.frmMain.TimerCloneUpdate.Enabled = False ' no Table View reloads behind the test
-        Forms.frmEditMode.Hide()
-        Forms.frmFind.Hide()
-        host.Dispose()
+        InTableView(Sub()
+                        Dim c As frmCloneRecords = Forms.frmCloneRecords
+                        c.Show()
+                        c.DateTimePicker1.Value = Today.AddDays(1)
+                        c.btnOK.PerformClick()
+                        Forms.frmMain.TimerCloneUpdate.Enabled = False ' no Table View reloads behind the test
+                    End Sub)
         SelQuery("SELECT * FROM cid_c4f8151a57020 ORDER BY id DESC")
         Assert.True(CBool(slsGetRow()))
         Assert.Equal(Format(Today.AddDays(1), "yyyy-MM-dd"), Left(InputGet("date"), 10))
