@@ -21,6 +21,7 @@ namespace GarroVel.Tests
         static readonly string Root = Path.Combine(Path.GetTempPath(), "garrovel-tests");
         readonly string data = Path.Combine(Root, "data");
         readonly string download = Path.Combine(Path.GetTempPath(), "obriro_update.exe");
+        readonly string update = Path.Combine(Root, "updates", "2.8.exe");
         readonly StringBuilder asked = new StringBuilder();
         readonly Service service = new Service();
         readonly Process site;
@@ -31,10 +32,11 @@ namespace GarroVel.Tests
         {
             // Mono keeps HKLM in files: the tests keep theirs apart, set before its first use.
             Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Root, "registry"));
-            string updates = Path.Combine(Root, "updates");
+            string updates = Path.GetDirectoryName(update);
             Directory.CreateDirectory(data);
             Directory.CreateDirectory(updates);
-            File.WriteAllText(Path.Combine(updates, "2.8.exe"), "update 2.8");
+            // The update: a program that Mono starts (GarroVel itself prints a line and ends).
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GarroVel.exe"), update, true);
             File.Delete(download);
             Registry.LocalMachine.CreateSubKey(@"Software\ObriRo").SetValue("DatabasePath", data);
             string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/UpdateSite/update_site.py");
@@ -72,8 +74,18 @@ namespace GarroVel.Tests
         public void TimerTakesTheSitesNewerVersionAndDownloadsIt()
         {
             string ini = StartWith("RS-1");
-            Assert.True(Within(20, () => File.ReadAllText(download) == "update 2.8"
+            Assert.True(Within(20, () => File.ReadAllText(download) == File.ReadAllText(update)
                 && File.ReadAllText(ini).Contains("\r\nVersion=2.8;;")));
+        }
+
+        [Fact]
+        public void UpdateThatDoesNotStartKeepsTheOldVersion()
+        {
+            File.WriteAllText(update, "update 2.8");
+            string ini = StartWith("RS-1");
+            Assert.True(Within(20, () => File.ReadAllText(download) == "update 2.8"));
+            Thread.Sleep(1000);
+            Assert.Contains("\r\nVersion=2.7692;;", File.ReadAllText(ini));
         }
 
         [Fact]

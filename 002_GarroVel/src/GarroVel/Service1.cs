@@ -118,7 +118,7 @@ namespace GarroVel
                 CheckInstantUpdate();
                 if (File.Exists(sf) == false)
                 {
-                    aTimer.Interval = (3600);
+                    aTimer.Interval = (1000 * 3600);
                     aTimer.Enabled = true;
                     return;
                 }
@@ -131,7 +131,7 @@ namespace GarroVel
                 string ver = InputGetFromString(Content, "Version");
                 if (pcid.Length == 0)
                 {
-                    aTimer.Interval = (3600);
+                    aTimer.Interval = (1000 * 3600);
                     aTimer.Enabled = true;
                     return;
                 }
@@ -143,23 +143,24 @@ namespace GarroVel
                 if ((Response.IndexOf("OK=1;;") == -1) && (max_retries<5))
                 {
                     max_retries++;
-                    aTimer.Interval = (60);
+                    aTimer.Interval = (1000 * 60);
                     aTimer.Enabled = true;
                     return;
                 }
                 if (Convert.ToDouble(v) > Convert.ToDouble(ver))
                 {
-                    if ((ver.Length > 0) && (v.Length > 0))
+                    bool updated = UpdateSoftware(linklabel);
+                    if (updated && (ver.Length > 0) && (v.Length > 0))
                     {
                         Content = Content.Replace("Version=" + ver + ";;", "Version=" + v+";;");
                         File.WriteAllText(sf, Content);
                     }
-                    if (UpdateSoftware(linklabel) == false)
+                    if (updated == false)
                     {
                         if (max_retries < 5)
                         {
                             max_retries++;
-                            aTimer.Interval = (3600);
+                            aTimer.Interval = (1000 * 3600);
                             aTimer.Enabled = true;
                             return;
                         }
