@@ -1,4 +1,4 @@
-' Job 8: a service form designed after a form import that found no form on the site.
+' A service form designed after a form import that found no form on the site.
 Public Class AdminTests
 
     <Fact>

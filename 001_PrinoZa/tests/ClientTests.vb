@@ -1,4 +1,4 @@
-' Jobs 4 to 6: a client added through the client details form and found again by the search
+' A client added through the client details form and found again by the search
 ' window; a service record in the client's history; a case note saved and loaded back. The forms
 ' are the vendor-site stand-in's default forms, installed as ImportForm installs its download.
 Public Class ClientTests

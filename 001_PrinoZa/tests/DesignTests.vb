@@ -1,4 +1,4 @@
-' Jobs 8 to 10: design mode (a new service form, its fields and drop-down list), resources with
+' Design mode (a new service form, its fields and drop-down list), resources with
 ' their adjustments and balance, and the settings dialog.
 Public Class DesignTests
 

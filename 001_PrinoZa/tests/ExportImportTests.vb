@@ -1,4 +1,4 @@
-' Job 8: a service form saved in design mode goes to the vendor-site stand-in (SaveToDatabase's
+' A service form saved in design mode goes to the vendor-site stand-in (SaveToDatabase's
 ' export, the zip of info.txt, service.txt, client.txt and resource.txt), and Design > Import on
 ' another database brings it back.
 Public Class ExportImportTests

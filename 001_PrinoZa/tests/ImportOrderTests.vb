@@ -1,4 +1,4 @@
-' Job 8: Design > Import a form, against the vendor-site stand-in (started as SyncTests starts it).
+' Design > Import a form, against the vendor-site stand-in (started as SyncTests starts it).
 Public Class ImportOrderTests
 
     ''' <summary>Importing Client Details over the installed one keeps its fields' order.</summary>

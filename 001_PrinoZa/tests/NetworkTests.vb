@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
 
-' Job 19 (issue 10): network mode, the database on the SQLitening stand-in server
+' Network mode, the database on the SQLitening stand-in server
 ' (stubs/SQLitening/sqlitening-server), which the tests start on a free port of their own.
 Public Class NetworkTests
 

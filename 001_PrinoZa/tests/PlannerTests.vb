@@ -1,4 +1,4 @@
-' Job 14: the Planner saves an appointment typed into its form, and shows it again on its day once
+' The Planner saves an appointment typed into its form, and shows it again on its day once
 ' the Planner is opened anew and reads its items back from the database; messages to other users,
 ' and the rights on a calendar.
 Imports System.Reflection

@@ -1,4 +1,4 @@
-' Job 17: a record's form converted to HTML, the page that its Print button has frmNote make
+' A record's form converted to HTML, the page that its Print button has frmNote make
 ' (report -600, GenerateSurveyReport over CustomForm.GetHTMLFieldsSequenced and mdlHTML).
 Public Class PrintFormTests
 

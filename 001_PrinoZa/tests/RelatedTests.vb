@@ -1,4 +1,4 @@
-' Job 7: related clients. A client related to another joins that client's group, and the
+' Related clients. A client related to another joins that client's group, and the
 ' records shared with its old group follow it there.
 Public Class RelatedTests
 

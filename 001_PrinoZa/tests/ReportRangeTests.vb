@@ -1,4 +1,4 @@
-' Job 11: the global reports over a date range, March 2026, with records before it, in it and after it.
+' The global reports over a date range, March 2026, with records before it, in it and after it.
 Public Class ReportRangeTests
 
     ''' <summary>

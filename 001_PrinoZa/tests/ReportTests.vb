@@ -1,4 +1,4 @@
-' Jobs 11 to 13: the global reports, the user log, the DSS data exchange file and the OASIS file,
+' The global reports, the user log, the DSS data exchange file and the OASIS file,
 ' built by the program's own code from a database that holds a client and a service record.
 Public Class ReportTests
 

@@ -1,4 +1,4 @@
-' Job 11: a drop-down field's table in the global reports.
+' A drop-down field's table in the global reports.
 Public Class ReportTotalTests
 
     <Fact>

@@ -1,4 +1,4 @@
-' Job 1 and 2: the first run creates the database and the first administrator; login accepts that
+' The first run creates the database and the first administrator; login accepts that
 ' user's password and refuses a wrong one.
 Public Class StartTests
 
@@ -13,7 +13,7 @@ Public Class StartTests
         Assert.Equal(1L, gAccessLevel)
     End Sub
 
-    ' Issue 21: the setup dialog's OK on a new data folder leaves the open main window enabled.
+    ' The setup dialog's OK on a new data folder leaves the open main window enabled.
     <Fact>
     Sub SetupDialogOKLeavesMainWindowEnabled()
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "prinoza-test-" & Guid.NewGuid.ToString("N"))
@@ -30,7 +30,7 @@ Public Class StartTests
         End Using
     End Sub
 
-    ' Issue 22: a later login on a database whose registration was refused meets the licence check's
+    ' A later login on a database whose registration was refused meets the licence check's
     ' own end on this machine (no internet, no Windows values in the registry): it stays logged out.
     <Fact>
     Sub LaterLoginEndsAtTheLicenceCheck()

@@ -1,7 +1,7 @@
 Imports System.Net
 Imports System.Net.Sockets
 
-' Job 16 (issue 9): Sync mode against the vendor-site stand-in (stubs/VendorSite), which the tests
+' Sync mode against the vendor-site stand-in (stubs/VendorSite), which the tests
 ' start on a free port. The stand-in refuses every registration, so a test begins behind it: it
 ' sets gRSID itself.
 Public Class SyncTests

@@ -1,4 +1,4 @@
-' Jobs 2, 3 and 18: users, their access levels and passwords (frmAccessLevels, frmEmployee), auto
+' Users, their access levels and passwords (frmAccessLevels, frmEmployee), auto
 ' logout, and Update Now against the update-site stand-in.
 Imports System.Diagnostics
 Imports System.Reflection
@@ -43,7 +43,7 @@ Public Class UserTests
         Assert.False(AccessLevelCheck("A008"))
     End Sub
 
-    ' Issue 23: the permission ticked last, with no selection change in the list, is saved.
+    ' The permission ticked last, with no selection change in the list, is saved.
     <Fact>
     Sub PermissionTickedLastIsSaved()
         Dim levels As frmAccessLevels = NewAccessLevel("Reception")

@@ -87,7 +87,7 @@ Public Class RecoverTests
         End Using
     End Sub
 
-    ' Job 15: a backup that PrinoZa's own Backup makes, recovered as Recover From Internal Backup does.
+    ' A backup that PrinoZa's own Backup makes, recovered as Recover From Internal Backup does.
     <Fact>
     Sub RecoverFromInternalBackupRestoresTheBackupPrinoZaMade()
         ' PrinoZa's database in the data folder, with its administrator, backed up by PrinoZa.
