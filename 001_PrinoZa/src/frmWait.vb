@@ -1,5 +1,5 @@
 ''' <summary>
-''' The "please wait" window of ShowWaitMessage (mdlGlobal.4.vb), which sets Label1 and Label2,
+''' The "please wait" window of ShowWaitMessage (mdlGlobal.AccessChecks.vb), which sets Label1 and Label2,
 ''' shows it over frmMain and closes it.
 ''' </summary>
 Public Class frmWait
