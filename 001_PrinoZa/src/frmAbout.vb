@@ -1,6 +1,6 @@
 ''' <summary>
-''' About box of the Help menu (frmMain.2.vb). The version is the one CheckUpdateVersion
-''' (frmMain.5.vb) sends; the registration id is gRSID once the program is registered.
+''' About box of the Help menu (frmMain.Start.vb). The version is the one CheckUpdateVersion
+''' (frmMain.Update.vb) sends; the registration id is gRSID once the program is registered.
 ''' </summary>
 Public Class frmAbout
 
