@@ -1,4 +1,0 @@
-Partial Class frmCalendar
-    Inherits System.Windows.Forms.Form
-
-End Class
