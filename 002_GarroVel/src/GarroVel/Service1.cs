@@ -82,13 +82,13 @@ namespace GarroVel
                 string Dir = (string)Registry.LocalMachine.OpenSubKey("Software\\ObriRo").GetValue("DatabasePath", "");
                 string update_path = Dir + "\\tempu.dat";
                 if (File.Exists(update_path) == false) return;
-                Process[] localByName1 = Process.GetProcesses();
-                foreach (Process processeses in localByName1)
+                Process[] processes = Process.GetProcesses();
+                foreach (Process process in processes)
                 {
-                    string n = processeses.ProcessName;
+                    string n = process.ProcessName;
                     if (String.Compare("ObriRo", n, true) == 0)
                     {
-                        processeses.Kill();
+                        process.Kill();
                     }
                 }
                 File.Delete(update_path);
@@ -250,13 +250,13 @@ namespace GarroVel
                 if (File.Exists(tp + "\\obriro_update.exe") == true) File.Delete(tp + "\\obriro_update.exe");
                 Download(strLink, tp + "obriro_update.exe");
                 if (File.Exists(tp + "obriro_update.exe") == false) return false;
-                Process[] localByName = Process.GetProcesses();
-                foreach (Process processeses in localByName)
+                Process[] processes = Process.GetProcesses();
+                foreach (Process process in processes)
                 {
-                    string n = processeses.ProcessName;
+                    string n = process.ProcessName;
                     if (String.Compare("ObriRo", n, true) == 0)
                     {
-                        processeses.Kill();
+                        process.Kill();
                     }
                 }
                 ProcessStartInfo psi = null;
