@@ -10,9 +10,7 @@ namespace GarroVel
         private static bool StopService(bool stop)
         {
             bool isInstalled = false;
-            ServiceController[] services = null;
-
-            services = ServiceController.GetServices();
+            ServiceController[] services = ServiceController.GetServices();
             for (int i = 0; i <= services.Length - 1; i++)
             {
                 if (services[i].ServiceName == "NorveLor")

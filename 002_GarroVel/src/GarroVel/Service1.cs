@@ -82,18 +82,15 @@ namespace GarroVel
                 string Dir = (string)Registry.LocalMachine.OpenSubKey("Software\\ObriRo").GetValue("DatabasePath", "");
                 string update_path = Dir + "\\tempu.dat";
                 if (File.Exists(update_path) == false) return;
-                Process[] processes = Process.GetProcesses();
-                foreach (Process process in processes)
+                foreach (Process process in Process.GetProcesses())
                 {
-                    string n = process.ProcessName;
-                    if (String.Compare("ObriRo", n, true) == 0)
+                    if (String.Compare("ObriRo", process.ProcessName, true) == 0)
                     {
                         process.Kill();
                     }
                 }
                 File.Delete(update_path);
-                ProcessStartInfo psi = null;
-                psi = new ProcessStartInfo(Dir + "\\csm_flex_update.exe");
+                ProcessStartInfo psi = new ProcessStartInfo(Dir + "\\csm_flex_update.exe");
                 psi.Verb = "runas";
                 psi.Arguments = "/s";
                 Process p = new Process();
@@ -222,8 +219,7 @@ namespace GarroVel
             {
                 Download(SendStr, tp + fnm);
 
-                string s = null;
-                s = FindRedirect(tp + fnm);
+                string s = FindRedirect(tp + fnm);
                 if (s.Length > 0)
                 {
                     File.Delete(tp + fnm);
@@ -250,17 +246,14 @@ namespace GarroVel
                 if (File.Exists(tp + "\\obriro_update.exe") == true) File.Delete(tp + "\\obriro_update.exe");
                 Download(strLink, tp + "obriro_update.exe");
                 if (File.Exists(tp + "obriro_update.exe") == false) return false;
-                Process[] processes = Process.GetProcesses();
-                foreach (Process process in processes)
+                foreach (Process process in Process.GetProcesses())
                 {
-                    string n = process.ProcessName;
-                    if (String.Compare("ObriRo", n, true) == 0)
+                    if (String.Compare("ObriRo", process.ProcessName, true) == 0)
                     {
                         process.Kill();
                     }
                 }
-                ProcessStartInfo psi = null;
-                psi = new ProcessStartInfo(tp + "obriro_update.exe");
+                ProcessStartInfo psi = new ProcessStartInfo(tp + "obriro_update.exe");
                 psi.Verb = "runas";
                 psi.Arguments = "/s";
                 Process p = new Process();
