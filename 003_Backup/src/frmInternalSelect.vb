@@ -166,20 +166,20 @@ Public Class frmInternalSelect
                 '-----------------------------------------------------------------------------
                 '       Extract To Target (Original) Files
                 '
-                Dim szGameFiles As String
-                szGameFiles = frmMain.gDatabasePath
+                Dim szFilesFolder As String
+                szFilesFolder = frmMain.gDatabasePath
 
                 ' Outside local mode, the files folder sits beside the database folder. In local
                 ' mode, it sits inside it.
                 If frmMain.gLocalMode = False Then
-                    szGameFiles = Replace(szGameFiles, "\database", "\files")
+                    szFilesFolder = Replace(szFilesFolder, "\database", "\files")
                 Else
-                    szGameFiles = szGameFiles & "\files"
+                    szFilesFolder = szFilesFolder & "\files"
                 End If
 
                 ' files.sld is restored only when the files folder does not exist, and not in local
                 ' mode, where PrinoZa's Backup makes no Files backup (its files are in the database).
-                If Not Directory.Exists(szGameFiles) And Not frmMain.gLocalMode Then
+                If Not Directory.Exists(szFilesFolder) And Not frmMain.gLocalMode Then
 
                     If File.Exists(szFiles) Then
                         If File.Exists(frmMain.gDatabasePath & "\files.sld") Then

@@ -3,7 +3,7 @@ Public Class frmRecover
     Private Sub btnRecoverFromFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRecoverFromFile.Click
         Dim vBackupDirectory As String = ""
         Dim vDbMessage As String
-        Dim vDbFilesMessage As String
+        Dim vDbFilesFolder As String
         Dim vDbFileDate As Date
         Dim vFileSize As String
 
@@ -57,20 +57,20 @@ Public Class frmRecover
                 End If
 
                 'files second
-                vDbFilesMessage = frmMain.gDatabasePath
+                vDbFilesFolder = frmMain.gDatabasePath
 
                 If Not frmMain.gLocalMode Then
                     ' Every "\database" in the path becomes "\files", e.g. "\\srv\share\database"
                     ' gives "\\srv\share\files"; local mode appends "\files" instead.
-                    vDbFilesMessage = Replace(vDbFilesMessage, "\database", "\files")
+                    vDbFilesFolder = Replace(vDbFilesFolder, "\database", "\files")
                 Else
-                    vDbFilesMessage = vDbFilesMessage & "\files"
+                    vDbFilesFolder = vDbFilesFolder & "\files"
                 End If
 
                 If System.IO.Directory.Exists(vBackupDirectory & "\csm_flex_files_backup") Then
                     ' Overwrite merges into the existing files folder; files absent from the
                     ' backup stay, and no reverse copy is kept.
-                    My.Computer.FileSystem.CopyDirectory(vBackupDirectory & "\csm_flex_files_backup", vDbFilesMessage, True)
+                    My.Computer.FileSystem.CopyDirectory(vBackupDirectory & "\csm_flex_files_backup", vDbFilesFolder, True)
                 ElseIf System.IO.File.Exists(vBackupDirectory & "\csm_flex_files.backup") Then
                     'just in case someone uses an old backup file(older version)
                     If System.IO.File.Exists(frmMain.gDatabasePath & "\files.sld") Then
