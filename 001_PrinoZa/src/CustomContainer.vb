@@ -10,7 +10,7 @@ Public Class CustomContainer
     ''' <summary>
     ''' Index of the selected drop-down row, or -1 when none is selected.
     ''' </summary>
-    Private sindex As Integer
+    Private sindex As Integer = -1
     Public FieldType As String
     Public Sub InitFormCode()
         CustomForm1.InitFormCode()
@@ -61,6 +61,7 @@ Public Class CustomContainer
             ' Clear also removes the columns, so they are added again here and repeated calls
             ' never stack columns.
             .Clear()
+            sindex = -1
             .FullRowSelect = True
             .GridLines = True
 
@@ -174,16 +175,17 @@ Public Class CustomContainer
         End If
         CustomForm1.UpdateSize()
         ' Offset reserves room for the settings panel below the form. Extra lets a caller reserve
-        ' it before the panel is shown. The overflow becomes the scroll range. For example, a form
-        ' of 900 with a panel of 370 in a container of 709 gives Maximum 561.
+        ' it before the panel is shown. The overflow becomes the reachable scroll range. For example, a form
+        ' of 900 with a panel of 370 in a container of 709 lets the bar reach 561.
         If CustomForm1.Height + Offset > Me.Height Or (VScrollBar1.Value <> 0 And CustomForm1.Height + Offset - Me.Height > 0) Then
             VScrollBar1.Visible = True
             If CustomForm1.Height + Offset > Me.Height Then
-                VScrollBar1.Maximum = CustomForm1.Height + Offset - Me.Height
+                VScrollBar1.Maximum = CustomForm1.Height + Offset - Me.Height + VScrollBar1.LargeChange - 1
             End If
             VScrollBar1.Minimum = 0
         Else
             VScrollBar1.Visible = False
+            VScrollBar1.Maximum = VScrollBar1.LargeChange - 1
             VScrollBar1.Value = 0
             updateScroll()
         End If
@@ -220,9 +222,9 @@ Public Class CustomContainer
         On Error Resume Next
         ReclacSize(Extra)
 
-        ' Scrolls so the current panel position sits 100 px below the top, clamped to 0..Maximum.
-        ' A position of 450 gives 350, and 60 gives 0.
-        VScrollBar1.Value = Math.Min(Math.Max(CustomForm1.CurrentPosPanel - 100, 0), VScrollBar1.Maximum)
+        ' Scrolls so the current panel position sits 100 px below the top, clamped to 0 and the
+        ' highest value the bar can reach. A position of 450 gives 350, and 60 gives 0.
+        VScrollBar1.Value = Math.Min(Math.Max(CustomForm1.CurrentPosPanel - 100, 0), VScrollBar1.Maximum - VScrollBar1.LargeChange + 1)
         updateScroll()
     End Sub
     Public Sub ScrollWheel(ByVal Value As Integer)
@@ -231,10 +233,10 @@ Public Class CustomContainer
                 If Value > 0 Then
                     ' Setting Value outside Minimum..Maximum raises an exception, so both
                     ' directions clamp instead. A positive Value scrolls down.
-                    If VScrollBar1.Value + Value <= VScrollBar1.Maximum Then
+                    If VScrollBar1.Value + Value <= VScrollBar1.Maximum - VScrollBar1.LargeChange + 1 Then
                         VScrollBar1.Value += Value
                     Else
-                        VScrollBar1.Value = VScrollBar1.Maximum
+                        VScrollBar1.Value = VScrollBar1.Maximum - VScrollBar1.LargeChange + 1
                     End If
                 End If
                 If Value < 0 Then
@@ -252,17 +254,15 @@ Public Class CustomContainer
     End Sub
     Public Sub updateScroll()
         On Error Resume Next
-        ' The form is moved only when it is taller than the container. Otherwise its Top keeps its
-        ' last value.
-        If CustomForm1.Height > Me.Height Then
+        ' The form is moved whenever its Top differs from the scroll position.
+        If CustomForm1.Top <> 0 - VScrollBar1.Value Then
             CustomForm1.Top = 0 - VScrollBar1.Value
         End If
         If pnlSettings.Visible = True Then
             pnlSettings.Top = CustomForm1.CurrentPosPanel - VScrollBar1.Value
         End If
         If lvDropDown.Visible = True Then
-            ' This uses the form's actual Top rather than the scroll value, so it follows the form
-            ' even when the shift above was skipped.
+            ' This uses the form's actual Top rather than the scroll value.
             lvDropDown.Top = CustomForm1.CurrentPosPanel2 + CustomForm1.Top
         End If
     End Sub
@@ -351,8 +351,8 @@ Public Class CustomContainer
             NumericUpDownMultiLine.Enabled = False
             chkMultiLine.Checked = False
             cmbFormat.Enabled = False
-            cmbFormat.Text = "Alphanumeric"
             cmbType.Enabled = False
+            cmbFormat.Text = "Alphanumeric"
             ' Both combos are disabled before this assignment, so the CorrectCombo run by the
             ' resulting SelectedIndexChanged returns at its first check.
             cmbType.Text = "None"
@@ -390,8 +390,8 @@ Public Class CustomContainer
             NumericUpDownMultiLine.Enabled = False
 
             cmbFormat.Enabled = False
-            cmbFormat.Text = "Decimal"
             cmbType.Enabled = False
+            cmbFormat.Text = "Decimal"
             cmbType.Text = "None"
 
         End If
