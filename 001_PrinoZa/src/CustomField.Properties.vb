@@ -33,17 +33,22 @@ Partial Public Class CustomField
                 If (src_props(i).Name = "Controls") Then
                     If Not Ctrl.Controls Is Nothing Then
                         'recursively copy over child controls (if any)
-                        For Each child As Control In Ctrl.Controls
-                            ctrl_clone.Controls.Add(CloneControl(child, ctrl_clone))
-                        Next
+                        If ctrl_clone.Controls.Count = 0 Then
+                            For Each child As Control In Ctrl.Controls
+                                ctrl_clone.Controls.Add(CloneControl(child, ctrl_clone))
+                            Next
+                        End If
 
                     End If
                     Continue For
                 End If
 
                 ' Each remaining property is copied by value as returned. A property that fails to
-                ' copy ends the whole clone, and Nothing is returned.
-                dest_props(i).SetValue(ctrl_clone, src_props(i).GetValue(Ctrl))
+                ' copy is skipped, and the rest are still copied.
+                Try
+                    dest_props(i).SetValue(ctrl_clone, src_props(i).GetValue(Ctrl))
+                Catch
+                End Try
             Next
 
             Return ctrl_clone
