@@ -15,7 +15,9 @@ Partial Public Class CustomField
             ' Image code
             Dim thisButtonImage As New Bitmap(picButtons.Width, picButtons.Height)
             ' A fresh bitmap per call clears everything drawn before.
+            Dim oldImage As Image = picButtons.Image
             picButtons.Image = thisButtonImage
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             Dim bmp As Bitmap = CType(picButtons.Image, Bitmap)
             ' Source and destination both use this control's size, so the top-left of the sprite
             ' sheet is copied unscaled as the unselected strip.
@@ -53,7 +55,9 @@ Partial Public Class CustomField
             picButtons.Image = bmp
         ElseIf Not (gEditMode = 0 And Me.button_image_list(2).visible = False) Then
             Dim thisButtonImage As New Bitmap(picButtons.Width, picButtons.Height)
+            Dim oldImage As Image = picButtons.Image
             picButtons.Image = thisButtonImage
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             ' button_image_list must reach index button_count (10). Only indices 1 to 5 get
             ' rectangles. Any other visible index keeps width 0, draws nothing and records xStart
             ' = xEnd = 0.
