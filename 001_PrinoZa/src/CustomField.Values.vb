@@ -137,7 +137,7 @@ Partial Public Class CustomField
             Next
 
             'Add to Description
-            If Not IsNothing(Description) And Len(Trim(cmbEdit.Text)) > 0 Then
+            If Not IsNothing(Description) And Len(Trim(sSearchString.ToString)) > 0 Then
                 Description &= Label1.Text & " = " & sSearchString.ToString & "<br/>"
             End If
 
@@ -179,10 +179,9 @@ Partial Public Class CustomField
 
                         Dim dDate As New Date
                         dDate = Date.Parse("1900-01-01" + " " + JStrL(dateEdit.Value.Hour) + ":" + JStrL(dateEdit.Value.Minute))
-                        ' Seconds counted from 1900-01-01 00:00 to the full picker value, date
-                        ' included, so 1900-01-01 08:30 gives 30600 and 1900-01-02 00:00 gives
-                        ' 86400.
-                        GetValue = JStrL(DateDiff(DateInterval.Second, sDate, dateEdit.Value))
+                        ' Seconds counted from 1900-01-01 00:00 to the picker's time of day, the
+                        ' date being ignored, so 08:30 gives 30600.
+                        GetValue = JStrL(DateDiff(DateInterval.Second, sDate, dDate))
                     Else
                         Dim sDate As New Date
                         sDate = Date.Parse("1900-01-01")
@@ -363,13 +362,10 @@ Partial Public Class CustomField
 
 
             'Uncheck All items First
-            If Value = "" Then
-                ' Existing checks are cleared only when the value is empty. A non-empty value only
-                ' adds checks to whatever is already checked.
-                For i As Integer = 0 To CheckedListBox1.Items.Count - 1
-                    CheckedListBox1.SetItemCheckState(i, CheckState.Unchecked)
-                Next
-            End If
+            ' Existing checks are cleared before the items in the value are checked.
+            For i As Integer = 0 To CheckedListBox1.Items.Count - 1
+                CheckedListBox1.SetItemCheckState(i, CheckState.Unchecked)
+            Next
 
 
             'Check Items that are selected
