@@ -55,6 +55,8 @@ Partial Public Class CustomField
         regions(1) = New Region()
 
         string_format.SetMeasurableCharacterRanges(character_ranges)
+        regions(0).Dispose()
+        regions(1).Dispose()
 
         ' Measure.
         regions = gr.MeasureCharacterRanges(text, _
@@ -68,6 +70,12 @@ Partial Public Class CustomField
         End If
         ' The height is the bottom edge plus one pixel. For example, a region from Y 0 with height
         ' 30 returns 31.
+        For Each rgn As Region In regions
+            rgn.Dispose()
+        Next
+        string_format.Dispose()
+        gr.Dispose()
+        frm.Dispose()
         Return bounds.Bottom + 1.0
     End Function
     Private Sub UpdateLabelPosWidth()
@@ -112,6 +120,7 @@ Partial Public Class CustomField
             End If
             txtLabel.Left = 15
             Dim lblGraphics As Graphics = Label1.CreateGraphics()
+            lblGraphics.Dispose()
             Dim layout As SizeF
             layout = New SizeF
             layout.Width = Width - WidthEnd
