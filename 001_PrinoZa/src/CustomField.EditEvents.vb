@@ -87,7 +87,7 @@ Partial Public Class CustomField
         On Error Resume Next
 
         ' A value ending in "!" marks the field urgent (red). Empty text is never urgent.
-        If nType = "Drop Down Menu" Then
+        If nType = "Text Box" Then
             If txtEdit.Text.Length > 0 Then
                 If Mid(txtEdit.Text, txtEdit.Text.Length) = "!" Then
                     IsRed = True
@@ -98,7 +98,7 @@ Partial Public Class CustomField
                 IsRed = False
             End If
 
-        ElseIf nType = "Text Box" Then
+        ElseIf nType = "Drop Down Menu" Then
             If cmbEdit.Text.Length > 0 Then
                 If Mid(cmbEdit.Text, cmbEdit.Text.Length) = "!" Then
                     IsRed = True
