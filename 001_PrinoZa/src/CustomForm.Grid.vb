@@ -352,7 +352,7 @@ Partial Public Class CustomForm
 
             ' Only fields with a rule react, and only when the sender is the field the rule names.
             ' Other fields keep their current visibility.
-            If Not IsNothing(cstField(i).VisibleIf) And cstField(i).VisibleIf.Length > 0 And cstField(i).VisibleIf <> "0" Then
+            If Not IsNothing(cstField(i).VisibleIf) AndAlso cstField(i).VisibleIf.Length > 0 AndAlso cstField(i).VisibleIf <> "0" Then
                 Dim BS As Integer
                 Dim NFT As String
                 Dim nDV As String
@@ -465,7 +465,7 @@ Partial Public Class CustomForm
 
         For i = 0 To nNum - 1
             ' Every field with the current field's ID gets the type, not only the first one.
-            If cstField(i).ID = nCurrentField.ID Then 'try to match codes
+            If Not IsNothing(nCurrentField) AndAlso cstField(i).ID = nCurrentField.ID Then 'try to match codes
                 cstField(i).cmbEdit.Text = Type
             End If
         Next
