@@ -429,7 +429,7 @@ Partial Public Class CustomForm
                     DataGridView1.Rows(gGridRowIndex).Cells(j).Value = nValue
 
                     ' A division result written as NaN or Infinity is shown as an empty cell.
-                    If DataGridView1.Rows(gGridRowIndex).Cells(j).Value = "NaN" Or DataGridView1.Rows(gGridRowIndex).Cells(j).Value = "Infinity" Then
+                    If DataGridView1.Rows(gGridRowIndex).Cells(j).Value = "NaN" Or DataGridView1.Rows(gGridRowIndex).Cells(j).Value = "Infinity" Or DataGridView1.Rows(gGridRowIndex).Cells(j).Value = "-Infinity" Then
                         DataGridView1.Rows(gGridRowIndex).Cells(j).Value = ""
                     End If
 

@@ -587,7 +587,7 @@ Partial Public Class CustomForm
 
         ' NaN and Infinity, for example from dividing by a zero cell, are blanked rather than
         ' shown.
-        If nText = "NaN" Or nText = "Infinity" Then
+        If nText = "NaN" Or nText = "Infinity" Or nText = "-Infinity" Then
             nText = ""
         End If
 

@@ -108,9 +108,9 @@ Partial Public Class CustomForm
                             For n As Integer = 0 To DataGridView1.Columns.Count - 1
                                 If (xFName = DataGridView1.Columns(n).Tag) Then
                                     nField.Add(n)
+                                    cName.Add(LoadFieldKey(cstField(i).ID, 17091, "TotalCalc", -1))
                                 End If
                             Next
-                            cName.Add(LoadFieldKey(cstField(i).ID, 17091, "TotalCalc", -1))
                         End If
                     End If
                 Next
@@ -169,7 +169,7 @@ Partial Public Class CustomForm
                             xName = JStrD(HcCalc.evaluate(CalcField, bv))
                             ' A division by a zero subtotal would otherwise show as NaN or
                             ' Infinity.
-                            If (xName = "NaN" Or xName = "Infinity") Then xName = "0.0"
+                            If (xName = "NaN" Or xName = "Infinity" Or xName = "-Infinity") Then xName = "0.0"
                             DataGridView1.Rows(Col).Cells(Cc).Value = xName
                             T1.Total(Cc) = Val(xName)
                         End If
