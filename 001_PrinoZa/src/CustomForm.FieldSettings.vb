@@ -313,19 +313,19 @@ Partial Public Class CustomForm
         For j = 0 To FieldCount - 1
             nValue = LoadFieldKey(cstField(j).ID, 65172, "FieldName", -1)
 
-            ' Keeps the earliest position at which any field name appears. Each time an earlier
-            ' match is found, the text is cut to start just after that name. This is how the
+            ' Keeps the earliest position at which any field name appears. Once every name has
+            ' been checked, the text is cut to start just after that name. This is how the
             ' caller's While loop consumes the string.
             Imin = Math.Min(InStr(StrTotal, nValue), nMin)
             If (Imin > 0) And (Imin < nMin) Then
                 nMin = Imin
                 nIndex = j
-                StrTotal = Mid(StrTotal, Imin + Len(nValue))
                 nReturn = nValue
             End If
         Next j
 
         If nIndex <> -1 Then
+            StrTotal = Mid(StrTotal, nMin + Len(nReturn))
             Return nReturn
         Else
             Return ""
