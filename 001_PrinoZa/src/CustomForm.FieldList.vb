@@ -375,7 +375,7 @@ Partial Public Class CustomForm
             FindMinMaxOrder(oRgMax, oRgMin, isRT, oIdxMax)
 
             Dim tmpindexList As New List(Of Integer)
-            For nOrder As Integer = oRgMin To 0 Step -1
+            For nOrder As Integer = oRgMin To oRgMax Step -1
                 oIdx = FindIndexFromOrder(nOrder, isRT, ecount)
                 If oIdx >= 0 Then
 
@@ -597,9 +597,9 @@ Partial Public Class CustomForm
         mMerged = False
         mNewCount = CInt(Val(cfdatabase.LoadFieldKey(-1, 21230, "glbField_Count", -1)))
         mMinOrder = 0
-        ' Each pass overwrites mMinOrder, so it ends as min(Order of the last added field, 0).
+        ' Each pass keeps the smaller value, so it ends as min(lowest Order of the added fields, 0).
         For j As Long = mNewCount - mAdded To mNewCount - 1
-            mMinOrder = CLng(Math.Min(Val(cfdatabase.LoadFieldKey(j, 13869, "Order", -1)), 0))
+            mMinOrder = CLng(Math.Min(Val(cfdatabase.LoadFieldKey(j, 13869, "Order", -1)), mMinOrder))
         Next
         mIndex = cfdatabase.TempForm.fList.FindNextListIndex(mCount, mNewCount)
         If mIndex <> -1 Then
@@ -622,15 +622,17 @@ Partial Public Class CustomForm
 
     Public Sub DeleteFieldFromList(ByVal FieldName As String)
         On Error Resume Next
-        Dim mID As Long
+        Dim mID As Long = -1
         For i As Integer = 0 To FieldCount - 1
             If LoadFieldKey(i, 65172, "FieldName", -1) = FieldName Then
-                mID = cstField(i).ID
+                mID = i
             End If
         Next
         Dim mCount As Integer = LoadFieldKey(-1, 21230, "glbField_Count", -1)
-        DeleteListItem(mID, "")
-        ActualCount -= 1
+        If mID <> -1 Then
+            DeleteListItem(mID, "")
+            ActualCount -= 1
+        End If
     End Sub
 
     Public Sub SaveDropDownList()
