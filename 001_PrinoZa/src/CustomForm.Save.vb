@@ -95,7 +95,6 @@ Partial Public Class CustomForm
                             InputAdd(DataGridView1.Rows(i).Cells(j).Value, DataGridView1.Columns(j).Tag)
                         End If
                     Next
-                End If
                 If FormType >= 2 Then 'service form
                     If CurrentTable() <> "tgservice" Then InputAdd(JStrL(GroupID), "group_id")
                     If ID = 0 Then
@@ -119,6 +118,7 @@ Partial Public Class CustomForm
                     InputUpdate(GenerateID(), True)
                 Else
                     InputUpdate(0)
+                End If
                 End If
             Next
 
