@@ -280,6 +280,8 @@ Partial Public Class CustomForm
                         CheckedValue = "disabled=""disabled"" checked=""true"""
                     ElseIf f5 = "0.00" Then
                         CheckedValue = "disabled=""disabled"""
+                    Else
+                        CheckedValue = ""
                     End If
                     If t2 Then HTML = HTML & "<br />"
 
@@ -353,8 +355,15 @@ Partial Public Class CustomForm
             If RightSide = False And t3 = False Then
                 t3 = True
                 RightSide = True
+                FindMinMaxOrder(f, u, RightSide, c)
+                t14 = u
             End If
         Loop While t3
+        If b3 Then
+            cGroup = 0
+            f8 = False
+            tableEnd = False
+        End If
         For c = 1 To cGroup
             HTML = HTML & "</td></tr>"
             HTML = HTML & "</table>"
