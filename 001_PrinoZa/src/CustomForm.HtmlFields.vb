@@ -85,6 +85,8 @@ Partial Public Class CustomForm
                             ICO = "disabled=""disabled"" checked=""true"""
                         ElseIf LabelValue = "0.00" Then
                             ICO = "disabled=""disabled"""
+                        Else
+                            ICO = ""
                         End If
 
                         If BR Then
@@ -357,6 +359,8 @@ Partial Public Class CustomForm
                             ICO = "disabled=""disabled"" checked=""true"""
                         ElseIf LabelValue = "0.00" Then
                             ICO = "disabled=""disabled"""
+                        Else
+                            ICO = ""
                         End If
 
                         ' A break goes before a group only when something was written before it,
@@ -562,10 +566,10 @@ Partial Public Class CustomForm
 
             If F = "Total" Or F = "Decimal" Or cstField(I).Type = "Check Box" Or cstField(I).Type = "Start Group" Then
                 Fields(FC).Name = LoadFieldKey(cstField(I).ID, 23645, "LabelName", -1)
-                Fields(FC).DSS_RefFieldName = LoadFieldKey(I, 11238, "DSS_RefFieldName", -1)
-                Fields(FC).DSS_RefFieldType = LoadFieldKey(I, 50951, "DSS_RefFieldType", -1)
-                Fields(FC).VisibleIf = LoadFieldKey(I, 18711, "VisibleIf", -1)
-                Fields(FC).OnChangeUpdateForm = LoadFieldKey(I, 8064, "OnChangeUpdateForm", -1)
+                Fields(FC).DSS_RefFieldName = LoadFieldKey(cstField(I).ID, 11238, "DSS_RefFieldName", -1)
+                Fields(FC).DSS_RefFieldType = LoadFieldKey(cstField(I).ID, 50951, "DSS_RefFieldType", -1)
+                Fields(FC).VisibleIf = LoadFieldKey(cstField(I).ID, 18711, "VisibleIf", -1)
+                Fields(FC).OnChangeUpdateForm = LoadFieldKey(cstField(I).ID, 8064, "OnChangeUpdateForm", -1)
                 Fields(FC).IDCode = LoadFieldKey(cstField(I).ID, 65172, "FieldName", -1)
                 FC = FC + 1
             End If
@@ -602,8 +606,8 @@ Partial Public Class CustomForm
                 Fields(FC).Name = FixLabel(LoadFieldKey(cstField(I).ID, 23645, "LabelName", -1))
                 Fields(FC).DSS_RefFieldName = FixLabel(LoadFieldKey(cstField(I).ID, 11238, "DSS_RefFieldName", -1))
                 Fields(FC).DSS_RefFieldType = LoadFieldKey(cstField(I).ID, 50951, "DSS_RefFieldType", -1)
-                Fields(FC).VisibleIf = LoadFieldKey(I, 18711, "VisibleIf", -1)
-                Fields(FC).OnChangeUpdateForm = LoadFieldKey(I, 8064, "OnChangeUpdateForm", -1)
+                Fields(FC).VisibleIf = LoadFieldKey(cstField(I).ID, 18711, "VisibleIf", -1)
+                Fields(FC).OnChangeUpdateForm = LoadFieldKey(cstField(I).ID, 8064, "OnChangeUpdateForm", -1)
                 Fields(FC).IDCode = LoadFieldKey(cstField(I).ID, 65172, "FieldName", -1)
                 FC = FC + 1
             End If
