@@ -135,12 +135,14 @@ Partial Public Class CustomForm
         Dim addr As String
         Dim x As Integer
         Dim break As Long
+        Dim p As Long
         break = -1
+        pos = 0
         For x = 0 To 9
-            pos = InStr(Value, (JStrL(x)))
-            If pos > 0 Then
+            p = InStr(Value, (JStrL(x)))
+            If p > 0 And (pos = 0 Or p < pos) Then
+                pos = p
                 break = x
-                Exit For
             End If
         Next
         If break >= 0 Then 'is a number
