@@ -285,9 +285,8 @@ Partial Public Class CustomForm
     End Sub
 
     Sub SaveToCache(ByVal IDCode As String)
-        ' Any failing statement is skipped and the next one runs, so a failed copy or load still
-        ' leaves the method running.
-        On Error Resume Next
+        ' A failing statement raises to the caller, so a failed copy or load is not cached.
+        On Error GoTo 0
         Dim g As Int32
         Dim DF As DatabaseForm
         For g = 0 To gListForm.Count - 1
@@ -328,12 +327,13 @@ Partial Public Class CustomForm
     Sub SetClientForm()
         On Error Resume Next
         Dim g As Int32
-        ' The flag is set even when no "tclientdetails" entry exists. In that case nFormCachIndex
-        ' keeps whatever value it held before.
-        nReadFromCacheList = True
+        ' The flag is set only when a "tclientdetails" entry exists and nFormCachIndex points
+        ' at it.
+        nReadFromCacheList = False
         For g = 0 To gListForm.Count - 1
             If gListForm(g).IDCode = "tclientdetails" Then
                 nFormCachIndex = g
+                nReadFromCacheList = True
                 Exit For
             End If
         Next
