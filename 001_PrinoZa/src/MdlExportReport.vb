@@ -44,6 +44,7 @@ ErrorHandler:
                     Exit For
                 End If
             Next
+            regKeyAppRoot.Close()
         End If
         Return Value
     End Function
