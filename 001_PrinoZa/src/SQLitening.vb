@@ -90,17 +90,16 @@ Public Class SQLitening
     End Function
 
     ''' <summary>
-    ''' Returns True when neither native call throws; the values the native calls return do not
-    ''' change the result.
+    ''' Returns True when neither native call throws and both native calls return zero.
     ''' </summary>
     Public Function connect(ByVal Server As String, ByVal port As Integer, ByVal connectionMode As String, ByVal Database As String, ByVal DBMode As String) As Boolean
         Try
             ' With three arguments, this resolves to the private overload, which appends another
             ' null character to the mode.
             Handle = connect(Server, port, connectionMode + Chr(0))
-            Handle = openDB(Database, DBMode + Chr(0))
+            If Handle = 0 Then Handle = openDB(Database, DBMode + Chr(0))
 
-            isconnected = True
+            isconnected = (Handle = 0)
         Catch ex As Exception
             isconnected = False
             Return False
@@ -119,7 +118,10 @@ Public Class SQLitening
         Dim dt = New DataTable()
         Dim iter As Integer
         ' Results are read from set number 0, which the row loop below also reads.
-        slsSel(Statement, 0, rsMode)
+        Dim selResult As Integer = slsSel(Statement, 0, rsMode)
+        If selResult <> 0 Then
+            Throw New Exception("query failed, error " & selResult.ToString())
+        End If
         Dim colcount As Integer = slsGetColumnCount(0)
         ' The array holds one slot per column, for example three columns give indices 0 to 2. A
         ' column count of zero gives an empty array.
@@ -134,14 +136,14 @@ Public Class SQLitening
                 ' Columns are added only on the first row; later rows must have the same column
                 ' count, or Rows.Add will not line up.
                 If iter = 1 Then
-                    dt.Columns.Add(slsGetColumnName(i, 1))
+                    dt.Columns.Add(slsGetColumnName(i, 0))
                 End If
                 ' An empty field and a null field both end up as "" in the table, so callers
                 ' cannot tell them apart.
-                If GetField(slsGetColumnName(i, 1)) = "" Then
+                If GetField(slsGetColumnName(i, 0)) = "" Then
                     fields(i - 1) = ""    'sets content to blank instead of null
                 Else
-                    fields(i - 1) = GetField(slsGetColumnName(i, 1).ToString).ToString
+                    fields(i - 1) = GetField(slsGetColumnName(i, 0).ToString).ToString
                 End If
             Next
             ' Rows.Add copies the array values into a new row, so reusing the same array for the
