@@ -87,7 +87,7 @@ Public Class frmAccessLevels
         ' On Error Resume Next
 
         ' Check
-        If UCase(Mid(txtAccessLevelName.Text, 1, 5)) = "ADMIN" Then
+        If UCase(Mid(Trim(txtAccessLevelName.Text), 1, 5)) = "ADMIN" Then
             MsgBox("This Access Level Name is reserved.")
             Exit Sub
         End If
@@ -210,10 +210,9 @@ Public Class frmAccessLevels
         End If
 
         Dim nActiveTaxCode As String = lstAccessLevel.SelectedItem.ToString()
-        ' FindStringExact maps the shown text back to an nList index. This works because
-        ' RefreshList adds list items in the same order it fills nList. It returns the first match
-        ' and ignores case.
-        Dim nIndex As Integer = lstAccessLevel.FindStringExact(nActiveTaxCode)
+        ' SelectedIndex maps the selection to an nList index. This works because
+        ' RefreshList adds list items in the same order it fills nList.
+        Dim nIndex As Integer = lstAccessLevel.SelectedIndex
 
         If nIndex > -1 Then
             If gOfficial = 1 Then Me.Text = "ID=" + JStrL(nList(nIndex).ID)
@@ -261,8 +260,9 @@ Public Class frmAccessLevels
         ' On Error Resume Next
 
         ' Find Access Level Active
+        If IsNothing(lstAccessLevel.SelectedItem) Then Exit Sub
         Dim nActiveTaxCodeText As String = lstAccessLevel.SelectedItem.ToString()
-        Dim nActiveTaxCodeIndex As Integer = lstAccessLevel.FindStringExact(nActiveTaxCodeText)
+        Dim nActiveTaxCodeIndex As Integer = lstAccessLevel.SelectedIndex
         If nActiveTaxCodeIndex = -1 Then Exit Sub
 
         If btnDelete.Text = "Delete" Then
@@ -335,8 +335,9 @@ Public Class frmAccessLevels
         Dim nNeedComa As Boolean = False
 
         ' Find Access Level Active
+        If IsNothing(lstAccessLevel.SelectedItem) Then Exit Sub
         Dim nActiveTaxCodeText As String = lstAccessLevel.SelectedItem.ToString()
-        Dim nActiveTaxCodeIndex As Integer = lstAccessLevel.FindStringExact(nActiveTaxCodeText)
+        Dim nActiveTaxCodeIndex As Integer = lstAccessLevel.SelectedIndex
         If nActiveTaxCodeIndex = -1 Then Exit Sub
 
         nList(nActiveTaxCodeIndex).Data = ""
