@@ -50,7 +50,7 @@ Public Class frmAdjustments
         objListView.Columns.Add("Debit", 100)
         objListView.Columns.Add("Credit", 100)
 
-        SelQuery("SELECT * FROM tadjustments  ORDER by date", 0, 0, True)
+        SelQuery("SELECT * FROM tadjustments WHERE resource='" + InputEncrypt(ResourceName, 1, False) + "' ORDER by date", 0, 0, True)
         Do While slsGetRow(0)
             objListItem = New ListViewItem
             ' The ID must stay in the first column, because the selection handler reads
@@ -183,6 +183,11 @@ Public Class frmAdjustments
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         '
         On Error Resume Next
+        '
+        If Not IsNumeric(txtQuantity.Text) Then
+            MsgBox("Please enter a valid quantity.")
+            Exit Sub
+        End If
         '
         btnAdd.Enabled = True
 
