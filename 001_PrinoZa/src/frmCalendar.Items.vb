@@ -13,13 +13,15 @@ Partial Public Class frmCalendar
         Dim tmpDate As Date
         Dim k As Integer = 0
         If Update = True Then
+            k = -1
             For i = 0 To DataGridView1.Rows.Count - 1
-                ' If no row carries the ID, k stays 0 and the top row is rewritten.
+                ' If no row carries the ID, no row is rewritten.
                 If Val(DataGridView1.Rows(i).Tag) = newitem.ID Then
                     k = i
                     Exit For
                 End If
             Next
+            If k < 0 Then Exit Sub
         End If
         tmpNow = Date.Now
         ' tmpThen is midnight at the start of today. At 14:30, an item starting yesterday at 23:00
@@ -324,10 +326,10 @@ Partial Public Class frmCalendar
                 tmpDate = DateAdd(DateInterval.Day, 14, tmpDate)
             ElseIf lst(i).Repeat = 4 Then 'Each Month
                 ' DateAdd clamps to the last day of a shorter month, and each copy is built from
-                ' the previous one, so a series that starts on Jan 31 runs Feb 28, Mar 28, Apr 28
-                ' and stays on the 28th from then on.
-                fromDate = DateAdd(DateInterval.Month, 1, fromDate)
-                tmpDate = DateAdd(DateInterval.Month, 1, tmpDate)
+                ' the source, so a series that starts on Jan 31 runs Feb 28, Mar 31, Apr 30
+                ' and keeps its original day wherever the month allows.
+                fromDate = DateAdd(DateInterval.Month, j, calsource.StartDate)
+                tmpDate = DateAdd(DateInterval.Month, j, calsource.EndDate)
             Else 'Each Year
                 fromDate = DateAdd(DateInterval.Year, 1, fromDate)
                 tmpDate = DateAdd(DateInterval.Year, 1, tmpDate)
