@@ -380,12 +380,12 @@ Partial Public Class frmCalendar
             End If
         ElseIf nCalendarScale = 3 Then
             nInterval = 15
-            If timeValue.Hour >= 1 Or timeValue.Minute >= 30 Then
+            If timeValue.Hour >= 1 Or timeValue.Minute >= 15 Then
                 timeValue = DateAdd(DateInterval.Minute, 0 - nInterval, timeValue)
             End If
         ElseIf nCalendarScale = 6 Then
             nInterval = 20
-            If timeValue.Hour >= 1 Or timeValue.Minute >= 30 Then
+            If timeValue.Hour >= 1 Or timeValue.Minute >= 20 Then
                 timeValue = DateAdd(DateInterval.Minute, 0 - nInterval, timeValue)
             End If
         ElseIf nCalendarScale = 4 Then
@@ -419,7 +419,7 @@ Partial Public Class frmCalendar
         ' hour only.
         DontScroll = True
         Time = Replace(Time, ":", ".")
-        VScrollBar1.Value = Val(Time)
+        VScrollBar1.Value = Int(Val(Time))
         DontScroll = False
 
     End Sub
@@ -440,7 +440,7 @@ Partial Public Class frmCalendar
             CurrentListItem.StartTime = NewListItem.StartTime
             CurrentListItem.EndTime = NewListItem.EndTime
 
-            For nCount = 0 To lst.Count
+            For nCount = 0 To _items.Count - 1
                 If _items(nCount).Tag = CurrentItem.Tag Then
                     _items(nCount) = CurrentItem
                     Exit For
