@@ -258,7 +258,7 @@ Partial Public Class frmCalendar
 
             ' Selecting fires before the switch, so SelectedIndex here is still the tab being
             ' left, not e.TabPageIndex.
-            If TabControl1.SelectedIndex = 0 And TabControl2.SelectedIndex = 2 Then
+            If e.TabPageIndex = 0 And TabControl2.SelectedIndex = 2 Then
                 TabControl2.SelectedIndex = 1
             End If
 
@@ -345,7 +345,7 @@ Partial Public Class frmCalendar
                         lvList.Items(ii).Selected = False
                     End If
                 Next
-                lvLocation.Select()
+                lvList.Select()
 
                 ListIndexChange()
 
