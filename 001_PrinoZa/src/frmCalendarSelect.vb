@@ -195,7 +195,12 @@ Public Class frmCalendarSelect
     End Sub
 
     Private Sub chkUsers_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles chkUsers.ItemCheck
-
+        ' If checking ALL, check them all
+        If e.Index = 0 AndAlso e.NewValue = CheckState.Checked Then
+            For i As Integer = 1 To chkUsers.Items.Count - 1
+                chkUsers.SetItemCheckState(i, CheckState.Checked)
+            Next
+        End If
     End Sub
 
     ''' <summary>
