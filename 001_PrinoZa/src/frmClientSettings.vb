@@ -36,7 +36,7 @@ Public Class frmClientSettings
 
         TC.Name = UCase(txtClientType.Text)
         ' The three built-in names get fixed IDs 1 to 3; any other name gets 100 plus the current
-        ' count, so with two existing types the new one gets 102.
+        ' count, raised above any existing ID, so with two existing types the new one gets at least 102.
         If TC.Name = "CLIENT" Then
             TC.ID = 1
         ElseIf TC.Name = "ORGANIZATION" Then
@@ -45,6 +45,9 @@ Public Class frmClientSettings
             TC.ID = 3
         Else
             TC.ID = 100 + nClientType.Count
+            For i = 0 To nClientType.Count - 1
+                If nClientType(i).ID >= TC.ID Then TC.ID = nClientType(i).ID + 1
+            Next
         End If
         ' The new entry takes the next free slot, after the last one.
         TC.i = nClientType.Count
