@@ -28,11 +28,13 @@ Public Class frmCloneRecords
         ' "[ALL]" must stay at index 0. The rest of the code treats index 0 as all clients and
         ' indexes 1 onward as single clients.
         chkClients.Items.Add("[ALL]")
-        SelQuery("SELECT id,f_c4f58ac347409,f_c4f58b67f8629 FROM tclientdetails WHERE " + TempQuery)
-        Do While slsGetRow()
-            CaseID = InputGet("id")
-            chkClients.Items.Add(JStrL(CaseID) + "  " + InputGet("f_c4f58ac347409", 1) + "  " + InputGet("f_c4f58b67f8629", 1))
-        Loop
+        If ListCaseID.Count > 0 Then
+            SelQuery("SELECT id,f_c4f58ac347409,f_c4f58b67f8629 FROM tclientdetails WHERE " + TempQuery)
+            Do While slsGetRow()
+                CaseID = InputGet("id")
+                chkClients.Items.Add(JStrL(CaseID) + "  " + InputGet("f_c4f58ac347409", 1) + "  " + InputGet("f_c4f58b67f8629", 1))
+            Loop
+        End If
 
         chkClients.SetItemCheckState(0, CheckState.Checked)
 
