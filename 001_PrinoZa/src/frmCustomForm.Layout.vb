@@ -49,14 +49,14 @@ Partial Public Class frmCustomForm
             End If
             Me.ButtonPrint.Visible = True
         End If
-        ' This runs after the FormType check and overrides its ButtonPrint setting; only the
-        ' IDCode check near the end hides the button again.
+        ' This runs after the FormType check; edit mode hides ButtonPrint, type 3 forms keep it
+        ' hidden, and the IDCode check near the end hides the button again.
         If gEditMode = 1 Then
             Me.ButtonPrint.Visible = False
             lblAge.Visible = True
             txtAgeBrackets.Visible = True
         Else
-            Me.ButtonPrint.Visible = True
+            Me.ButtonPrint.Visible = (Me.CustomContainer1.CustomForm1.FormType <> 3)
             lblAge.Visible = False
             txtAgeBrackets.Visible = False
         End If
