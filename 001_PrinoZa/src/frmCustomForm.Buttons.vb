@@ -30,8 +30,8 @@ Partial Public Class frmCustomForm
 
             SplitContainer1.Panel1.Visible = True
             ' The splitter is moved only when the container is taller than 400. Otherwise
-            ' Me.Height - 400 could give a distance the splitter cannot take.
-            If SplitContainer1.Height > 400 Then SplitContainer1.SplitterDistance = Me.Height - 400
+            ' SplitContainer1.Height - 400 could give a distance the splitter cannot take.
+            If SplitContainer1.Height > 400 Then SplitContainer1.SplitterDistance = SplitContainer1.Height - 400
             ' btnAdd's caption depends on the mode shown by btnModify. It reads "Save" when
             ' editing is allowed and "Close" otherwise.
             If btnModify.Text = "Modify" Then btnAdd.Text = "Save" Else btnAdd.Text = "Close"

@@ -464,9 +464,9 @@ Partial Public Class frmCustomForm
         ' Text or a value below 1 takes the single-save path.
         Dim nPoint As Integer = Val(txtDuplicate.Text)
         If nPoint > 10 Then
-            ' Declining returns True without saving and leaves the duplicate fields visible.
+            ' Declining returns False without saving and leaves the duplicate fields visible.
             If MsgBox("Are you sure you want to duplicate this record " & JStrL(nPoint) & " times.", vbYesNo) = vbNo Then
-                Return True
+                Return False
             End If
         End If
 
@@ -499,9 +499,13 @@ Partial Public Class frmCustomForm
                 UpdateList()
             End If
             WaitCursor(False)
+            If Not bPoint Then
+                Return False
+            End If
         Else
-
-            If CustomContainer1.CustomForm1.Save = True Then
+            Dim bSaved As Boolean = False
+            bSaved = CustomContainer1.CustomForm1.Save
+            If bSaved = True Then
                 WaitCursor(True)
                 nSharedPrev = chkShareWithRealted.Checked
                 Saved = True
@@ -572,7 +576,7 @@ Partial Public Class frmCustomForm
             ' This leaves 400 pixels below the splitter, and only when the container is taller
             ' than that.
             If SplitContainer1.Height > 400 Then
-                SplitContainer1.SplitterDistance = Me.Height - 400
+                SplitContainer1.SplitterDistance = SplitContainer1.Height - 400
             End If
             CustomContainer1.CustomForm1.UpdateGroup()
 
