@@ -774,7 +774,7 @@ Partial Public Class frmCustomForm
             pnlReason.Left = cmbReasonsForAssistance.Left
 
             'Uncheck
-            For i = 1 To CheckedListBoxReasonsForAssistance.Items.Count - 1
+            For i = 0 To CheckedListBoxReasonsForAssistance.Items.Count - 1
                 CheckedListBoxReasonsForAssistance.SetItemCheckState(i, CheckState.Unchecked)
             Next
 
