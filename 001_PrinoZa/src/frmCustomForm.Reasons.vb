@@ -208,8 +208,8 @@ Partial Public Class frmCustomForm
     End Sub
 
     Private Sub chkGroupClients_CheckedChanged(sender As Object, e As EventArgs) Handles chkGroupClients.CheckedChanged
-        ' In edit mode -1, ticking Group forces Generic on and Client off.
-        If gEditMode = -1 And chkGroup.Checked Then
+        ' In edit mode -1, ticking Group Clients forces Generic on and Client off.
+        If gEditMode = -1 And chkGroupClients.Checked Then
             chkClient.Checked = False
             chkGeneric.Checked = True
         End If
