@@ -36,8 +36,8 @@ Public Class frmCustomReportOptions
             If tempForm.LoadFieldKey(-1, 33439, "glbShowGrid", -1) <> "1" Then
                 chkFields.Items.Add("[" & formName & "]")
                 nArray.Add(idCode)
-                ' A form entry is ticked when its idcode occurs anywhere in the saved string.
-                If InStr(gCustomReportFields, idCode) > 0 Then
+                ' A form entry is ticked when its idcode is one of the entries in the saved string.
+                If InStr("," & gCustomReportFields, "," & idCode & ",") > 0 Then
                     chkFields.SetItemChecked(nArray.Count - 1, True)
                 End If
 
@@ -48,7 +48,7 @@ Public Class frmCustomReportOptions
                         labelName = CStr(tempForm.LoadFieldKey(i, 23645, "LabelName", -1))
                         chkFields.Items.Add("[" & formName & "] " & labelName)
                         nArray.Add(idCode + "." + tempForm.LoadFieldKey(i, 65172, "FieldName", -1))
-                        If InStr(gCustomReportFields, nArray(nArray.Count - 1)) > 0 Then
+                        If InStr("," & gCustomReportFields, "," & nArray(nArray.Count - 1) & ",") > 0 Then
                             chkFields.SetItemChecked(nArray.Count - 1, True)
                         End If
                     End If

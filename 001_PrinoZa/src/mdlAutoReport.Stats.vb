@@ -644,7 +644,7 @@ Partial Module mdlAutoReport
                                         encQSideField = pForm & "." & fieldName
 
                                 End Select
-                                If IsNothing(nList) And (InStr(sID, fieldName) > 0 Or G > 0) Or Not IsNothing(nList) And InStr(gCustomReportFields, encQSideField) > 0 Then
+                                If IsNothing(nList) And (InStr(sID, fieldName) > 0 Or G > 0) Or Not IsNothing(nList) And InStr("," & gCustomReportFields, "," & encQSideField & ",") > 0 Then
                                     rpt = forms(fieldIndex).LoadFieldKey(fieldPos, &H1275, "FieldType")
                                     Dim relFormat As String = forms(fieldIndex).LoadFieldKey(fieldPos, &HEBFB, "Format")
                                     'make a list for each list item
