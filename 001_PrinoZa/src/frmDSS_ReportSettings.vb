@@ -146,13 +146,13 @@ Public Class frmDSS_ReportSettings
         End If
 
         gDeIdentifyALLClients = chkDeIdentify.Checked
-        ' The month of StartDate picks the half-year, but its day is kept. A start on day 5 of
-        ' month 8 gives a period from "<year>-07-05" to "<year>-12-31".
+        ' The month of StartDate picks the half-year, which starts on the 1st. A start on day 5 of
+        ' month 8 gives a period from "<year>-07-01" to "<year>-12-31".
         If StartDate.Value.Month >= 1 And StartDate.Value.Month <= 6 Then
-            gReportStartReportPeriodDate = StartDate.Value.Year.ToString & "-01-" & StartDate.Value.Day.ToString("D2")
+            gReportStartReportPeriodDate = StartDate.Value.Year.ToString & "-01-01"
             gReportEndReportPeriodDate = StartDate.Value.Year.ToString & "-06-30"
         Else
-            gReportStartReportPeriodDate = StartDate.Value.Year.ToString & "-07-" & StartDate.Value.Day.ToString("D2")
+            gReportStartReportPeriodDate = StartDate.Value.Year.ToString & "-07-01"
             gReportEndReportPeriodDate = StartDate.Value.Year.ToString & "-12-31"
         End If
 
