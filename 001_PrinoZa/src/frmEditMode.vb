@@ -348,7 +348,7 @@ Public Class frmEditMode
                 Next
                 ChangeSelectColor = True
 
-                If (Val(DataGridView1.Rows(nRow).Cells(0).Value) = SelectedClientID) Then
+                If (Val(DataGridView1.Rows(nRow).Cells(3).Value) = SelectedClientID) Then
                     DataGridView1.CurrentCell = DataGridView1(0, nRow)
                 End If
             End While
@@ -1227,7 +1227,7 @@ Public Class frmEditMode
                     End If
                     InputAdd(DateConvertBackDT(DataGridView1.Rows(i).Cells(y).Value, 1, isDOB), DataGridView1.Columns(y).Tag, FL_Client.IsEncryptedName(DataGridView1.Columns(y).Tag), False)
                 ElseIf ColType(y) = "[Time]" Then
-                    InputAdd(DateConvertBackDT(DataGridView1.Rows(i).Cells(y).Value, 2, True), DataGridView1.Columns(y).Tag, FL_Client.IsEncryptedName(DataGridView1.Columns(y).Tag), False)
+                    InputAdd(DateConvertBackDT(DataGridView1.Rows(i).Cells(y).Value, 2, False), DataGridView1.Columns(y).Tag, FL_Client.IsEncryptedName(DataGridView1.Columns(y).Tag), False)
                 ElseIf ColType(y) = "[CheckBox]" Then
                     If Not IsNothing(DataGridView1.Rows(i).Cells(y).Value) Then
 
@@ -1482,7 +1482,7 @@ Public Class frmEditMode
 
         ExeQuery("DELETE FROM " & ServiceIDCode & " WHERE id='" & JStrL(nID) & "'", 0)
         WriteLog("DELETE", "Service Record", SelectedClientID, nGroupID)
-        If GetTotal(ServiceIDCode & " WHERE group_id='" & JStrL(nGroupID) & "'", 0, 0, True) <= 1 Then
+        If GetTotal(ServiceIDCode & " WHERE group_id='" & JStrL(nGroupID) & "'", 0, 0, True) <= 0 Then
             ExeQuery("DELETE FROM tgservice WHERE id='" & JStrL(nGroupID) & "'", 0)
         End If
         DataGridView2.Rows.RemoveAt(DataGridView2.SelectedCells(0).RowIndex)
@@ -1513,7 +1513,9 @@ Public Class frmEditMode
         DataGridView2.Rows(0).Cells(0).Value = GenerateServiceID()
         DataGridView2.Rows(0).Cells(1).Value = "NEW"
         DataGridView2.Rows(0).Cells(2).Value = JStrL(SelectedClientID)
-        DataGridView2.Rows(0).Cells(3).Value = DateConvert(DateTimeNow)
+        For c As Integer = 0 To DataGridView2.Columns.Count - 1
+            If DataGridView2.Columns(c).Tag = "date" Then DataGridView2.Rows(0).Cells(c).Value = DateConvert(DateTimeNow)
+        Next
 
         SaveServices(0, 0)
         UpdateCount()
@@ -1534,7 +1536,9 @@ Public Class frmEditMode
         DataGridView2.Rows(i).Cells(0).Value = DataGridView2.Rows(i + 1).Cells(0).Value
         DataGridView2.Rows(i).Cells(1).Value = "NEW"
         DataGridView2.Rows(i).Cells(2).Value = DataGridView2.Rows(i + 1).Cells(2).Value
-        DataGridView2.Rows(i).Cells(3).Value = DateConvert(DateTimeNow)
+        For c As Integer = 0 To DataGridView2.Columns.Count - 1
+            If DataGridView2.Columns(c).Tag = "date" Then DataGridView2.Rows(i).Cells(c).Value = DateConvert(DateTimeNow)
+        Next
 
         SaveServices(0, i)
         UpdateCount()
