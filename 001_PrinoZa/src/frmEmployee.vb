@@ -108,7 +108,10 @@ Cont:
             If retval = MsgBoxResult.Yes Then
                 If nDoSave = 2 Then
                     SavePasswordChange()
+                    If nDoSave > 0 Then e.Cancel = True
                     Exit Sub
+                ElseIf gEmployeeMode <> 2 Then
+                    e.Cancel = Not SaveUser()
                 End If
             End If
         End If
@@ -201,7 +204,7 @@ Cont:
         Dim bNewUser As Boolean = False
 
         Dim i As Integer
-        On Error Resume Next
+        On Error GoTo SaveUserErr
 
         If txtUsername.Text = "admin999" Then   'SPECIAL SECRET USER
             MsgBox("Invalid Username.")
@@ -331,6 +334,9 @@ Cont:
             WriteLog("MODIFY", "USER " & txtDisplayName.Text, 0, 0)
         End If
         Return True
+SaveUserErr:
+        MsgBox(Err.Description)
+        Return False
     End Function
     Private Sub cmbCreate_Click(sender As System.Object, e As System.EventArgs) Handles cmbCreate.Click
         On Error Resume Next
@@ -485,7 +491,7 @@ Cont:
 
     Private Sub txtFirstName_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtFirstName.TextChanged
         On Error Resume Next
-        txtDisplayName.Text = Trim(txtFirstName.Text) & "." & Mid(Trim(txtLastName.Text), 1, 1)
+        txtDisplayName.Text = Mid(Trim(txtFirstName.Text), 1, 1) & "." & Trim(txtLastName.Text)
         nDoSave = 1
     End Sub
 
@@ -556,9 +562,9 @@ Cont:
         nUsername = lstUsers.SelectedItem.ToString
 
         Dim z As Integer
-        z = lstUsers.FindString(nUsername)
+        z = lstUsers.SelectedIndex
 
-        If z >= -1 Then
+        If z > -1 Then
             Dim empSelectedUsername As String = CType(lstUsers.Items(z), String)
             Dim bIsDeactivate As Boolean
             If InStr(empSelectedUsername, "(Deactivated)") > 0 Then
