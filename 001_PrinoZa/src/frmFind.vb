@@ -419,7 +419,7 @@ Public Class frmFind
           End If
           ' The base WHERE already ends the join, so SearchDescription is prefixed with AND only
           ' when it has content.
-          SQL = "SELECT tcalitem.client_id,tcalitem.id,tcalitem.starttime,tcalitem.subject FROM tcalitem,tclientdetails " _
+          SQL = "SELECT tcalitem.client_id,tcalitem.id,tcalitem.starttime,tcalitem.subject, tclientdetails.f_c4f58ac347409, tclientdetails.f_c4f58b67f8629 FROM tcalitem,tclientdetails " _
           & "WHERE tclientdetails.id=tcalitem.client_id " & If(Len(SearchDescription) > 0, " AND " & SearchDescription, "")
           ReDim Info(6)
           Info(0).Name = "Client ID"
@@ -775,7 +775,6 @@ SkipSearchForm:
               lvItem.SubItems.Add(text)
             ElseIf n > 1 Then
               text = InputGet(Info(n).IDCode, Info(n).Encrypted)
-              If ReadFormData = True Then text = "**********"
               If Info(n).IsDate = 1 Then
                 text = DateConvert(text)
               ElseIf Info(n).IsDate = 3 Then
@@ -787,7 +786,7 @@ SkipSearchForm:
                 ' A stored 1 shows as a tick mark. Anything else shows blank.
                 If Val(text) = 1 Then text = "√" Else text = ""
               End If
-              lvItem.SubItems.Add(text)
+              If ReadFormData = True Then lvItem.SubItems.Add("**********") Else lvItem.SubItems.Add(text)
             End If
             If Len(text) > Len(Info(n).Name) Then
               ColumnWidth(n) = False
