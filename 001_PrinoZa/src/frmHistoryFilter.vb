@@ -20,9 +20,9 @@ Public Class frmHistoryFilter
       Exit Sub
     End If
 
-    ' The duplicate-name check runs only for a new filter. nID is 0 after Add and holds the loaded
+    ' The duplicate-name check skips the filter being saved. nID is 0 after Add and holds the loaded
     ' id after Modify.
-    If nID = 0 And GetTotal("tfilter WHERE name='" + InputEncrypt(txtName.Text, 1, False) + "'", 0, 0, True) > 0 Then
+    If GetTotal("tfilter WHERE name='" + InputEncrypt(txtName.Text, 1, False) + "' AND id<>" + JStrL(nID), 0, 0, True) > 0 Then
       MsgBox("Filter Name already exists")
       Exit Sub
     End If
@@ -233,6 +233,9 @@ Handles cmbDates.SelectedIndexChanged
     If nDateType = 2 Or nDateType = 4 Or nDateType = 5 Then
       If nDateType = 4 Or nDateType = 5 Then
         chkReset.Enabled = True
+      Else
+        chkReset.Enabled = False
+        chkReset.Checked = False
       End If
       txtDays.Text = "365"
       txtDays.Enabled = True
@@ -290,6 +293,10 @@ Handles Panel1.Paint
     Dim strS As String
     Dim nCount As Integer = 0
 
+    For i As Integer = 0 To nList.Items.Count - 1
+      nList.SetItemChecked(i, False)
+    Next
+
     For x As Integer = 0 To nNum - 1
       For i As Integer = 0 To nList.Items.Count - 1
         strS = InputGetFromString(strData, Name + JStrL(x))
@@ -303,7 +310,7 @@ Handles Panel1.Paint
           End If
         Else
           ' Users are matched on the id held in ExtraData, not on the display name.
-          If nList.Items(i).ExtraData = Mid(strS, 2, Len(strS) - 2) Then
+          If TypeOf nList.Items(i) Is MyListBoxItem AndAlso nList.Items(i).ExtraData = Mid(strS, 2, Len(strS) - 2) Then
             nList.SetItemChecked(i, True)
             nCount += 1
           End If
