@@ -68,7 +68,10 @@ Public Class frmHtmlTestForm
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' Reads the element with id "myText" from the page built on load.
-        Dim value As String = WebBrowser1.Document.GetElementById("myText").GetAttribute("value")
+        If WebBrowser1.Document Is Nothing Then Return
+        Dim element As HtmlElement = WebBrowser1.Document.GetElementById("myText")
+        If element Is Nothing Then Return
+        Dim value As String = element.GetAttribute("value")
 
         MessageBox.Show("Here is the value: " & value)
     End Sub
