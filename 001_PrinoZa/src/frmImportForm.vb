@@ -65,14 +65,19 @@ Public Class frmImportForm
         Next i
     End Sub
     ''' <summary>
-    ''' Returns the ID of the first form with this name, so duplicate names resolve to that first
-    ''' ID. Returns "" when no name matches.
+    ''' Returns the ID of the first form with this name in the selected category, so duplicate
+    ''' names in that category resolve to that first ID. Returns "" when no name matches.
     ''' </summary>
     Function FindID(ByVal Name As String)
         On Error Resume Next
         Dim i As Integer
+        Dim ItemSelected As String
+        ItemSelected = ""
+        For Each i In lstCategories.SelectedIndices.Cast(Of Integer)()
+            ItemSelected = lstCategories.Items(i)
+        Next i
         For i = 0 To TotalForms - 1
-            If FormList(i).FormName = Name Then
+            If FormList(i).FormName = Name And FormList(i).Category = ItemSelected Then
                 FindID = FormList(i).FormID
                 Exit Function
             End If
