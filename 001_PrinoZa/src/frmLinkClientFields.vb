@@ -1,8 +1,8 @@
 Public Class frmLinkClientFields
 
     ''' <summary>
-    ''' Saved as "ClientFieldCount=n;;" followed by "CFi=field;;" pairs; on load any field name
-    ''' found anywhere in this text starts checked.
+    ''' Saved as "ClientFieldCount=n;;" followed by "CFi=field;;" pairs; on load a field starts
+    ''' checked when a "CFi=field;;" pair names it exactly.
     ''' </summary>
     Public FieldList As String
     Public DescriptionField As String
@@ -57,7 +57,7 @@ Public Class frmLinkClientFields
         chkClientFields.Items.Clear()
         For j = 0 To listFields.Count - 1
             chkClientFields.Items.Add(listFields(j).Label)
-            If InStr(FieldList, listFields(j).Field) > 0 Then
+            If InStr(InStr(FieldList, ";;") + 1, FieldList, "=" + listFields(j).Field + ";;") > 0 Then
                 chkClientFields.SetItemChecked(chkClientFields.Items.Count - 1, True)
             End If
         Next j
