@@ -615,7 +615,9 @@ Partial Public Class frmMain
 
         On Error Resume Next
 
-        CType(sender, MdiClient).Invalidate()
+        For Each Ctl As Control In Me.Controls
+            If TypeOf Ctl Is MdiClient Then Ctl.Invalidate()
+        Next
 
     End Sub
 
