@@ -382,9 +382,9 @@ Partial Public Class frmMain
             Dim Fullname = FileData.Substring(CInt(StartLocation), CInt(EndLocation - StartLocation))
 
             ' The name is split at its last space. "A B C" gives FirstName "A B" and LastName "C".
-            ' A name with no space makes LastIndexOf return -1, and Substring(0, -1) throws.
-            NewClientDEX.FirstName = Fullname.Substring(0, Fullname.LastIndexOf(" "))
-            NewClientDEX.LastName = Fullname.Substring(Fullname.LastIndexOf(" ") + 1)
+            ' A name with no space goes whole into FirstName and leaves LastName empty.
+            NewClientDEX.FirstName = If(Fullname.LastIndexOf(" ") = -1, Fullname, Fullname.Substring(0, Fullname.LastIndexOf(" ")))
+            NewClientDEX.LastName = If(Fullname.LastIndexOf(" ") = -1, "", Fullname.Substring(Fullname.LastIndexOf(" ") + 1))
 
             Dim Search As Boolean = False
 
@@ -448,10 +448,10 @@ Partial Public Class frmMain
                 ' street.
                 Dim CommaLoc = Address.LastIndexOf(" ")
                 NewClientDEX.Postcode = Address.Substring(CInt(CommaLoc) + 1)
-                Address = Address.Substring(0, CommaLoc).Trim
+                Address = Address.Substring(0, Math.Max(CommaLoc, 0)).Trim
                 CommaLoc = Address.LastIndexOf(" ")
                 NewClientDEX.State = Address.Substring(CInt(CommaLoc) + 1)
-                Address = Address.Substring(0, CommaLoc).Trim
+                Address = Address.Substring(0, Math.Max(CommaLoc, 0)).Trim
                 CommaLoc = Address.LastIndexOf(" ")
 
                 If CommaLoc = -1 Then
