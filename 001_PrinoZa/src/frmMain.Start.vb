@@ -76,7 +76,7 @@ Partial Public Class frmMain
             Next
         Next
 
-        saveTextFile("E:\ouputlog35.csv", strout)
+        saveTextFile(System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "ouputlog35.csv"), strout)
 
         MsgBox(strout)
     End Sub

@@ -278,7 +278,7 @@ Partial Public Class frmMain
 
         ' The file is saved before the message box is shown, so it is written even if the message
         ' is dismissed without being read.
-        saveTextFile("E:\ouputlog4.csv", VouchNumberList)
+        saveTextFile(System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "ouputlog4.csv"), VouchNumberList)
 
         MsgBox(VouchNumberList)
 
