@@ -49,6 +49,8 @@ Public Class frmMatchFields
                     Me.cmbToFields.Items.Add("[" & ThisTable & "] Date Created")
                     Me.nArray.Add("id")
                     Me.nArray.Add("date")
+                    Me.nArrayEncrypted.Add(0)
+                    Me.nArrayEncrypted.Add(0)
                     For t As Integer = 0 To nFieldCount - 1
                         tForm.LoadFieldKey(t, 4725, "FieldType", -1)
                         ThisFieldName = tForm.LoadFieldKey(t, 23645, "LabelName", -1)
@@ -103,8 +105,8 @@ Public Class frmMatchFields
             MsgBox("Select To Field")
             Exit Sub
         End If
-        ' btnDelete removes the same index from lstConvert, nFromArray and nToArray, so every Add
-        ' must append to all three.
+        ' btnDelete removes the same index from lstConvert and nToArray, and from nFromArray after
+        ' its two generate entries, so every Add must append to all three.
         Me.nFromArray.Add(Me.cmbFromField.Text)
         Me.nToArray.Add(Me.nArray.Item(Me.cmbToFields.SelectedIndex))
         Me.lstConvert.Items.Add(Me.cmbFromField.Text & " ----> " & Me.cmbToFields.Text)
@@ -114,7 +116,7 @@ Public Class frmMatchFields
         If Me.lstConvert.SelectedIndex <> -1 Then
             Dim selIndex As Integer = Me.lstConvert.SelectedIndex
             Me.lstConvert.Items.RemoveAt(selIndex)
-            Me.nFromArray.RemoveAt(selIndex)
+            Me.nFromArray.RemoveAt(selIndex + Me.nFromArray.Count - Me.nToArray.Count)
             Me.nToArray.RemoveAt(selIndex)
         End If
     End Sub
@@ -124,10 +126,10 @@ Public Class frmMatchFields
     ''' returns True. Mapping "[Generate ID]" to "id" also sets ForceInsert and a new client ID.
     ''' </summary>
     Public Function FindInConvList(ArrayCol As String, ByRef FieldName As String, ByRef Encrypted As Integer, ByRef ID As Long, ByRef ForceInsert As Boolean)
-        For i As Integer = 0 To Me.nArray.Count - 1
-            If ArrayCol = Me.nFromArray(i) Then
-                FieldName = Me.nArray(i)
-                Encrypted = Me.nArrayEncrypted(i)
+        For i As Integer = 0 To Me.nToArray.Count - 1
+            If ArrayCol = Me.nFromArray(i + Me.nFromArray.Count - Me.nToArray.Count) Then
+                FieldName = Me.nToArray(i)
+                Encrypted = Me.nArrayEncrypted(Me.nArray.IndexOf(FieldName))
 
                 If FieldName = "id" And ArrayCol = "[Generate ID]" Then
                     ForceInsert = True
@@ -158,6 +160,7 @@ Public Class frmMatchFields
                     ' Clearing before each row stops values from one row carrying into the next.
                     mdlDatabase.InputClear("tclientdetails")
                     Dim items() As String = st.Split(",")
+                    FindInConvList("[Generate ID]", ThisField, CEncrypted, ClientID, ForceInsert)
                     For t As Integer = 0 To items.GetUpperBound(0)
                         If FindInConvList(firstLine(t), ThisField, CEncrypted, ClientID, ForceInsert) = True Then
                             mdlDatabase.InputAdd(items(t), ThisField, CEncrypted, False)
