@@ -36,10 +36,11 @@ Public Class frmMatchOutletNames
     End Sub
     Private Sub frmMatchOutletNames_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         For i As Integer = 0 To DataGridView1.RowCount - 1
-            ' Each empty row cancels the close and shows its own message.
+            ' The first empty row cancels the close and shows the message once.
             If Len(DataGridView1.Rows(i).Cells(1).Value) = 0 Then
                 e.Cancel = True
                 MsgBox("You must select a matching DSS Outlet Name for each Office Name!")
+                Exit For
             End If
         Next
         ' Runs whether or not the close was cancelled, so the choices made so far are written on
