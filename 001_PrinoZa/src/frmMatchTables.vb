@@ -19,6 +19,9 @@ Public Class frmMatchTables
         Dim sbFieldName As String
         Dim sbEncrypted As Int32
         cmbBox.Clear()
+        nArrayFieldName.Clear()
+        nArray.Clear()
+        nArrayEncrypted.Clear()
         Dim FormField As New DataGridViewComboBoxColumn
         lines = System.IO.File.ReadAllLines(FileName)
         Dim header As String() = lines(0).Split(",")
@@ -104,6 +107,11 @@ Public Class frmMatchTables
             nArrayFieldName.Add("client_id")
             nArrayFieldName.Add("title")
             nArrayFieldName.Add("note")
+            nArrayEncrypted.Add(0)
+            nArrayEncrypted.Add(0)
+            nArrayEncrypted.Add(0)
+            nArrayEncrypted.Add(EncrptChar.Scrambled)
+            nArrayEncrypted.Add(EncrptChar.Scrambled)
             For m As Int32 = 0 To 4
                 Dim newcmb1 As New DataGridViewComboBoxColumn
                 cmbBox.Add(newcmb1)
@@ -203,13 +211,17 @@ Public Class frmMatchTables
         LoadRecord()
     End Sub
     Public Sub LoadRecord()
+        If CurrentRecordView < 0 Or CurrentRecordView >= IDList.Count Then Exit Sub
         SelQuery("SELECT *  FROM " & idcode & " WHERE id='" & JStrL(IDList.Item(CurrentRecordView)) & "'", 0, 0, True)
         Do While slsGetRow(0) ' Proccess each record
             For i = 0 To DataGridView1.RowCount - 1
-                If idcode = "tcasenote" And nArray.Item(i) = "note" Then
-                    DataGridView1.Rows(i).Cells(2).Value = InputGet(nArray(i), nArrayEncrypted.Item(i), True, 0)
+                Dim rid As Int32 = -1
+                If Not IsNothing(DataGridView1.Rows(i).Cells(1).Value) Then rid = DirectCast(DataGridView1.Columns(1), DataGridViewComboBoxColumn).Items.IndexOf(DataGridView1.Rows(i).Cells(1).Value)
+                If rid = -1 Or rid >= nArray.Count Then Continue For
+                If idcode = "tcasenote" And nArray.Item(rid) = "note" Then
+                    DataGridView1.Rows(i).Cells(2).Value = InputGet(nArray(rid), nArrayEncrypted.Item(rid), True, 0)
                 Else
-                    DataGridView1.Rows(i).Cells(2).Value = InputGet(nArray(i), nArrayEncrypted.Item(i), False, 0)
+                    DataGridView1.Rows(i).Cells(2).Value = InputGet(nArray(rid), nArrayEncrypted.Item(rid), False, 0)
                 End If
             Next
         Loop
@@ -221,10 +233,11 @@ Public Class frmMatchTables
         Reconnect(0)
 
         Dim MissingClients As String = ""
-        Dim logFile As String = Replace(FileName, ".csv", "_count.txt")
+        Dim logFile As String = System.IO.Path.ChangeExtension(FileName, Nothing) & "_count.txt"
         Try
             Dim SRecord As New List(Of ServiceRecord)
             Dim StartLine As Int32 = Math.Max(1, Val(txtStartRow.Text))
+            Me.count_imported = 0
             If Count = -1 Then Count = lines.GetUpperBound(0)
             Count = Count - Me.count_imported
             Dim CreateService As Boolean = False
@@ -287,7 +300,7 @@ Public Class frmMatchTables
                 End If
             Next
 
-            For z = StartLine To Math.Min(StartLine + Count, lines.GetUpperBound(0))
+            For z = StartLine To Math.Min(StartLine + Count - 1, lines.GetUpperBound(0))
                 Dim SkipRecord As Boolean = False
                 ClientRecord = ""
                 form_id = ""
@@ -417,6 +430,7 @@ Public Class frmMatchTables
                     InputAdd(JStrL(nServiceID), "dss_service", 0, False)
                     NewSRecord.ClientID = gClientID
                     NewSRecord.CaseID = Val(form_id)
+                    NewSRecord.DSSOutletActivty = JStrL(nDSSOutletActivty)
 
                     InputAdd("0", "shared_id", 0, False)
                 End If
@@ -521,10 +535,10 @@ Public Class frmMatchTables
                     InputAdd("0", "num_u_clients", 0, False)
 
                     Dim ResInfo As String = "QtyIn_" & Record.description & "=" & JStrD(Record.DebitAmount) & ";;" &
-                             "QtyOut_" & Record.description & "=" & JStrD(Record.DebitAmount) & ";;" &
+                             "QtyOut_" & Record.description & "=" & JStrD(Record.CreditAmount) & ";;" &
                              "Debit_" & Record.description & "=" & JStrD(Record.DebitAmount) & ";;" &
-                             "Credit_" & Record.description & "=" & JStrD(Record.DebitAmount) & ";;"
-                    InputAdd(Record.description, "res_info", EncrptChar.Scrambled, False)
+                             "Credit_" & Record.description & "=" & JStrD(Record.CreditAmount) & ";;"
+                    InputAdd(ResInfo, "res_info", EncrptChar.Scrambled, False)
                     InputAdd(Record.description, "description", EncrptChar.Scrambled, False)
                     InputAdd("0", "shared_id", 0, False)
                     InputUpdate(Record.CaseID, True, 0)
@@ -592,7 +606,7 @@ Public Class frmMatchTables
                         Next
                     End If
 
-                    If nArray(j) = "f_c4f7ef9720280" Then
+                    If nArray(j) = "f_c4f7ef9720280" And DataGridView1.Rows(i).Cells(1).Value = nArrayFieldName(j) Then
                         Dim list As New List(Of String)
                         GetList(i, list)
                         For Each item As String In list
@@ -605,7 +619,7 @@ Public Class frmMatchTables
         Next
 
         If items.Length > 0 Then
-            saveTextFile(Replace(FileName, ".csv", "_resource.txt"), items)
+            saveTextFile(System.IO.Path.ChangeExtension(FileName, Nothing) & "_resource.txt", items)
         End If
 
 
@@ -625,7 +639,7 @@ Public Class frmMatchTables
 
     Private Sub btnConvert_Click(sender As Object, e As EventArgs) Handles btnConvert.Click
         Dim newFile As String = ""
-        Dim ConvertFile As String = Replace(FileName, ".csv", "_converted.csv")
+        Dim ConvertFile As String = System.IO.Path.ChangeExtension(FileName, Nothing) & "_converted.csv"
         newFile &= lines(0) & vbCrLf
         For i = 1 To lines.GetUpperBound(0)
             Dim Vals As String() = lines(i).Split(",")
@@ -651,7 +665,7 @@ Public Class frmMatchTables
         For i = 0 To DataGridView2.RowCount - 1
             If Not IsNothing(DataGridView2.Rows(i).Cells(0).Tag) Then
                 If DataGridView2.Rows(i).Cells(0).Tag = index Then
-                    If DataGridView2.Rows(i).Cells(1).Value = nupper Then
+                    If DataGridView2.Rows(i).Cells(1).Value = nupper And Not IsNothing(DataGridView2.Rows(i).Cells(2).Value) Then
                         nvalue = DataGridView2.Rows(i).Cells(2).Value
                     End If
                 End If
