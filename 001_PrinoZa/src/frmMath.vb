@@ -55,6 +55,7 @@ Public Class frmMath
         If Len(txtCalcString.Text) > 0 And FSave = False Then
             If MsgBox("Do you want to save changes?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 Save()
+                If FSave = False Then e.Cancel = True
             End If
         End If
     End Sub
