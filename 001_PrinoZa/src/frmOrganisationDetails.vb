@@ -9,7 +9,7 @@ Public Class frmOrganisationDetails
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         ' A failing statement does not stop this handler; execution resumes at the next statement.
-        ' A failed save still reaches the outlet step and Me.Close.
+        ' A failed local save of the organisation record stops before the outlet step and Me.Close.
         On Error Resume Next
 
         If Len(txtOrgName.Text) = 0 Then
@@ -80,7 +80,12 @@ Public Class frmOrganisationDetails
         ' once a record exists.
         If GetTotal("torganisation") = 0 Then
 
+            Err.Clear()
             Call InputUpdate()
+            If Err.Number <> 0 Then
+                MsgBox("Error: Could not save Organisation Details.")
+                Exit Sub
+            End If
 
         Else
 
@@ -105,7 +110,12 @@ Public Class frmOrganisationDetails
             ' evaluates to 1.
             If Len(vResponse) > 0 And Val(InputGetFromString(vResponse, "OK")) = 1 Then
 
+                Err.Clear()
                 Call InputUpdate(1)
+                If Err.Number <> 0 Then
+                    MsgBox("Error: Could not save Organisation Details.")
+                    Exit Sub
+                End If
                 Call WriteLog("MODIFY", "Organisation Details")
 
             Else
