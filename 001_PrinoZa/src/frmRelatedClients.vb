@@ -647,11 +647,10 @@ Public Class frmRelatedClients
         If GetTotal("tlink_client WHERE group_id='" & JStrL(OldLinkGroupID) & "' AND client_id<>'GENERIC'", 0, 0, True) = 1 Then b = True
 
         ExeQuery("UPDATE tlink_client SET group_id='" & JStrL(NewGroupID) & "' ,description='',link_type='' WHERE id='" & JStrL(mID) & "'", 0)
-        ' Every tgservice and tcasenote record shared with the old group is re-pointed, not only
-        ' this client's, so on removal the group's shared history follows the departing client
-        ' into the new group.
-        ExeQuery("UPDATE tgservice SET shared_id='" & JStrL(NewGroupID) & "' WHERE shared_id='" & JStrL(OldLinkGroupID) & "'", 0)
-        ExeQuery("UPDATE tcasenote SET shared_id='" & JStrL(NewGroupID) & "' WHERE shared_id='" & JStrL(OldLinkGroupID) & "'", 0)
+        ' Only this client's tgservice and tcasenote records shared with the old group are
+        ' re-pointed, so the remaining members keep the group's shared history.
+        ExeQuery("UPDATE tgservice SET shared_id='" & JStrL(NewGroupID) & "' WHERE shared_id='" & JStrL(OldLinkGroupID) & "' AND client_id='" & JStrL(tID) & "'", 0)
+        ExeQuery("UPDATE tcasenote SET shared_id='" & JStrL(NewGroupID) & "' WHERE shared_id='" & JStrL(OldLinkGroupID) & "' AND client_id='" & JStrL(tID) & "'", 0)
 
         Dim i As Long
         Dim Tablelst As New List(Of String)
@@ -666,7 +665,7 @@ Public Class frmRelatedClients
         ' The same re-pointing applies to every table listed in tform with type "2". The table
         ' names come from idcode and go into the SQL exactly as read.
         For c = 0 To i - 1
-            ExeQuery("UPDATE " & Tablelst(c) & " SET shared_id='" & JStrL(NewGroupID) & "' WHERE shared_id='" & JStrL(OldLinkGroupID) & "'", 0)
+            ExeQuery("UPDATE " & Tablelst(c) & " SET shared_id='" & JStrL(NewGroupID) & "' WHERE shared_id='" & JStrL(OldLinkGroupID) & "' AND client_id='" & JStrL(tID) & "'", 0)
         Next c
 
         If b = True Then    'if the last client then move the generic records too
