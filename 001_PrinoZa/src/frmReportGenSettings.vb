@@ -424,13 +424,13 @@ Public Class frmReportGenSettings
             If chkFromAge.Visible = True And chkFromAge.Checked = True And chkToAge.Checked = True And chkToAge.Visible = True Then
                 ' Dates are compared as yyyy-MM-dd strings, whose text order matches date order.
                 ' The older bound comes from the To age and the younger from the From age. With
-                ' From 20 and To 30, the birth date must fall between the start date minus 30
-                ' years and the start date minus 19 years and one day.
-                gFilterSQL = gFilterSQL + (" AND " + DOBFld + ">='" + GetDateOffset(gReportStartDate, txtToAge.Text) + "' AND " + DOBFld + "<='" + GetDateOffset(gReportStartDate, txtFromAge.Text, True) + "' ")
+                ' From 20 and To 30, the birth date must fall after the start date minus 31
+                ' years and on or before the start date minus 20 years.
+                gFilterSQL = gFilterSQL + (" AND " + DOBFld + ">'" + GetDateOffset(gReportStartDate, CStr(Val(txtToAge.Text) + 1)) + "' AND " + DOBFld + "<='" + GetDateOffset(gReportStartDate, txtFromAge.Text) + "' ")
             ElseIf chkFromAge.Visible = True And chkFromAge.Checked = True Then
-                ' A single age gives a one-year window. For age 40 it runs from the start date
-                ' minus 40 years up to the start date minus 39 years and one day.
-                gFilterSQL = gFilterSQL + (" AND " + DOBFld + ">='" + GetDateOffset(gReportStartDate, txtFromAge.Text) + "' AND " + DOBFld + "<='" + GetDateOffset(gReportStartDate, txtFromAge.Text, True) + "' ")
+                ' A single age gives a one-year window. For age 40 it runs from just after the
+                ' start date minus 41 years up to the start date minus 40 years.
+                gFilterSQL = gFilterSQL + (" AND " + DOBFld + ">'" + GetDateOffset(gReportStartDate, CStr(Val(txtFromAge.Text) + 1)) + "' AND " + DOBFld + "<='" + GetDateOffset(gReportStartDate, txtFromAge.Text) + "' ")
             End If
             If chkCustom.Checked Then
                 ' The custom filter adds nothing until the filter dialog has produced a
