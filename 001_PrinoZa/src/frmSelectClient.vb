@@ -98,6 +98,7 @@ Public Class frmSelectClient
                                 ' years. A date that fails to parse is simply left out of the
                                 ' entry.
                                 Dim age As Integer = DateDiff(DateInterval.Year, tdate, Date.Now)
+                                If Date.Now.Date < tdate.Date.AddYears(age) Then age -= 1
                                 Full &= ", " & Format(tdate, "yyyy-MM-dd") & " (" & JStrL(age) & ")"
                             Catch ex As Exception
 
@@ -137,7 +138,7 @@ Public Class frmSelectClient
                 ClientList &= "[" & JStrL(Val(CheckedListBox1.Items(n))) & "]"
             End If
         Next
-        ' Any text other than "ALL" and the three period entries is treated as a group name,
+        ' Any text other than "ALL", the plain form-name entry and the three period entries is treated as a group name,
         ' including a name typed into the combo box.
         If IsGroup() = True Then
             GroupName = Trim(cmbSelectType.Text)
@@ -200,6 +201,8 @@ Public Class frmSelectClient
     End Sub
     Function IsGroup()
         Select Case cmbSelectType.Text
+            Case FormName
+                Return False
             Case FormName & " - 1 Month"
                 Return False
             Case FormName & " - 6 Months"
@@ -277,6 +280,7 @@ Public Class frmSelectClient
         For n = 0 To CheckedListBox1.Items.Count - 1
             CheckedListBox1.SetItemChecked(n, chkSelectAll.Checked)
         Next
+        UpdateCount()
     End Sub
     Private Sub CheckedListBox1_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckedListBox1.SelectedValueChanged
         UpdateCount()
@@ -326,10 +330,11 @@ Public Class frmSelectClient
             If strlist.Length > 0 Then
                 strlist = Replace(strlist, "      ,", "")
                 strSearch = IdFilter(strlist)
-                If Len(Trim(txtFirstName.Text)) > 0 Then
+                If strSearch.Length > 0 Then strSearch = "(" & strSearch & ")"
+                If Len(Trim(txtFirstName.Text)) > 0 And strSearch.Length > 0 Then
                     strSearch &= " AND f_c4f58ac347409 LIKE '" & Replace(UCase(Mid(txtFirstName.Text, 1, 1)), "'", "''") & "%' AND client_type='1'"
                 End If
-                If Len(Trim(txtLastName.Text)) > 0 Then
+                If Len(Trim(txtLastName.Text)) > 0 And strSearch.Length > 0 Then
                     strSearch &= " AND f_c4f58b67f8629 LIKE '" & Replace(UCase(Mid(txtLastName.Text, 1, 1)), "'", "''") & "%' AND client_type='1'"
                 End If
                 FillSearch(strSearch, False)
