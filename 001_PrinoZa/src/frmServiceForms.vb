@@ -17,6 +17,7 @@ Public Class frmServiceForms
             btnDelete.Enabled = False
             ServiceSelected = ""
             Permission = "X"
+            ServiceName = ""
             For t As Integer = 0 To lvServices.Items.Count - 1
                 If gOpenForm = lvServices.Items(t).SubItems(1).Text Then
                     ServiceName = lvServices.Items(t).Tag
@@ -28,7 +29,11 @@ Public Class frmServiceForms
                 End If
             Next
 
-            Open()
+            If Permission <> "X" Then
+                Open()
+            Else
+                lvServices_SelectedIndexChanged(lvServices, EventArgs.Empty)
+            End If
 
 
         End If
@@ -159,7 +164,12 @@ Public Class frmServiceForms
     Private Sub lvServices_KeyDown(sender As Object, e As KeyEventArgs) Handles lvServices.KeyDown
         On Error Resume Next
         If e.KeyCode = Keys.Enter Then
-            Open()
+            If Permission = "X" Then
+                ServiceName = ""
+                MsgBox("You do not have permission to this service")
+            Else
+                Open()
+            End If
         End If
 
     End Sub
