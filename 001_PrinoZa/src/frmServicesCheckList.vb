@@ -37,7 +37,7 @@ Private Sub frmServicesCheckList_Load(sender As Object, e As System.EventArgs) H
         Count = 1
         Do While slsGetRow(0)
             ListI(Count) = InputGet("idcode", 2, False, 0)
-            If InStr(ListString, ListI(Count)) > 0 Then
+            If InStr("," & ListString & ",", "," & ListI(Count) & ",") > 0 Then
                 chkServices.SetItemChecked(Count, True)
             End If
             Count += 1
@@ -54,9 +54,10 @@ Private Sub frmServicesCheckList_Load(sender As Object, e As System.EventArgs) H
                 chkOffice.Items.Add(TempString)
             End If
         Loop
+        InputCloseSelect(0)
         Dim i As Integer
         For i = 0 To chkOffice.Items.Count - 1
-            If InStr(ListString, chkOffice.Items(i)) > 0 Then
+            If InStr(ListString, "[" & chkOffice.Items(i) & "]") > 0 Then
                 chkOffice.SetItemChecked(i, True)
             End If
         Next i
@@ -77,7 +78,7 @@ Private Sub frmServicesCheckList_Load(sender As Object, e As System.EventArgs) H
                 TmpS = InputGet("name", 2, False, 0)
                 ListI(c) = "[" & InputGet("id_code", 2, False, 0) & "]"
                 chkServices.Items.Add(TmpS)
-                If InStr(ListString, chkServices.Items(chkServices.Items.Count - 1).ToString) > 0 Then
+                If InStr(ListString, ListI(c)) > 0 Then
                     chkServices.SetItemChecked(chkServices.Items.Count - 1, True)
                 End If
                 c += 1
