@@ -630,15 +630,17 @@ Public Class frmSettings
         SQLQuery = txtExeSQL.Text
         While SQLQuery.IndexOf("ENC1(") >= 0
             Dim Index1 As Integer = SQLQuery.IndexOf("ENC1(")
-            If Index1 > 0 Then
+            If Index1 >= 0 Then
                 Dim Index2 As Integer = SQLQuery.IndexOf(")", Index1)
+                If Index2 < 0 Then Exit While
                 SQLQuery = Mid(SQLQuery, 1, Index1) & InputEncrypt(Mid(SQLQuery, Index1 + 5 + 1, Index2 - Index1 - 5), 1) & Mid(SQLQuery, Index2 + 2)
             End If
         End While
         While SQLQuery.IndexOf("ENC2(") >= 0
             Dim Index1 As Integer = SQLQuery.IndexOf("ENC2(")
-            If Index1 > 0 Then
+            If Index1 >= 0 Then
                 Dim Index2 As Integer = SQLQuery.IndexOf(")", Index1)
+                If Index2 < 0 Then Exit While
                 SQLQuery = Mid(SQLQuery, 1, Index1) & InputEncrypt(Mid(SQLQuery, Index1 + 5 + 1, Index2 - Index1 - 5), 2) & Mid(SQLQuery, Index2 + 2)
             End If
         End While
