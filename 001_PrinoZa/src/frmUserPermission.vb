@@ -48,6 +48,8 @@ Public Class frmUserPermission
         itm.ExtraData = "-2"
         chkWrite.Items.Add(itm)
         ' The current user is left out of both lists.
+        btnOK.Enabled = True
+        Err.Clear()
         SelQuery("SELECT * FROM temployee WHERE id<>'" + JStrL(UserID) + "'", 0, 0, True)
         While slsGetRow(0)
             itm = New MyListBoxItem
@@ -59,6 +61,11 @@ Public Class frmUserPermission
             End If
 
         End While
+        If Err.Number <> 0 Then
+            MsgBox("The employee list could not be loaded: " + Err.Description)
+            btnOK.Enabled = False
+            Err.Clear()
+        End If
         i = 0
         m = 0
         For a As Integer = 0 To chkRead.Items.Count - 1
