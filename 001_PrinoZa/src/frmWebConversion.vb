@@ -17,7 +17,7 @@ Public Class frmWebConversion
     Function loadTextFile(path As String)
         Dim fileReader As String
 
-        fileReader = System.IO.File.OpenText(path).ReadToEnd()
+        fileReader = System.IO.File.ReadAllText(path)
 
         Return fileReader
 
@@ -60,9 +60,11 @@ Public Class frmWebConversion
         pos1 = data.IndexOf(vkey)
         If pos1 >= 0 Then
             pos2 = data.IndexOf("=", pos1)
-            ' Every value must end with CRLF. If the last line has none, pos3 is -1, the length
-            ' goes negative and Mid throws.
-            pos3 = data.IndexOf(vbCrLf, pos2)
+            ' A value ends at the next line feed, or at the end of the text, and a carriage
+            ' return before that line feed is not part of the value.
+            pos3 = data.IndexOf(vbLf, pos2)
+            If pos3 < 0 Then pos3 = data.Length
+            If pos3 > pos2 + 1 AndAlso data(pos3 - 1) = ControlChars.Cr Then pos3 -= 1
             ' Mid is 1-based while IndexOf is 0-based, so pos2 + 2 is the first character after
             ' "=" and pos3 - pos2 - 1 is the value's length. For "glbField_Count=3" followed by
             ' CRLF, pos2 is 14, pos3 is 16, and Mid(data, 16, 1) gives "3".
@@ -470,7 +472,7 @@ Public Class frmWebConversion
                 html += "position: absolute; top: 0px; left: 0px; z-index: 2;"" />"
                 html += "<!--[if lte IE 6.5]><iframe></iframe></div></div><![endif]-->"
                 html += "<select name=""DropDownExTextboxExample"" id=""DropDownExTextboxExample"" tabindex=""1000"""
-                html += "onchange=""DropDownTextToBox(this,'TextboxExample');"" style=""position: absolute;"
+                html += "onchange=""DropDownTextToBox(this,'TextboxExample');"" style=""position: absolute;"">"
                 ' The options are fixed sample items. The field's DL entries are not read here.
                 html += "<option value=""Value for Item 1"" title=""Title for Item 1"">Item 1</option>"
                 html += "<option value=""Value for Item 2"" title=""Title for Item 2"">Item 2</option>"
