@@ -252,23 +252,23 @@ Module mdlAnalytics
         If showPie = True Then
             ' Client GraphScript 
             GraphScript += "var labels" + ElementCount.ToString + " = " + Labels + ";"
-            GraphScript += "var data = {series: " + Numbers + "};"
+            GraphScript += "var data" + ElementCount.ToString + " = {series: " + Numbers + "};"
             GraphScript += "var sum = function(a, b) { return a + b };"
-            GraphScript += "charta = new Chartist.Pie('#chart" + ElementCount.ToString + "', data, { chartPadding: 30,"
+            GraphScript += "charta = new Chartist.Pie('#chart" + ElementCount.ToString + "', data" + ElementCount.ToString + ", { chartPadding: 30,"
             GraphScript += "labelInterpolationFnc: function(value, idx) {"
             ' Rounds each slice to a whole percent, for example 3 of 40 gives 7.5, shown as 8%.
             ' Slices at 1% or less get a blank label so they do not overlap.
-            GraphScript += "var p = Math.round(value / data.series.reduce(sum) * 100);"
+            GraphScript += "var p = Math.round(value / data" + ElementCount.ToString + ".series.reduce(sum) * 100);"
             GraphScript += "var percentage = p + '%';"
             GraphScript += " if (p>1)"
             GraphScript += "return labels" + ElementCount.ToString + "[idx] + ' ' + percentage; else return ' ';}});"
 
 
-            GraphScript += "var dataN = {series: " + NewNumbers + "};"
-            GraphScript += "new Chartist.Pie('#chart" + (ElementCount + 1).ToString + "', dataN, { donut: true,donutWidth: 20,donutSolid: true,startAngle: 0,"
+            GraphScript += "var dataN" + ElementCount.ToString + " = {series: " + NewNumbers + "};"
+            GraphScript += "new Chartist.Pie('#chart" + (ElementCount + 1).ToString + "', dataN" + ElementCount.ToString + ", { donut: true,donutWidth: 20,donutSolid: true,startAngle: 0,"
 
             GraphScript += "labelInterpolationFnc: function(value, idx) {"
-            GraphScript += "var p = Math.round(value / dataN.series.reduce(sum) * 100);"
+            GraphScript += "var p = Math.round(value / dataN" + ElementCount.ToString + ".series.reduce(sum) * 100);"
             GraphScript += "var percentage = p + '%';"
             GraphScript += " if (p>1)"
             GraphScript += "return percentage; else return ' ';}});"
