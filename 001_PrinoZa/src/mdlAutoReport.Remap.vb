@@ -103,7 +103,7 @@ Partial Module mdlAutoReport
                 ClientCase.ActivityID = RemapList(i).ActivityID
                 Dim Found As Boolean = False
                 For j = 0 To RemapCaseList.Count - 1
-                    If RemapCaseList(j).ClientID = ClientCase.ClientID And ClientCase.ActivityID = RemapList(i).ActivityID Then
+                    If RemapCaseList(j).ClientID = ClientCase.ClientID And RemapCaseList(j).ActivityID = ClientCase.ActivityID Then
                         Found = True
                         Exit For
                     End If
@@ -135,7 +135,7 @@ Partial Module mdlAutoReport
                         ' there is a case to remap
                         ' find its parent
                         For k = 0 To ActivityID.Count - 1
-                            ' Only top-level cases of the same activity are folded in. They get
+                            ' Only top-level cases of the same activity, other than the parent case, are folded in. They get
                             ' the remembered parent ID and are cancelled, while case j itself
                             ' stays active.
                             If k <> j And ActivityID(j) = ActivityID(k) And DSSCaseList(CaseIndex(k)).ParentCaseId = 0 Then
@@ -152,7 +152,7 @@ Partial Module mdlAutoReport
                                         End If
                                     Next
                                 End If
-                                If ParentCaseID <> 0 Then
+                                If ParentCaseID <> 0 And ParentCaseID <> DSSCaseList(CaseIndex(k)).CaseId Then
                                     DSSCaseList(CaseIndex(k)).ParentCaseId = ParentCaseID
                                     DSSCaseList(CaseIndex(k)).Cancel = True
                                 End If
