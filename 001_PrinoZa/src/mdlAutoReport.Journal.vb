@@ -61,14 +61,14 @@ Partial Module mdlAutoReport
     End Function
     Public Function GetCode(ByRef CodeList As String, ByVal posFound As Integer)
         Dim posBeg As Integer = InStrRev(CodeList, vbCrLf, posFound) + 1
-        If posBeg = -1 Then
+        If posBeg = 1 Then
             posBeg = 0
         End If
         Dim posEnd As Integer = CodeList.IndexOf(vbTab, posBeg)
         If posEnd = -1 Then
             posEnd = CodeList.Length
         End If
-        Return Mid(CodeList, posBeg, posEnd - posBeg + 1)
+        Return Mid(CodeList, posBeg + 1, posEnd - posBeg)
     End Function
 
     'Functions to write XML out to the file handler
@@ -195,6 +195,8 @@ Partial Module mdlAutoReport
 
         strHTML &= "</tr>"
         strHTML &= "</table></td>"
+        strHTML &= "</tr>"
+        strHTML &= "</table>"
         strHTML &= "</tr>"
         strHTML &= "</table>"
 
@@ -460,6 +462,7 @@ Partial Module mdlAutoReport
                 Loop
             End If
         Next
+        Dim historyHandle As IntPtr = historyList.Handle
         SortColumn(historyList, 0)
 
         Dim historyFinalList As New ListView
@@ -518,7 +521,7 @@ Partial Module mdlAutoReport
         strHTML = ""
         strHTML &= "<style type=""text/css"">"
         strHTML &= "body {"
-        strHTML &= "font-family: Arial, Helvetica, sans-serif"
+        strHTML &= "font-family: Arial, Helvetica, sans-serif;"
         strHTML &= "font-size: 10px;"
         strHTML &= "margin-left: 10px;"
         strHTML &= "margin-top: 10px;"
