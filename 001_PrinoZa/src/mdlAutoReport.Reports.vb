@@ -163,9 +163,12 @@ Partial Module mdlAutoReport
                 If gClientID <> 1 Then
                     AddTitle(strReport, 12, "Client ID:" + JStrL(gClientID), 0)
                 End If
-                ' Unlike GenerateListView, there is no fallback to GroupID when gGroupServiceID is
-                ' 0.
-                AddTitle(strReport, 12, "Case ID:" + JStrL(gGroupServiceID), 0)
+                ' As in GenerateListView, a zero gGroupServiceID falls back to the form's GroupID.
+                If gGroupServiceID = 0 Then
+                    AddTitle(strReport, 12, "Case ID:" + JStrL(frmCustomForm.CustomContainer1.CustomForm1.GroupID), 0)
+                Else
+                    AddTitle(strReport, 12, "Case ID:" + JStrL(gGroupServiceID), 0)
+                End If
             End If
 
             bDrawOutline = False
@@ -192,7 +195,7 @@ Partial Module mdlAutoReport
         Dim lvTempHTML As ListView = New ListView
 
 
-        AddText(strReport, count, 12, "ID: " & DateConvert(frmCustomForm.CustomContainer1.CustomForm1.CustomFieldID.GetValue(0, "", Nothing)), 0, False)
+        AddText(strReport, count, 12, "ID: " & frmCustomForm.CustomContainer1.CustomForm1.CustomFieldID.GetValue(0, "", Nothing), 0, False)
         AddText(strReport, count, 12, "Date: " & DateConvert(frmCustomForm.CustomContainer1.CustomForm1.CustomFieldDate.GetValue(0, "", Nothing)), 0, False)
 
         frmCustomForm.CustomContainer1.CustomForm1.GetHTMLFieldsValue(strReport, True)
