@@ -209,8 +209,8 @@ Partial Module mdlAutoReport
                     ' If no tcalendar row matches, sID still holds the numeric ID, and that ID is
                     ' shown as the group name.
                     sID = InputGet("name", 2, False, 1)
-                    Call InputCloseSelect(1)
                 End If
+                Call InputCloseSelect(1)
                 sHTML = sHTML & "<tr>"
                 sHTML = sHTML & "<td align=""right""  bgcolor=""#E3E8FD""><span class=""MainFontA"">Group</span></td>"
                 sHTML = sHTML & "<td  bgcolor=""#E3E8FD""><span class=""MainFont"">" & AddHtmlText(sID) & "</span></td>"
@@ -225,8 +225,8 @@ Partial Module mdlAutoReport
                     ' If no tcalendar row matches, the numeric location ID is shown instead of a
                     ' name.
                     sID = InputGet("name", 2, False, 1)
-                    Call InputCloseSelect(1)
                 End If
+                Call InputCloseSelect(1)
                 sHTML = sHTML & "<tr>"
                 sHTML = sHTML & "<td align=""right""  bgcolor=""#E3E8FD""><span class=""MainFontA"">Location</span></td>"
                 sHTML = sHTML & "<td  bgcolor=""#E3E8FD""><span class=""MainFont"">" & AddHtmlText(sID) & "</span></td>"

@@ -354,8 +354,8 @@ Partial Module mdlAutoReport
                 SelQuery("SELECT * FROM tcalendar WHERE id='" + Replace(sText, "'", "''") + "'", 1, 0, True)
                 If slsGetRow(1) Then
                     sText = InputGet("name", 2, False, 1)
-                    InputCloseSelect(1)
                 End If
+                InputCloseSelect(1)
                 ' If no calendar row matches, sText still holds the raw id, so the id itself is
                 ' shown as the location.
                 sLocation = sText
@@ -366,8 +366,8 @@ Partial Module mdlAutoReport
                 SelQuery("SELECT * FROM tcalendar WHERE id='" + Replace(sText, "'", "''") + "'", 1, 0, True)
                 If slsGetRow(1) Then
                     sText = InputGet("name", 2, False, 1)
-                    InputCloseSelect(1)
                 End If
+                InputCloseSelect(1)
                 ' Same as the location: when the group row is missing, the raw group id is shown.
                 sGroup = sText
             End If
