@@ -257,7 +257,7 @@ Partial Module mdlAutoReport
     Public Sub TempRepeatRecords(Create As Boolean)
         On Error Resume Next
         Dim I As Integer, nCount As Integer
-        Dim J As Long, nID As Integer
+        Dim J As Long, nID As Integer, nMonths As Integer
         Dim StartTime As DateTime, EndTime As DateTime
 
         If Create = True Then
@@ -303,6 +303,7 @@ Partial Module mdlAutoReport
                     StartTime = myStartTime(I)
                     EndTime = myEndTime(I)
                     J = 0
+                    nMonths = 0
                     SkipNext = True
 
                     ' The stored occurrence is never copied. The first copy is one interval after
@@ -320,18 +321,18 @@ Partial Module mdlAutoReport
                                 StartTime = DateAdd(DateInterval.Day, 14, StartTime)
                                 EndTime = DateAdd(DateInterval.Day, 14, EndTime)
                             Case 4 'month
-                                ' DateAdd clamps to the month's last day. A start on day 31
-                                ' becomes day 30 in a 30-day month and stays on day 30 after that.
-                                StartTime = DateAdd(DateInterval.Month, 1, StartTime)
-                                EndTime = DateAdd(DateInterval.Month, 1, EndTime)
+                                ' DateAdd clamps to the month's last day. Each step counts from the
+                                ' stored start, so a start on day 31 returns to day 31 when it can.
+                                nMonths = nMonths + 1
+                                StartTime = DateAdd(DateInterval.Month, nMonths, myStartTime(I))
+                                EndTime = DateAdd(DateInterval.Month, nMonths, myEndTime(I))
                             Case 5 'year
                                 StartTime = DateAdd(DateInterval.Year, 1, StartTime)
                                 EndTime = DateAdd(DateInterval.Year, 1, EndTime)
                         End Select
 
-                        ' Both range bounds are inclusive. The loop stops at the first step
-                        ' outside the range. A weekly entry that starts well before RangeStart
-                        ' lands before the range on its first step, so it gets no copies. J caps
+                        ' Both range bounds are inclusive. Steps before RangeStart are skipped,
+                        ' and the loop stops at the first step after the range. J caps
                         ' the copies at 31 per entry, so a daily entry over a year-long range
                         ' yields at most 31.
                         If StartTime >= RangeStart And StartTime <= RangeEnd And J < 31 Then
@@ -354,6 +355,8 @@ Partial Module mdlAutoReport
                             Call InputUpdate(nCount, False, 0)
 
                             J = J + 1
+                        ElseIf StartTime < RangeStart And myRep(I) >= 1 And myRep(I) <= 5 Then
+                            SkipNext = True
                         Else
                             SkipNext = False
                         End If
