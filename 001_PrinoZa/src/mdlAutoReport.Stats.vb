@@ -772,7 +772,7 @@ Partial Module mdlAutoReport
                                                     End If
                                                 End If
                                                 tabel = tabel & "</table>"
-                                                If tabel.Length = 0 Then
+                                                If rptList.Items.Count < 2 OrElse Val(rptList.Items(rptList.Items.Count - 1).SubItems(1).Text) = 0 Then
                                                     tabel = "No Records"
                                                 End If
                                                 AddText(HTML, ry, 14, tabel, , True)
@@ -879,6 +879,7 @@ Partial Module mdlAutoReport
             ShowWaitMessage("", False, "")
             Return serviceName
         Catch ex As Exception
+            ShowWaitMessage("", False, "")
             MessageBox.Show(ex.Message)
         End Try
         Return Nothing
