@@ -208,7 +208,7 @@ Partial Module mdlAutoReport
             lvitem.SubItems.Add("1")
             List.Items.Add(lvitem)
         Loop
-        MsgBox(JStrL(Now.Ticks - db))
+        Debug.WriteLine(JStrL(Now.Ticks - db))
         OptimiseList(List)
 
         Dim maxnum As Integer
