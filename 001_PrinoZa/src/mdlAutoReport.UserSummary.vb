@@ -33,7 +33,7 @@ Partial Module mdlAutoReport
             If Not bFoundTemp Then
                 sStat = New statItem
                 sStat.itemName = tempemp
-                sStat.Occurrences = 1
+                sStat.Occurrences = If(IDLIst.Contains(Val(InputGet("client_id", 0, False, 0))), 1, 0)
                 mySrchList.Add(sStat)
             End If
         End While
@@ -234,7 +234,9 @@ Partial Module mdlAutoReport
             Exit Function
         End If
         dob = Date.Parse(sDate)
-        GetAgeFromDOB = DateDiff(DateInterval.Year, dob, Date.Now)
+        Dim years As Integer = CInt(DateDiff(DateInterval.Year, dob, Date.Now))
+        If dob.AddYears(years) > Date.Today Then years -= 1
+        GetAgeFromDOB = years
     End Function
 
     Public Sub GetAges(ByVal DOBField As String, ByRef OtherList As ListView, ByVal strAgeBrackets As String, ByRef AgeBrackets As ListView, ByVal IDCode As String, ByVal IDlist As Generic.List(Of Long), ByVal IDNewlist As Generic.List(Of Long), ByVal ExtraSQL As String, Optional ByVal IsGroupClients As Boolean = False)
@@ -309,6 +311,7 @@ Partial Module mdlAutoReport
         SelQuery(sqlstring, 0, 0, True)
         While slsGetRow(0)
             If IDlist.Contains(Val(InputGet("id", 0, False, 0))) Then
+                nClient = -1
                 nClient = GetAgeFromDOB(InputGet(DOBField, 0, False, 0))
                 For k = 0 To myAgeList.Count - 1
                     If nClient >= myAgeList(k).nStart And nClient <= myAgeList(k).nEnd Then
@@ -357,7 +360,9 @@ Partial Module mdlAutoReport
                 myPane.XAxis.Title.Text = "Age"
                 myPane.YAxis.Title.Text = "Clients"
                 myGraph.AxisChange()
-                myPane.GetImage().Save(gTempPath & "agegraph.png")
+                Dim ageImage As Image = myPane.GetImage()
+                ageImage.Save(gTempPath & "agegraph.png")
+                ageImage.Dispose()
             Else
                 Dim myRandomColor As Color
                 Dim AgeTotal As Double
@@ -370,7 +375,9 @@ Partial Module mdlAutoReport
                     End If
                 Next
                 myPane.AxisChange()
-                myPane.GetImage().Save(gTempPath & "agegraph.png")
+                Dim ageImage As Image = myPane.GetImage()
+                ageImage.Save(gTempPath & "agegraph.png")
+                ageImage.Dispose()
             End If
 
         End If
