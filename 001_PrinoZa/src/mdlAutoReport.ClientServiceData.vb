@@ -215,7 +215,7 @@ Partial Module mdlAutoReport
             If Len(ExtraSQL) > 0 Then
                 ServiceSelect = srv & ".date, " & srv & ".emp_id "
                 ServiceGroup = " GROUP BY " & srv & ".id "
-                ServiceCols = -1
+                ServiceCols = -3
             Else
                 ServiceSelect = srv & ".date, " & srv & ".emp_id, tclientdetails.id," & srv & ".group_id,tclientdetails.f_c4f58ac347409,tclientdetails.f_c4f58b67f8629 "
                 ServiceCols = 1
@@ -412,7 +412,7 @@ Partial Module mdlAutoReport
         If GroupsEnabled Then
             ' Clients are matched by a bracketed id inside group_clients. Client 12 matches
             ' "[3][12]" but not "[112]".
-            filteredextended = "SELECT " & ServiceSelect & ServiceJoin & " FROM " & srv & ",tgservice,tclientdetails WHERE tgservice.group_clients LIKE ('%['||tclientdetails.id||']%') AND  tgservice.id=" & srv & ".group_id " & SQLOutletFilter & gFilterSQL & ExtraSQL & ServiceGroup & orderBy & ServiceGroupSelect
+            filteredextended = "SELECT " & ServiceSelect & ServiceJoin & " FROM " & srv & ",tgservice,tclientdetails WHERE tgservice.group_clients LIKE ('%['||tclientdetails.id||']%') AND  tgservice.id=" & srv & ".group_id " & sqlDateRange & SQLOutletFilter & gFilterSQL & ExtraSQL & ServiceGroup & orderBy & ServiceGroupSelect
 
         End If
 
