@@ -27,6 +27,7 @@ Partial Module mdlAutoReport
             Dim Xdob As Date
             Xdob = ReturnDateTime(Value)
             Age = DateDiff(DateInterval.Year, Xdob, Now1)
+            If Now1 < Xdob.AddYears(Age) Then Age -= 1
 
         End If
         For Y = 0 To nItem.nList.Count - 1
