@@ -429,6 +429,7 @@ Partial Module mdlAutoReport
                                     If InCaseList(rvSessionID, rvClientId, rvTempMessage) = False Then
 
                                         Dim rvClientLink As New linkedClient
+                                        rvTableCaseNew = New tableCase
                                         rvTableCaseNew.CaseId = rvSessionID
                                         rvTableCaseNew.IDCode = InputGet("form_idcode", 2)
                                         rvTableCaseNew.OutletActivityId = rvDSSOutlet
@@ -468,6 +469,7 @@ Partial Module mdlAutoReport
                                             For i As Integer = 0 To rvSplitClients.GetUpperBound(0)
                                                 rvClientsIDS = Val(rvSplitClients(i))
                                                 If rvActivityClients.Contains(rvClientsIDS) = False Then
+                                                    rvClientLink = New linkedClient
                                                     rvActivityClients.Add(rvClientsIDS)
                                                     rvClientLink.ID = rvClientsIDS
                                                     DSSClientListID.Add(rvClientsIDS)
@@ -1106,7 +1108,7 @@ Partial Module mdlAutoReport
                         Dim rvSessionID2 As Long
                         rvSessionID2 = Val(InputGet("session_id", 0))
 
-                        Dim rvSession2 As Long
+                        Dim rvSession2 As Long = rvSessionID2
 
                         If rvGroupID <> rvSessionID Then
 
@@ -1389,6 +1391,7 @@ Partial Module mdlAutoReport
 
                     If rvFound = False Then
                         DSSCaseList.RemoveAt(rvCaseID)
+                        rvCaseID = rvCaseID - 1
                     End If
 
                     rvCasesRemoved = rvCasesRemoved + 1
