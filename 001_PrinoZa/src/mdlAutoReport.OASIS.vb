@@ -54,6 +54,7 @@ Partial Module mdlAutoReport
       AddReportItems("Internal Referrals", "string", False, ReportItems, "(IS148)", "")
       AddReportItems("External Referrals", "string", False, ReportItems, "(IS149)", "")
       AddReportItems("Source of Referral", "string", False, ReportItems, "", "")
+      AddReportItems("Referrals Received", "string", False, ReportItems, "", "")
       AddReportItems("Country Of Birth", "string", True, ReportItems, "", "")
       AddReportItems("Language Spoken At Home", "string", True, ReportItems, "", "")
       AddReportItems("Age", "dob", True, ReportItems, "", "")
@@ -580,7 +581,7 @@ Partial Module mdlAutoReport
 
 
         If CarerArray(0) = "1" Then
-          CountItem("Carer Birth Date Is Estimate", "1.00", ReportItems, ClientItem.new_client, ClientID, 1)
+          CountItem("Carer Birth Date Is Estimate", CarerArray(5), ReportItems, ClientItem.new_client, ClientID, 1)
           ClientLine = ClientLine & CarerArray(5) & ","
         Else
           ClientLine = ClientLine & "" & ","
@@ -1220,8 +1221,6 @@ Partial Module mdlAutoReport
 
           If datestr.Length = 0 Then datestr = "0"
 
-          totalcost = totalcost + Val(datestr)
-
           CountItem("Home Modification – Total Cost (whole $)", datestr, ReportItems, ClientItem.new_client, ClientID, 1)
           ClientLine = ClientLine & datestr & ","
         Else
@@ -1309,7 +1308,7 @@ Partial Module mdlAutoReport
 
           totalhours = totalhours + Val(datestr)
 
-          CountItem("Counselling/Support, Information and Advocacy – total Time (Hours)", datestr, ReportItems, ClientItem.new_client, ClientID, 1)
+          CountItem("Counselling /Support, Information and Advocacy – total Time (Hours)", datestr, ReportItems, ClientItem.new_client, ClientID, 1)
           ClientLine = ClientLine & datestr & ","
         Else
           ClientLine = ClientLine & "0" & ","
@@ -1416,7 +1415,7 @@ Partial Module mdlAutoReport
 
             CountItem("Functional Screening Instrument - Bathing-Showering", func, ReportItems, ClientItem.new_client, ClientID, 1)
 
-            funcArray(6) = LookupOASISCode("Functional status - memory/behaviour", func)
+            funcArray(6) = LookupOASISCode("Functional status", func)
 
 
           End If
@@ -1463,7 +1462,7 @@ Partial Module mdlAutoReport
 
             CountItem("Additional Functional Dependency - Dressing", func, ReportItems, ClientItem.new_client, ClientID, 1)
 
-            funcArray2(1) = LookupOASISCode("Functional status", func)
+            funcArray2(1) = LookupOASISCode("Functional status - additional", func)
 
 
           End If
@@ -1474,7 +1473,7 @@ Partial Module mdlAutoReport
 
             CountItem("Additional Functional Dependency - Eating", func, ReportItems, ClientItem.new_client, ClientID, 1)
 
-            funcArray2(2) = LookupOASISCode("Functional status", func)
+            funcArray2(2) = LookupOASISCode("Functional status - additional", func)
 
 
           End If
@@ -1590,14 +1589,15 @@ Partial Module mdlAutoReport
       ' The annual average scales the period cost to a year: (365 / days in range) × totalcost /
       ' clients. For example, 182 days, a total cost of 9100 and 50 clients give 365 / 182 × 182 =
       ' 365. DateDiff counts the days between the two dates, so a start and end on the same date
-      ' give 0. Because "/" divides as Double, 365 / 0 gives Infinity rather than an error.
+      ' give 0, and such a range is counted as one day.
       Date1 = Date.Parse(gReportStartDate)
       Date2 = Date.Parse(gReportEndDate)
 
       DateCount = Math.Abs(DateDiff(DateInterval.Day, Date1, Date2))
+      If DateCount = 0 Then DateCount = 1
       AvCost = 365 / DateCount
 
-      ' With no clients, AvCost is set to 0, which also covers the zero-day case.
+      ' With no clients, AvCost is set to 0.
       If TotalRequests > 0 Then
         AvCost = AvCost * totalcost / TotalRequests
       Else
@@ -1614,6 +1614,7 @@ Partial Module mdlAutoReport
 
     Catch ex As Exception
       MessageBox.Show(ex.ToString)
+      Return ""
     End Try
 
     Return "OASIS"
