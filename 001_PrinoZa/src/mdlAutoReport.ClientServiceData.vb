@@ -382,7 +382,7 @@ Partial Module mdlAutoReport
                         ' east", a value "NORTHEAST" gets 0 and "EAST ST" gets 1. Clients matching
                         ' no term get 9999999. Sorting on bool_op then lists clients in the order
                         ' the terms were typed, with unmatched clients last.
-                        If UCase(lvX.Item1).IndexOf(filter(i)) >= 0 Then
+                        If filter(i) <> "" AndAlso UCase(lvX.Item1).IndexOf(filter(i)) >= 0 Then
                             InputAdd(JStrL(i), "bool_op", 0, False)
                             matched = True
                             Exit For

@@ -346,8 +346,8 @@ Partial Module mdlAutoReport
     Public Function IsStreet(ByRef StreetArray() As String, strStreet As String)
         For i = 0 To UBound(StreetArray, 1)
             ' This is a substring match against upper-case entries. An empty entry, for example
-            ' from a trailing comma in the filter, matches every street.
-            If strStreet.IndexOf(StreetArray(i)) >= 0 Then Return True
+            ' from a trailing comma in the filter, is skipped.
+            If StreetArray(i) <> "" AndAlso strStreet.IndexOf(StreetArray(i)) >= 0 Then Return True
         Next
 
         Return False
@@ -360,7 +360,7 @@ Partial Module mdlAutoReport
 
     Public Sub AddTotals(ByRef ListViewResult As ListView)
         On Error Resume Next
-        Dim Total As Long
+        Dim Total As Double
         Dim listItem As ListViewItem = New ListViewItem
         listItem.Text = "Total"
         ' Skips column 0, which holds the row label, and the last column, which holds the "No."
@@ -368,12 +368,11 @@ Partial Module mdlAutoReport
         For j = 1 To ListViewResult.Columns.Count - 2
             Total = 0
             For I = 0 To ListViewResult.Items.Count - 1
-                ' Val reads only up to the first character it cannot parse, so text such as
-                ' "1,234" counts as 1. Total is a Long, so each running sum is rounded to a whole
-                ' number, and two cells of 0.4 add up to 0.
-                Total = Total + (Val(ListViewResult.Items(I).SubItems(j).Text))
+                ' Thousands separators are removed before Val reads the text, and Total is a
+                ' Double, so decimal cells keep their fractions.
+                Total = Total + (Val(Replace(ListViewResult.Items(I).SubItems(j).Text, ",", "")))
             Next
-            listItem.SubItems.Add(JStrL(Total))
+            listItem.SubItems.Add(If(Total = Int(Total), JStrL(Total), JStrD(Total)))
         Next
         listItem.SubItems.Add("")
 
@@ -440,34 +439,38 @@ Partial Module mdlAutoReport
             End If
 
             Dim TimeLimits As String
+            Dim PeriodStart As String = gReportStartDate
+            Dim PeriodEnd As String = gReportEndDate
             If I = gIncCount Then
                 TimeLimits = " AND (" & IDCode & ".date>='" & gReportStartDate & "' AND " & IDCode & ".date<='" & gReportEndDate & "')"
             Else
                 TimeLimits = " AND (" & IDCode & ".date>='" & gListDate(I).nStart & "' AND " & IDCode & ".date<='" & gListDate(I).nEnd & "')"
+                PeriodStart = gListDate(I).nStart
+                PeriodEnd = gListDate(I).nEnd
             End If
 
             Dim ClientQuery As String
             Dim ClientCountQuery As String
 
             ' Only the branch with a non-empty IDCode that is not a group-clients report applies
-            ' TimeLimits. The other branches filter on the whole report range in every period.
+            ' TimeLimits. The other branches filter on PeriodStart and PeriodEnd of the current period.
             If IDCode = "" Then
                 If Len(gOutletFilter) > 0 Then Outlets = " AND tgservice." & gOutletFilter
 
-                ClientQuery = "SELECT  DISTINCT tlink_client.client_id, " & FieldName & " FROM tclientdetails,tgservice,tlink_client WHERE tclientdetails.id<>'1' AND tclientdetails.id=tlink_client.client_id AND (tgservice.date>='" & gReportStartDate & "' AND tgservice.date<='" & gReportEndDate & "')  AND (tgservice.shared_id='0' OR tgservice.shared_id=tlink_client.group_id)" & Outlets & gFilterSQL
-                ClientCountQuery = "SELECT  COUNT(DISTINCT tlink_client.client_id) as cnt, " & FieldName & " FROM tclientdetails,tgservice,tlink_client WHERE tclientdetails.id<>'1' AND tclientdetails.id=tlink_client.client_id AND (tgservice.date>='" & gReportStartDate & "' AND tgservice.date<='" & gReportEndDate & "') AND (tgservice.shared_id='0' OR tgservice.shared_id=tlink_client.group_id)" & Outlets & gFilterSQL
+                ClientQuery = "SELECT  DISTINCT tlink_client.client_id, " & FieldName & " FROM tclientdetails,tgservice,tlink_client WHERE tclientdetails.id<>'1' AND tclientdetails.id=tlink_client.client_id AND (tgservice.date>='" & PeriodStart & "' AND tgservice.date<='" & PeriodEnd & "')  AND (tgservice.shared_id='0' OR tgservice.shared_id=tlink_client.group_id)" & Outlets & gFilterSQL
+                ClientCountQuery = "SELECT  COUNT(DISTINCT tlink_client.client_id) as cnt, " & FieldName & " FROM tclientdetails,tgservice,tlink_client WHERE tclientdetails.id<>'1' AND tclientdetails.id=tlink_client.client_id AND (tgservice.date>='" & PeriodStart & "' AND tgservice.date<='" & PeriodEnd & "') AND (tgservice.shared_id='0' OR tgservice.shared_id=tlink_client.group_id)" & Outlets & gFilterSQL
 
                 If gIncludeRelatedCount = False Then
-                    ClientQuery = "SELECT  DISTINCT tclientdetails.id, " & FieldName & " FROM tclientdetails,tgservice WHERE tgservice.client_id=tclientdetails.id AND tclientdetails.id<>'1'  AND (tgservice.date>='" & gReportStartDate & "' AND tgservice.date<='" & gReportEndDate & "')  " & Outlets & gFilterSQL
-                    ClientCountQuery = "SELECT  COUNT(DISTINCT tclientdetails.id) as cnt, " & FieldName & " FROM tclientdetails,tgservice WHERE tgservice.client_id=tclientdetails.id AND tclientdetails.id<>'1' AND (tgservice.date>='" & gReportStartDate & "' AND tgservice.date<='" & gReportEndDate & "') " & Outlets & gFilterSQL
+                    ClientQuery = "SELECT  DISTINCT tclientdetails.id, " & FieldName & " FROM tclientdetails,tgservice WHERE tgservice.client_id=tclientdetails.id AND tclientdetails.id<>'1'  AND (tgservice.date>='" & PeriodStart & "' AND tgservice.date<='" & PeriodEnd & "')  " & Outlets & gFilterSQL
+                    ClientCountQuery = "SELECT  COUNT(DISTINCT tclientdetails.id) as cnt, " & FieldName & " FROM tclientdetails,tgservice WHERE tgservice.client_id=tclientdetails.id AND tclientdetails.id<>'1' AND (tgservice.date>='" & PeriodStart & "' AND tgservice.date<='" & PeriodEnd & "') " & Outlets & gFilterSQL
 
                 End If
             Else
                 If Len(gOutletFilter) > 0 Then Outlets = " AND " & IDCode & "." & gOutletFilter
 
                 If IsGroupClients Then
-                    ClientQuery = "SELECT  DISTINCT " & IDCode & ".id," & FieldName & " FROM " & IDCode & ",tgservice,tclientdetails WHERE tgservice.group_clients LIKE ('%['||tclientdetails.id||']%') AND  tgservice.id=" & IDCode & ".group_id AND " & IDCode & ".date>='" & gReportStartDate & "' AND " & IDCode & ".date<='" & gReportEndDate & "'" & gFilterSQL
-                    ClientCountQuery = "SELECT  COUNT(DISTINCT " & IDCode & ".id) as cnt," & FieldName & " FROM " & IDCode & ",tgservice,tclientdetails WHERE tgservice.group_clients LIKE ('%['||tclientdetails.id||']%') AND  tgservice.id=" & IDCode & ".group_id AND " & IDCode & ".date>='" & gReportStartDate & "' AND " & IDCode & ".date<='" & gReportEndDate & "'" & gFilterSQL
+                    ClientQuery = "SELECT  DISTINCT " & IDCode & ".id," & FieldName & " FROM " & IDCode & ",tgservice,tclientdetails WHERE tgservice.group_clients LIKE ('%['||tclientdetails.id||']%') AND  tgservice.id=" & IDCode & ".group_id AND " & IDCode & ".date>='" & PeriodStart & "' AND " & IDCode & ".date<='" & PeriodEnd & "'" & gFilterSQL
+                    ClientCountQuery = "SELECT  COUNT(DISTINCT " & IDCode & ".id) as cnt," & FieldName & " FROM " & IDCode & ",tgservice,tclientdetails WHERE tgservice.group_clients LIKE ('%['||tclientdetails.id||']%') AND  tgservice.id=" & IDCode & ".group_id AND " & IDCode & ".date>='" & PeriodStart & "' AND " & IDCode & ".date<='" & PeriodEnd & "'" & gFilterSQL
                 Else
 
                     If type = 1 Then
@@ -591,7 +594,8 @@ Partial Module mdlAutoReport
         End If
 
         ' A period is added whenever its start is at least one day before EndDate. The last
-        ' weekly, monthly or yearly period may therefore run past the requested end.
+        ' weekly, monthly or yearly period can run past the requested end, so its end is cut
+        ' back to it.
         While DateDiff(DateInterval.Day, CurDate, EndDate) > 0
             NewInc.nStart = Format(CurDate, "yyyy-MM-dd HH:mm:ss")
             If gTimeIncType = 0 Then
@@ -614,11 +618,13 @@ Partial Module mdlAutoReport
                 NewInc.nEnd = Format(LastDate, "yyyy-MM-dd") & " 23:59:59"
             End If
 
+            If gTimeIncType > 1 AndAlso DateTime.Parse(NewInc.nEnd) > EndDate Then NewInc.nEnd = Format(EndDate, "yyyy-MM-dd HH:mm:ss")
+
             IncCount = IncCount + 1
             gListDate.Add(NewInc)
             ' Each pass writes the period's end back into gReportEndDate. After the loop it holds
-            ' the end of the last period, which can lie past the requested end when the range is
-            ' not a whole number of periods. The Total row in MakeMathList then uses this value.
+            ' the end of the last period, which never lies past the requested end. The Total row
+            ' in MakeMathList then uses this value.
             gReportEndDate = NewInc.nEnd
         End While
 
