@@ -150,6 +150,10 @@ Partial Module mdlAutoReport
             MsgBox("IdNotMatch " + JStrL(HowManySessionFailFirstClients))
         End If
 
+        If HowManySessionWithoutClients > 0 Then
+            MsgBox("sessions_without_clients " + JStrL(HowManySessionWithoutClients))
+        End If
+
         Dim HowManyClientAssessmentFail As Long = 0
         Dim strClientAssessmentFail As String = ""
         Dim HowManyClientAssessmentFail2 As Long = 0
