@@ -97,12 +97,13 @@ Module mdlBackup
             ts = DateDiff(DateInterval.Hour, NewDayBackup, Date.Now)
         End If
         If (Current = 0) Or (ts >= 24) Or (tsC >= 24) Then
+            Dim WasFirst As Boolean = (Current = 0)
             Current = Current + 1
             ' Numbers wrap 1 to 15, so after Database15.bak the next copy is Database01.bak.
             If Current > 15 Then Current = 1
             ' When only tsC reached 24, no copy is made here. Current still advances and the ini
             ' is rewritten.
-            If (Current = 0) Or (ts >= 24) Then
+            If WasFirst Or (ts >= 24) Then
                 If gLocalMode Or gVersionServer <= 2.17 Then
                     If slGetStatus(51) < 41943040 Then
                         Reconnect(1)
