@@ -287,7 +287,7 @@ Module mdlDSS_Patch2015
             End If
         Loop
         Dim indexPrev As Integer
-        FieldName = getValue(FormData, indexPrev, "FieldName")
+        FieldName = getValue(FormData, fIndexL, "FieldName")
         ' Each step follows a "_-1" link, and FindNeigbour moves FieldName along with it. The loop
         ' ends once no further link is found and the index stops changing.
         Do
@@ -556,7 +556,7 @@ Module mdlDSS_Patch2015
         Dim pOA As OutletActivity
         Dim pARq As ActivitySpecificRequirement
         For Each pOA In OutletActivityOrgList
-            If ActivityID = pOA.ID Then
+            If ActivityID = pOA.ID AndAlso IsNothing(pOA.ActivitySpecificRequirements) = False Then
                 For Each pARq In pOA.ActivitySpecificRequirements
                     If nRequirement = pARq.Code Then
                         Return True
@@ -948,6 +948,7 @@ Module mdlDSS_Patch2015
                     Insert2 = Insert2 & "F1000_DefaultFieldValue=0" & vbNewLine
                     Insert2 = Insert2 & "F1000_DefaultValue=True" & vbNewLine
                     FormData = findFullPatch(FormData, "f_c4f7f54882000", Insert2, "F1000_", FormIDCode)
+                    FormData = ReOrderForm(FormData)
                 Else
                     changeListTmp.Clear()
                     ChangeData.item = "FieldDelete"
