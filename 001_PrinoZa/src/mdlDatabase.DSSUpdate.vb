@@ -248,7 +248,7 @@ Partial Module mdlDatabase
                 If ClientID = "GENERIC" Then
                     nCList(i).num_u_clients += Count
                 End If
-                If nCList(i).ClientIDs.IndexOf(ClientID) = -1 Then
+                If Array.IndexOf(nCList(i).ClientIDs.Split(","c), ClientID) = -1 Then
                     nCList(i).ClientIDs &= "," & ClientID
                 End If
                 Exit Sub
@@ -265,12 +265,12 @@ Partial Module mdlDatabase
     End Sub
 
     ''' <summary>
-    ''' The first record whose ClientIDs text contains ClientID wins, and 0 is returned when none
-    ''' does.
+    ''' The first record whose comma-joined ClientIDs list ClientID as a whole entry wins, and 0 is
+    ''' returned when none does.
     ''' </summary>
     Public Function getNum_U_Clients(ByRef nCList As List(Of ClientRecord), ClientID As String)
         For i = 0 To nCList.Count - 1
-            If nCList(i).ClientIDs.IndexOf(ClientID) >= 0 Then
+            If Array.IndexOf(nCList(i).ClientIDs.Split(","c), ClientID) >= 0 Then
                 Return nCList(i).num_u_clients
             End If
         Next
