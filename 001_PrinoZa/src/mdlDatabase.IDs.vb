@@ -164,7 +164,7 @@ Partial Module mdlDatabase
                 If Val(InputGet("cnt")) > 1 Then Dim st As RelatedStruct : st.GroupID = Val(InputGet("group_id")) : nList2.Add(st)
             End While
             'get all links in tlink_client
-            SelQuery("SELECT id,client_id, group_id FROM tlink_client WHERE client_id<>'GENERIC' GROUP BY client_id")
+            SelQuery("SELECT id,client_id, group_id FROM tlink_client WHERE client_id<>'GENERIC'")
             While slsGetRow()
                 Dim LClientID As Long = Val(InputGet("client_id"))
                 Dim LGroupID As Long = Val(InputGet("group_id"))
