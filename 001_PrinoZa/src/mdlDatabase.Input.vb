@@ -82,6 +82,7 @@ Partial Module mdlDatabase
                 End If
             Next
             If K = False Then
+                Call InputCloseSelect()
                 Return False
             End If
         Next
@@ -142,6 +143,7 @@ Partial Module mdlDatabase
         Dtime = #5/1/2008 8:30:52 AM#
         Call SQLitening.slsExe(SQLitening.slsBuildInsertOrUpdate("T1", "'" & Format(Now, "yyyy-MM-dd HH:mm") & "','" & SQLitening.slsBuildBindDat("Demo", "BN") & "','2.5','3'", "date,F1,F2,F3", ""), "")
         Call SQLitening.slsExe(SQLitening.slsBuildInsertOrUpdate("T1", "'" & Format(Dtime, "yyyy-MM-dd HH:mm") & "','" & SQLitening.slsBuildBindDat("Demo", "BN") & "','2.5','3'", "date,F1,F2,F3", ""), "")
+        Call SQLitening.slsSel("SELECT * FROM T1", 0, "C")
 
         While slsGetRow(0)
 
@@ -352,7 +354,7 @@ Partial Module mdlDatabase
             Call tdesAlgorithm.Clear()
             Call hashProvider.Clear()
         End Try
-        Return Message.Substring(0, 1) & Convert.ToBase64String(results)
+        Return Message.PadRight(1).Substring(0, 1) & Convert.ToBase64String(results)
     End Function
     Public Function WEBDecryptString(ByVal Message As String, ByVal Encrypt As Integer, ByVal nCompress As Boolean) As String
         Dim Key As String
@@ -572,6 +574,7 @@ Partial Module mdlDatabase
             End If
 
             ReturnStr = slsFNX(fieldName, "D" & Cmd, SetNumber, Encrypted)
+            If Mid(ReturnStr, 1, 2) = "||" Then ReturnStr = Replace(ReturnStr, "||", "'")
 
         Else
             ReturnStr = slsFN(fieldName, SetNumber)
@@ -596,6 +599,7 @@ Partial Module mdlDatabase
             End If
 
             ReturnStr = slsFNX(fieldName, "DI" & Cmd, SetNumber, 0)
+            If Mid(ReturnStr, 1, 2) = "||" Then ReturnStr = Replace(ReturnStr, "||", "'")
 
         Else
             ReturnStr = slsFN(fieldName, SetNumber)
