@@ -39,8 +39,8 @@ Public Class frmLogin
     Private Sub frmLogin_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         On Error Resume Next
 
-        ' CheckLogin leaves the user's id in gEmployeeID when the password is wrong, so a login
-        ' that is given up clears it: ConnectDatabase then ends the start, or stays logged out.
+        ' A login that is given up clears gEmployeeID: ConnectDatabase then ends the start, or
+        ' stays logged out.
         If Not CheckAdmin And DialogResult <> DialogResult.OK Then gEmployeeID = 0
     End Sub
 

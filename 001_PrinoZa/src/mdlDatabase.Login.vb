@@ -298,6 +298,9 @@ L0:
 
         InputCloseSelect()
         gTempPassKey = ""
+        gEmployeeID = 0
+        gUsername = ""
+        gDisplayName = ""
         gAccessLevel = 10
         gAccessLevelString = ""
         gAccessLevelServicesString = ""
@@ -608,7 +611,7 @@ L0:
         End If
 
         If Not gNewFileSyetm Then
-            If Not CheckTableExsists("tfiles", 1) Then
+            If CheckTableExsists("tfiles", 1) Then
                 ExeQueryT("DELETE FROM tfiles WHERE client_id='" & JStrL(nClientID) & "'", 1, True)
             End If
         Else

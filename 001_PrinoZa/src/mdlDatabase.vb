@@ -186,7 +186,7 @@ Partial Module mdlDatabase
         If gNewFileSyetm = True Then
             If GetTotal("tfiles WHERE id='" & lsID & "'", 0, 0, True) > 0 Then Return False
         Else
-            If CheckTableExsists("tfiles", 1) = False Then
+            If CheckTableExsists("tfiles", 1) Then
                 If GetTotal("tfiles WHERE id='" & lsID & "'", 0, 1, True) > 0 Then Return False
             End If
         End If
