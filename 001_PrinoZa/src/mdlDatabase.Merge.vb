@@ -87,8 +87,8 @@ Partial Module mdlDatabase
                         eList(ii).username_old = uName
                     End If
 
-                    ' The created date comes from whichever row for this user is read last.
-                    eList(ii).created = dDate
+                    ' The created date comes from the new row for this user.
+                    If id >= 1000 Then eList(ii).created = dDate
                     bFound = True
                     Exit For
                 End If
