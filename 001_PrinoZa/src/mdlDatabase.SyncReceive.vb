@@ -317,7 +317,7 @@ L0:
                     msgUpFix = msgUpFix + strData(i) + "|"
                     str = WEBDecryptString(strData(i), 2, False)
                     ' Only the exact spelling "Insert" is changed. "INSERT" is left alone.
-                    If str.Contains("Insert") Then str = str.Replace("Insert", "Insert or Replace")
+                    If str.Contains("Insert") Then str = System.Text.RegularExpressions.Regex.Replace(str, "(^|;)(\s*)Insert\b", "$1$2Insert or Replace")
                     msgFix = msgFix + QuickDecrypt(str) + vbCrLf
                 End If
             Next

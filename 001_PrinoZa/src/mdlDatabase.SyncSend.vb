@@ -3,6 +3,7 @@ Imports System.Text
 Imports System.Security.Cryptography
 Imports Ionic.Zip
 Imports System.Runtime.InteropServices
+Imports System.Text.RegularExpressions
 
 Partial Module mdlDatabase
 
@@ -132,6 +133,7 @@ Partial Module mdlDatabase
                 Repsonse = GetServerResponse(URL)
                 DebugError("SendSyncFile: send=" & URL.Replace("&acp=" & CStr(NoSpace(ToHex(gWebDatabasePassword))), "&acp=***") & "  receive=" & Repsonse)
 
+                a = Nothing
                 Using client As New System.Net.WebClient()
                     System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
                     System.Net.ServicePointManager.DefaultConnectionLimit = 9999
@@ -140,7 +142,8 @@ Partial Module mdlDatabase
                     a = client.UploadFile(gMainSite & "gcd_uploadsync.php", FL)
                     client.Dispose()
                 End Using
-                Dim s As String = System.Text.Encoding.ASCII.GetString(a)
+                Dim s As String = ""
+                If IsNothing(a) = False Then s = System.Text.Encoding.ASCII.GetString(a)
                 If Val(InputGetFromString(s, "OK")) = 1 Then
                     System.IO.File.Delete(FL)
                 Else
@@ -310,14 +313,14 @@ Partial Module mdlDatabase
                     For i = 1 To vSplit.Length - 1
                         If vSplit(i).Length > 0 Then
                             Dim s As String = WEBDecryptString(vSplit(i), 2, False)
-                            If s.Contains("Insert") Then s = s.Replace("Insert", "Insert or Replace")
+                            If s.Contains("Insert") Then s = Regex.Replace(s, "(^|;)(\s*)Insert\b", "$1$2Insert or Replace")
                             If s.Contains("tsynclog") Then Continue For
                             DebugError("RecieveSyncFile: " & SyncFileName)
                             If CheckTableFromQuery(s) = True Then
                                 s = s.Replace("VACUUM", "")
                                 s = s.Replace("vacuum", "")
 
-                                Dim ss As String = s.Substring(0, 18).ToUpper
+                                Dim ss As String = s.Substring(0, Math.Min(18, s.Length)).ToUpper
                                 If ss = "BEGIN TRANSACTION;" Then
                                     qry += "COMMIT;"
                                 End If
