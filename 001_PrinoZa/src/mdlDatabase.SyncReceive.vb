@@ -373,8 +373,9 @@ L0:
             End If
             Dim ReceivedFilename As String
             ReceivedFilename = InputGetFromString(SendString, "filename")
-            ' With no file name from the server, nothing is uploaded.
-            If Len(ReceivedFilename) = 0 Then
+            ' With no file name from the server, or one that is not a bare file name, nothing is
+            ' uploaded.
+            If Len(ReceivedFilename) = 0 OrElse Not IsPlainFileName(ReceivedFilename) Then
                 UpdateSatusLabel("")
                 Return
             End If
