@@ -375,11 +375,11 @@ TryAgain:
                         ' Re-read the holder's stamp at most about every 2 seconds rather than on
                         ' every loop pass.
                         If nNowTime > nLastTime + 2 Then
-                            nLockTime = Convert.ToInt64(File.ReadAllText(gLockFile))
+                            If Not Long.TryParse(File.ReadAllText(gLockFile), nLockTime) Then nLockTime = 0
                             ' Break a stale claim when the holder's stamp is at least 5 seconds
-                            ' older than our start (e.g. start 1000, stamp 994), or when the stamp
+                            ' old (e.g. now 1000, stamp 994), or when the stamp
                             ' is later than our start and we have already waited 5 seconds.
-                            If nStartTime - nLockTime >= 5 Or (nLockTime > nStartTime And nNowTime >= nStartTime + 5) Then
+                            If nNowTime - nLockTime >= 5 Or (nLockTime > nStartTime And nNowTime >= nStartTime + 5) Then
                                 Try
                                     File.WriteAllText(gLockFile, "")
                                 Catch ex As IOException
@@ -391,6 +391,7 @@ TryAgain:
                             nLastTime = nNowTime
                         End If
                     End While
+                    GoTo TryAgain
                 End If
 
             Else
@@ -536,7 +537,7 @@ TryAgain:
             frmOrganisationDetails.ShowDialog(frmMain)
             ' -1 forces a login after first-time organisation setup, unless a login already
             ' happened above.
-            gEmployeeID = -1
+            If Not bLoggedIn Then gEmployeeID = -1
         End If
 
         If gEmployeeID = -1 And Not bLoggedIn Then
@@ -588,7 +589,7 @@ TryAgain:
 
         ' Under the older file system, tfiles is held in database 1.
         If Not gNewFileSyetm Then
-            If Not CheckTableExsists("tfiles", 1) Then
+            If CheckTableExsists("tfiles", 1) Then
                 ExeQuery("DELETE FROM tfiles WHERE client_id='" + JStrL(nClientID) + "'", 1)
             End If
         Else
@@ -626,7 +627,7 @@ TryAgain:
         Dim nGroupID As Long = frmRelatedClients.GetLinkGroup(nClientID, nLinkID)
 
         If Not gNewFileSyetm Then
-            If Not CheckTableExsists("tfiles", 1) Then
+            If CheckTableExsists("tfiles", 1) Then
                 ExeQuery("UPDATE tfiles SET client_id='" + JStrL(nChangeClientID) + "' WHERE client_id='" + JStrL(nClientID) + "'", 1)
             End If
         Else
