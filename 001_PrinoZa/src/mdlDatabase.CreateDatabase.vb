@@ -58,7 +58,7 @@ Partial Module mdlDatabase
         ' gNewFileSyetm decides which database index holds tfiles.
         If gNewFileSyetm = False Then
             Dim bTfileExsist As Boolean = CheckTableExsists("tfiles", 1)
-            If bTfileExsist = False Then
+            If bTfileExsist = True Then
                 ExeQueryT("UPDATE tfiles SET client_id='" + JStrL(nChangeClientID) + "' WHERE client_id='" + JStrL(nClientID) + "'", 1, True)
             End If
         Else
@@ -161,7 +161,7 @@ Partial Module mdlDatabase
             ExeQuery("DELETE FROM tfiles WHERE date<'" + strSqlDate + "'", 0)
         Else
             Dim bTfileExsist As Boolean = CheckTableExsists("tfiles", 1)
-            If bTfileExsist = False Then
+            If bTfileExsist = True Then
                 ExeQuery("DELETE FROM tfiles WHERE date<'" + strSqlDate + "'", 1)
             End If
         End If
