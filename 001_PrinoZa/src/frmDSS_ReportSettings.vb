@@ -73,7 +73,7 @@ Public Class frmDSS_ReportSettings
         End If
 
         'CHANGE ACTIVITY ID
-        If InStr("BTNIZIWN957159", gRSID) > 0 And IsNothing(gRSID) = False Then
+        If Not IsNothing(gRSID) AndAlso gRSID = "BTNIZIWN957159" Then
             If cmbOutletActivity.Text = "Financial Crisis and Material Aid - Emergency Relief" Then
                 OUTLETPREFIX = Hex(functionGetKeyFromString(cmbOutlet.Text))
                 For i = 0 To OutletActivityOrgList.Count - 1
@@ -89,17 +89,17 @@ Public Class frmDSS_ReportSettings
         End If
 
         'CHANGE ACTIVITY ID
-        If InStr("ZZDGONAP872030", gRSID) > 0 And IsNothing(gRSID) = False Then
+        If Not IsNothing(gRSID) AndAlso gRSID = "ZZDGONAP872030" Then
             OUTLETPREFIX = ""
         End If
 
         'CHANGE ACTIVITY ID
-        If InStr("MGYDSVVE724698", gRSID) > 0 And IsNothing(gRSID) = False Then
+        If Not IsNothing(gRSID) AndAlso gRSID = "MGYDSVVE724698" Then
             OUTLETPREFIX = ""
         End If
 
         'CHANGE ACTIVITY ID
-        If InStr("FFUVWFTE638815", gRSID) > 0 And IsNothing(gRSID) = False Then
+        If Not IsNothing(gRSID) AndAlso gRSID = "FFUVWFTE638815" Then
             OUTLETPREFIX = ""
         End If
         Dim StartOct As DateTime = New Date(2019, 12, 1)
@@ -109,7 +109,7 @@ Public Class frmDSS_ReportSettings
         ' fixed window. Outside it, they are skipped.
         If (DateTime.Now >= StartOct) And (DateTime.Now <= EndDec) Then
             'CHANGE ACTIVITY ID
-            If InStr("VESWCXQR299308", gRSID) > 0 And IsNothing(gRSID) = False Then
+            If Not IsNothing(gRSID) AndAlso gRSID = "VESWCXQR299308" Then
                 For i = 0 To OutletActivityOrgList.Count - 1
                     If OutletActivityOrgList.Item(i).ActivityName = "Financial Crisis and Material Aid - Emergency Relief" Then
                         OutletActivityOrgList.Item(i).ID = 41710
@@ -118,7 +118,7 @@ Public Class frmDSS_ReportSettings
             End If
 
             'CHANGE ACTIVITY ID
-            If InStr("FFUVWFTE638815", gRSID) > 0 And IsNothing(gRSID) = False Then
+            If Not IsNothing(gRSID) AndAlso gRSID = "FFUVWFTE638815" Then
                 For i = 0 To OutletActivityOrgList.Count - 1
                     If OutletActivityOrgList.Item(i).ActivityName = "Financial Crisis and Material Aid - Emergency Relief" Then
                         OutletActivityOrgList.Item(i).ID = 41663
@@ -127,7 +127,7 @@ Public Class frmDSS_ReportSettings
             End If
 
             'CHANGE ACTIVITY ID
-            If InStr("RVMEZFRP713325", gRSID) > 0 And IsNothing(gRSID) = False Then
+            If Not IsNothing(gRSID) AndAlso gRSID = "RVMEZFRP713325" Then
                 For i = 0 To OutletActivityOrgList.Count - 1
                     If OutletActivityOrgList.Item(i).ActivityName = "Financial Crisis and Material Aid - Emergency Relief" Then
                         OutletActivityOrgList.Item(i).ID = 41451
@@ -136,7 +136,7 @@ Public Class frmDSS_ReportSettings
             End If
 
             'CHANGE ACTIVITY ID
-            If InStr("LYXBIQKY168396", gRSID) > 0 And IsNothing(gRSID) = False Then
+            If Not IsNothing(gRSID) AndAlso gRSID = "LYXBIQKY168396" Then
                 For i = 0 To OutletActivityOrgList.Count - 1
                     If OutletActivityOrgList.Item(i).ActivityName = "Financial Crisis and Material Aid - Emergency Relief" Then
                         OutletActivityOrgList.Item(i).ID = 38763
@@ -242,7 +242,7 @@ Public Class frmDSS_ReportSettings
         Dim i As Integer
         ' For this gRSID the Emergency Relief activity is added if missing, so the rewrite in
         ' btnOK_Click can be reached from the list.
-        If InStr("BTNIZIWN957159", gRSID) > 0 And IsNothing(gRSID) = False Then
+        If Not IsNothing(gRSID) AndAlso gRSID = "BTNIZIWN957159" Then
             Dim found As Boolean = False
             For i = 0 To cmbOutletActivity.Items.Count - 1
                 If cmbOutletActivity.Items(i) = "Financial Crisis and Material Aid - Emergency Relief" Then

@@ -225,7 +225,7 @@ Partial Module mdlDatabase
                 gRSID = InputGet("idrs", 2, False, 0)
                 InputCloseSelect(0)
             End If
-            If InStr("GBONWBTC522776", gRSID) > 0 And Not IsNothing(gRSID) Then
+            If Not IsNothing(gRSID) AndAlso gRSID = "GBONWBTC522776" Then
                 ExeQuery("UPDATE toutlet SET dss_outlet_name='" & InputEncrypt("Harbourside Community Hub", 2, False) & "'", 0)
             End If
 
@@ -481,12 +481,12 @@ Partial Module mdlDatabase
 
         End If
         If DoPostUpdateC Then
-            If InStr("GBONWBTC522776", gRSID) > 0 And Not IsNothing(gRSID) Then
+            If Not IsNothing(gRSID) AndAlso gRSID = "GBONWBTC522776" Then
                 ExeQuery("UPDATE toutlet SET dss_outlet_name='" & InputEncrypt("Harbourside Community Hub", 2, False) & "'", 0)
             End If
         End If
         If DoPostUpdateC Then
-            If InStr("BTNIZIWN957159", gRSID) > 0 And Not IsNothing(gRSID) Then
+            If Not IsNothing(gRSID) AndAlso gRSID = "BTNIZIWN957159" Then
                 ' Only descriptions under outlet activity 1 are renamed. Both values use
                 ' encryption mode 1 so they match the stored text.
                 ExeQuery("UPDATE tgservice SET description='" & InputEncrypt("Children And Parent Support Services", 1, False) & "' WHERE description='" & InputEncrypt("Fees Charged", 1, False) & "' AND dss_outlet_activity='1'", 0)
@@ -499,7 +499,7 @@ Partial Module mdlDatabase
 
     End Sub
     Public Sub PatchLorlatix()
-        If InStr("MGYDSVVE724698", gRSID) > 0 And Not IsNothing(gRSID) Then
+        If Not IsNothing(gRSID) AndAlso gRSID = "MGYDSVVE724698" Then
             Dim Data As String
             Dim idformlorlatix As Long
             Dim idLast As Integer
