@@ -33,8 +33,8 @@ Partial Module mdlDatabase
             Dim LastDate As DateTime = DateTime.Parse(lastmoddate)
             Dim NowDate As DateTime = DateTime.Now
             ' If the last sync was in another calendar month, the window becomes the 35 days
-            ' before now instead of starting at the stored date.
-            If LastDate.Month <> NowDate.Month Then
+            ' before now, unless the stored date is earlier still.
+            If LastDate.Month <> NowDate.Month AndAlso NowDate.AddDays(-35) < LastDate Then
                 lastmoddate = Format(NowDate.AddDays(-35), "yyyy-MM-dd HH:mm:ss")
             End If
         Else
