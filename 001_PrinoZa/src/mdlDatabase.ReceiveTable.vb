@@ -197,8 +197,10 @@ Partial Module mdlDatabase
                         End If
                     End If
                 Next
-                gSyncTDateTime = nSyncDateTime
-                sFileInfo = GetServerResponse(gMainSite & "gcd_confirmsynctable.php?rc=" + "&acn=" & NoSpace(ToHex(gWebDatabaseName)) + "&acp=" + NoSpace(ToHex(gWebDatabasePassword)) + "&sync_sdt=" + NoSpace(ToHex(sTempSyncDate)) + "&sync_edt=" + NoSpace(ToHex(gSyncTDateTime)) + "&sync_cid=" + NoSpace(ToHex(gComputerName)) + "&sync_rsid=" & NoSpace(ToHex(gRSID)))
+                If nPath.Length = 0 Then
+                    gSyncTDateTime = nSyncDateTime
+                    sFileInfo = GetServerResponse(gMainSite & "gcd_confirmsynctable.php?rc=" + "&acn=" & NoSpace(ToHex(gWebDatabaseName)) + "&acp=" + NoSpace(ToHex(gWebDatabasePassword)) + "&sync_sdt=" + NoSpace(ToHex(sTempSyncDate)) + "&sync_edt=" + NoSpace(ToHex(gSyncTDateTime)) + "&sync_cid=" + NoSpace(ToHex(gComputerName)) + "&sync_rsid=" & NoSpace(ToHex(gRSID)))
+                End If
             End If
 
 
@@ -295,7 +297,7 @@ Partial Module mdlDatabase
         gBulkEnter = False
     End Sub
     Public Sub ParticipationTypeUpdate()
-        If InStr("BTNIZIWN957159", gRSID) > 0 Then
+        If gRSID = "BTNIZIWN957159" Then
             Dim nList As New List(Of Long)
             SelQuery("SELECT tgservice.id,f_c4f58c79dc989 FROM tclientdetails,tgservice WHERE tgservice.client_id=tclientdetails.id AND dss_outlet_activity='1'", 0, 0, True)
             While slsGetRow(0)
@@ -303,7 +305,7 @@ Partial Module mdlDatabase
                 Dim nPlaceDateText As String = InputGet("f_c4f58c79dc989", 0, False, 0)
                 If Len(nPlaceDateText) > 0 Then
                     Dim nPlaceDate As DateTime = ReturnDateTime(nPlaceDateText)
-                    If CInt(DateDiff(DateInterval.Year, nPlaceDate, nNow)) >= 18 Then
+                    If nPlaceDate.AddYears(18) <= nNow Then
                         nList.Add(InputGet("id", 0, False, 0))
                     End If
                 End If
