@@ -20,6 +20,7 @@ Module mdlFilterQuery
         Do While slsGetRow(0)
             ListFullClients.Items.Add(InputGet("client_id", 0, False, 0))
         Loop
+        InputCloseSelect(0)
     End Sub
     Public Sub CreateNewClientList(ByVal serviceTable As String)
         On Error Resume Next
@@ -35,25 +36,27 @@ Module mdlFilterQuery
     Public Sub ListByAgeGroup(ByVal serviceTable As String, ByVal StartAge As Long, ByVal EndAge As Long)
         On Error Resume Next
         ListAgeFilter.Items.Clear()
-        ' DISTINCT covers the visit date too, so a client seen on several dates can be added more
-        ' than once.
+        ' DISTINCT covers the visit date too, so a client seen on several dates is returned once
+        ' per date; each client is added to the list only once.
         Call SelQuery("SELECT DISTINCT client_id,dob," & serviceTable & ".date FROM " & serviceTable & ",tclientdetails WHERE tclientdetails.id=client_id AND " & serviceTable & ".date>='" & gReportStartDate & "' AND " & serviceTable & ".date<='" & gReportEndDate & "'", 0, 0, True)
         Dim DOB, DateScore As Date
         Do While slsGetRow(0)
             Dim Age As Long
             Dim DOBText As String = InputGet("dob", 0, False, 0)
             Dim DateText As String = InputGet("date", 0, False, 0)
-            If Len(DOBText) > 0 And Len(DateText) > 0 Then
+            If Len(DOBText) > 0 And Len(DateText) > 0 AndAlso Date.TryParse(DOBText, DOB) AndAlso Date.TryParse(DateText, DateScore) Then
                 DOB = Date.Parse(DOBText)
                 DateScore = Date.Parse(DateText)
-                ' Counts calendar-year boundaries, not birthdays: a DOB of 31 December and a visit
-                ' on the next 1 January give 1.
+                ' Counts calendar-year boundaries, then takes one off when the birthday has not yet
+                ' been reached by the visit date.
                 Age = DateDiff(DateInterval.Year, DOB, DateScore)
-                If Age >= StartAge And Age <= EndAge Then
+                If DOB.AddYears(CInt(Age)) > DateScore Then Age -= 1
+                If Age >= StartAge And Age <= EndAge AndAlso Not ListAgeFilter.Items.Contains(InputGet("client_id", 0, False, 0)) Then
                     ListAgeFilter.Items.Add(InputGet("client_id", 0, False, 0))
                 End If
             End If
         Loop
+        InputCloseSelect(0)
     End Sub
 
 End Module
