@@ -17,9 +17,9 @@ Partial Module mdlGlobal
             Dim feedlines() As String = fulltext.Split(New Char() {vbCr})
             Dim i As Integer
             Dim errList As String = ""
-            ' Holds 20001 suggestions, up to three per decided row. One more raises an exception,
-            ' which is caught below, and then no file is written.
-            Dim baseAddress(20000) As String
+            ' Holds up to three suggestions per result line, and is enlarged as each further
+            ' result file is read.
+            Dim baseAddress(3 * feedlines.Length) As String
             Dim iAdd As Integer = 0
 
             ' Cuts each row at its last "'," and closes it with "'),". For example, "('1234',
@@ -109,6 +109,7 @@ Partial Module mdlGlobal
             fulltext = sr.ReadToEnd()
             sr.Close()
             feedlines = fulltext.Split(New Char() {vbCr})
+            ReDim Preserve baseAddress(iAdd + 3 * feedlines.Length)
             i = 0
 
             For Each feedline As String In feedlines
@@ -175,6 +176,7 @@ Partial Module mdlGlobal
             fulltext = sr.ReadToEnd()
             sr.Close()
             feedlines = fulltext.Split(New Char() {vbCr})
+            ReDim Preserve baseAddress(iAdd + 3 * feedlines.Length)
             i = 0
 
             For Each feedline As String In feedlines
@@ -524,7 +526,7 @@ Partial Module mdlGlobal
                 index_e = bodyText.IndexOf("</OutletActivityId>", index_s)
                 bodyText = Mid(bodyText, 1, index_s + 18) & JStrL(a.ID) & Mid(bodyText, index_e + 1, bodyText.Length)
 
-                index_s = index_b + 1
+                index_s = bodyText.IndexOf("<ActivityName>" & a.ActivityName & "<") + 1
                 index_Count = Math.Max(index_Count, a.ID)
 
                 ' Every later block with the same name is removed from "<OutletActivity>" through
@@ -536,6 +538,7 @@ Partial Module mdlGlobal
                         index_b = bodyText.LastIndexOf("<OutletActivity>", index_s)
                         index_e = bodyText.IndexOf("</OutletActivity>", index_b)
                         bodyText = Mid(bodyText, 1, index_b) & Mid(bodyText, index_e + 18, bodyText.Length)
+                        index_s = index_b
                         index_b = 0
                     End If
                 Loop Until index_s = -1
@@ -606,12 +609,13 @@ Partial Module mdlGlobal
 
         Return cnt
     End Function
+    Private ReadOnly rndShared As New Random
     ''' <summary>
     ''' Next excludes its upper bound, so codes 65 to 89 give the letters A to Y only.
     ''' </summary>
     Public Function GetRandomString()
         Dim s As String = ""
-        Dim r As New Random
+        Dim r As Random = rndShared
         For i As Integer = 0 To 9
             s = s & ChrW(64 + r.Next(1, 26))
         Next
