@@ -369,12 +369,13 @@ Partial Module mdlGlobal
         ' gives Nothing, the StreamReader constructor raises, and "" is returned.
         Name = "PrinoZa." & Name & ".txt"
         Try
-            Dim textStreamReader As New  _
+            Using textStreamReader As New  _
               System.IO.StreamReader(Assembly.GetManifestResourceStream(Name))
 
-            If textStreamReader.Peek <> -1 Then
-                Str = textStreamReader.ReadToEnd()
-            End If
+                If textStreamReader.Peek <> -1 Then
+                    Str = textStreamReader.ReadToEnd()
+                End If
+            End Using
 
         Catch exc As Exception
         End Try
@@ -389,16 +390,17 @@ Partial Module mdlGlobal
         ALCount = 0
         ' The reader is built outside the Try, so a missing AccessLevels resource raises to the
         ' caller instead of giving an empty list.
-        Dim textStreamReader As New  _
+        Using textStreamReader As New  _
           System.IO.StreamReader(Assembly.GetManifestResourceStream("PrinoZa.AccessLevels.txt"))
 
-        Try
-            If textStreamReader.Peek <> -1 Then
-                Str = textStreamReader.ReadToEnd()
-            End If
+            Try
+                If textStreamReader.Peek <> -1 Then
+                    Str = textStreamReader.ReadToEnd()
+                End If
 
-        Catch exc As Exception
-        End Try
+            Catch exc As Exception
+            End Try
+        End Using
         Assembly = Nothing
         LoadALListFromString(Str)
     End Sub
