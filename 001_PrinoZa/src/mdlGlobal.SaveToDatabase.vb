@@ -80,7 +80,7 @@ Partial Module mdlGlobal
             ' Rows with this form's own idcode are excluded, so re-saving a form under its current
             ' name passes. Values are passed through InputEncrypt so they compare with the stored
             ' form.
-            Dim ExistingTotal As Long = GetTotal("tform WHERE formname='" + InputEncrypt(frmCustomForm.txtServiceName.Text, 2, False) + "' and idcode<>'" + InputEncrypt(IDCode, 2, False) + "'", 0, 0, True)
+            Dim ExistingTotal As Long = GetTotal("tform WHERE formname='" + InputEncrypt(FormName, 2, False) + "' and idcode<>'" + InputEncrypt(IDCode, 2, False) + "'", 0, 0, True)
             If ExistingTotal > 0 Then
                 ShowWaitMessage("", False, "")
                 MsgBox("Service Name already exists. Please change the Service Name.")
@@ -261,9 +261,9 @@ Partial Module mdlGlobal
 
                 For ColumnIndex As Long = 1 To TotalColumn
                     ColumnName = slsGetColumnName(CInt(ColumnIndex), 0)
-                    ' A column is kept if its name is not found, as a substring, in the comma list
+                    ' A column is kept if its name is not found, as a whole entry, in the comma list
                     ' of dropped names.
-                    If InStr(ColumnNameStr, ColumnName) = 0 Then
+                    If InStr(ColumnNameStr & ",", "," & ColumnName & ",") = 0 Then
                         ' Default columns are already declared in DefaultColumn, so only the
                         ' others are added to the new table's definition. All kept columns are
                         ' still copied.
@@ -303,6 +303,7 @@ Partial Module mdlGlobal
                 If BackupTotalCount <> TotalRowCount Then
                     ExeQuery("DROP TABLE " & QuoteIdentifier(IDCode), 0)
                     ExeQuery("ALTER TABLE tempTable RENAME TO " & QuoteIdentifier(IDCode) & " ;", 0)
+                    ShowWaitMessage("", False, "")
                     MsgBox("Error Deleting Fields")
                     Return False
                 Else
