@@ -162,7 +162,7 @@ Partial Module mdlGlobal
         End If
         cf.UpdateFieldKey(-1, "glbType", Trim(Str(Type)), True)
         cf.UpdateFieldKey(-1, "glbOVersion", Trim(Str(oVersion)), False)
-        If Len(IDCode) = 0 Or IDCode = "0" Then
+        If Len(IDCode) > 0 And IDCode <> "0" Then
             cf.UpdateFieldKey(-1, "glbIDCode", IDCode, True)
         End If
 
@@ -346,6 +346,7 @@ Partial Module mdlGlobal
                 End If
             End While
             If sender.Items.Count > 0 Then
+                InputCloseSelect(0)
                 Exit Sub
             End If
             Dim nSQL As String
@@ -386,7 +387,7 @@ Partial Module mdlGlobal
             i = 0
             Dim nSQL As String
             Dim nTItem As String
-            nSQL = "SELECT  COUNT(DISTINCT " & nField & ") as cnt, " & nField & " FROM " & nTable & " GROUP BY " & nField & " ORDER BY cnt DESC"
+            nSQL = "SELECT  COUNT( " & nField & ") as cnt, " & nField & " FROM " & nTable & " GROUP BY " & nField & " ORDER BY cnt DESC"
             SelQuery(nSQL, 6, 0, True)
             While slsGetRow(6) And i < 50
                 nTItem = InputGet(nField, Encrypt, False, 6) ' single field name
