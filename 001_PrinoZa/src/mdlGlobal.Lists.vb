@@ -283,11 +283,12 @@ Partial Module mdlGlobal
 
             Next
 
-            ' Every item from the first to the last match is removed, including any non-matching
-            ' item between them.
+            ' Only the matching items from the first to the last match are removed.
             For lCount As Long = Last To First Step -1
 
-                nListItems.RemoveAt(CInt(lCount))
+                If Mid(nListItems(CInt(lCount)).nLine, 1, Len(Key)) = Key Then
+                    nListItems.RemoveAt(CInt(lCount))
+                End If
 
             Next
 
@@ -395,14 +396,16 @@ Partial Module mdlGlobal
 
             On Error Resume Next
 
-            For nIndex As Integer = 0 To nListItems.Count - 1
+            Dim nItems As New List(Of FormItem)(nListItems)
 
-                If nListItems(nIndex).Index = Index And nListItems(nIndex).nKey <> 63545 And nListItems(nIndex).nKey <> 65172 And nListItems(nIndex).nKey <> 13869 Then
+            For nIndex As Integer = 0 To nItems.Count - 1
 
-                    If nListItems(nIndex).nDLIndex = -1 Then
-                        Update(CopyToIndex, nListItems(nIndex).strKey, nListItems(nIndex).strValue, False)
+                If nItems(nIndex).Index = Index And nItems(nIndex).nKey <> 63545 And nItems(nIndex).nKey <> 65172 And nItems(nIndex).nKey <> 13869 Then
+
+                    If nItems(nIndex).nDLIndex = -1 Then
+                        Update(CopyToIndex, nItems(nIndex).strKey, nItems(nIndex).strValue, False)
                     Else
-                        Update(CopyToIndex, "DL_" + JStrL(nListItems(nIndex).nDLIndex), nListItems(nIndex).strValue, False)
+                        Update(CopyToIndex, "DL_" + JStrL(nItems(nIndex).nDLIndex), nItems(nIndex).strValue, False)
                     End If
 
                 End If
