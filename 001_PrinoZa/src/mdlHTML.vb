@@ -10,7 +10,7 @@ Module mdlHTML
 
         Return "<style type=""text/css"" > <!--" +
             "body {" +
-            "font-family: Arial, Helvetica, sans-serif" +
+            "font-family: Arial, Helvetica, sans-serif;" +
             "font-size: 10px;" +
             "}" +
             ".MainHeading {" +
@@ -44,7 +44,7 @@ Module mdlHTML
 
         Return "<style type=""text/css"" > <!--" +
             "body {" +
-            "font-family: Arial, Helvetica, sans-serif" +
+            "font-family: Arial, Helvetica, sans-serif;" +
             "font-size: 10px;" +
             "}" +
             ".MainHeading {" +
@@ -137,8 +137,9 @@ Module mdlHTML
             ' first, then from 6 onward.
             nPrevIndex = nHeadIndex + 1
 
-            ' Stops once the last data column, Count - 2, has been written.
-            If nHeadIndex < lvw.Columns.Count - 2 Then
+            ' Stops once the last data column, Count - 2, has been written, or when there are no
+            ' rows to write.
+            If HasTotalsColumn And nHeadIndex < lvw.Columns.Count - 2 Then
                 Count = 0
                 result = result + "</table>" + vbCrLf + "<p align=""center"" class=""Body"">Table Continued...</p>" & vbCrLf + "<table border=""" + border.ToString + """ cellspacing=""" + cell_spacing.ToString() + """ cellpadding=""" + cell_padding.ToString + """>"
             Else
