@@ -27,6 +27,7 @@ Module mdlImportExport
 
         Catch ex1 As Exception
             Console.Error.WriteLine("exception: {0}", ex1.ToString())
+            Throw
         End Try
     End Sub
     Private Function IsInsideFolder(ByVal baseFolder As String, ByVal entryName As String) As Boolean
@@ -83,7 +84,7 @@ Module mdlImportExport
             Exit Sub
         End If
 
-        If Val(InputGetFromString(z, "OK")) = 0 Then Exit Sub
+        If Val(InputGetFromString(z, "OK")) = 0 Then ShowWaitMessage("", False, "") : Exit Sub
         If z = "Error" Or z = "NoSend" Then ShowWaitMessage("", False, "") : Exit Sub
 
         z = InputGetFromString(z, "filename")
@@ -172,7 +173,6 @@ Module mdlImportExport
         End Try
 
         UploadUrl = gMainSite + "gcd_uploadform.php"
-http_retry:
         Try
             Using wClient As New System.Net.WebClient
                 System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
@@ -183,9 +183,10 @@ http_retry:
         Catch ex As Exception
         End Try
 
-        If IsNothing(iData) And (UploadUrl.Contains("http://") = False) Then
-            UploadUrl = UploadUrl.Replace("https://", "http://")
-            GoTo http_retry
+        If IsNothing(iData) Then
+            System.IO.File.Delete(OneFile)
+            ShowWaitMessage("", False, "")
+            Exit Sub
         End If
 
         System.IO.File.Delete(OneFile)
@@ -239,7 +240,9 @@ http_retry:
         System.IO.File.Delete(gTempPath + "resource.txt")
         System.IO.File.Delete(gTempPath + "form.zip")
         DownloadFile(z, gTempPath + "form.zip")
+        Err.Clear()
         ExtractArchive(gTempPath + "form.zip", gTempPath)
+        If Err.Number <> 0 Then ShowWaitMessage("", False, "") : gDownloadSave = 0 : Exit Sub
 
         Dim z2 As String = ReadFileString(gTempPath + "info.txt")
         Dim FormType As Long = Val(InputGetFromString(z2, "FormType"))
