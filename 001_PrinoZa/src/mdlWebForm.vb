@@ -93,6 +93,7 @@ Module mdlWebForm
                     DelayHeader = DelayHeader & "<form>"
                     DelayHeader = DelayHeader & "<div class='ui-grid-a'>"
                     DelayHeader = DelayHeader & "<div class='ui-block-a'>"
+                    If RightSide Then DelayHeader = DelayHeader & "</div><div class='ui-block-b'>"
                     PostFirstHeader = False
                     IsForm = True
                 End If
@@ -107,6 +108,7 @@ Module mdlWebForm
                 ' nothing. Done stays True, so the walk still continues.
                 If gListForm.Item(nFormCachIndex).FormType = 1 And gEditMode = 0 And InStr(CStr(LoadFieldKey(Index - 1, 39988, "ClientFilter")), "[" + JStrL(ClientFilterID) + "]") = 0 Then
                 ElseIf Type = "Start Group" Then
+                    nGroupCount = nGroupCount + 1
                     DelayHeader = DelayHeader & "<div data-role='collapsible'>"
                     DelayHeader = DelayHeader & "<h3>" + FieldName + "</h3>"
                 ElseIf Type = "Check Box" Then
@@ -147,10 +149,11 @@ Module mdlWebForm
                     DelayHeader = DelayHeader & "<div data-role='fieldcontain'>"
                     DelayHeader = DelayHeader & "<label for='textarea-12'>" + FieldName + ":</label>"
                     DelayHeader = DelayHeader & "<textarea cols='40' rows='8' name='textarea-12' id='textarea-12'></textarea>"
+                    DelayHeader = DelayHeader & "</div>"
                 ElseIf Type = "Text Box" Then
                     DelayHeader = DelayHeader & "<div data-role='fieldcontain'>"
-                    DelayHeader = DelayHeader & "<label for='text-12'>" + FieldName + "</label>"
-                    DelayHeader = DelayHeader & "<input name='text-12' id='text-12' value='' type='text' placeholder='Username'>"
+                    DelayHeader = DelayHeader & "<label for='text-" + CStr(Index) + "'>" + FieldName + "</label>"
+                    DelayHeader = DelayHeader & "<input name='text-" + CStr(Index) + "' id='text-" + CStr(Index) + "' value='' type='text' placeholder='Username'>"
                     DelayHeader = DelayHeader & "</div>"
                 ElseIf Type = "Date" Then
                 ElseIf Type = "Label" Then
@@ -160,7 +163,7 @@ Module mdlWebForm
                         DelayHeader = DelayHeader + "<h3>" + FieldName + "</h3>"
                     End If
                 ElseIf Type = "End Group" Then
-                    nGroupCount = 0
+                    nGroupCount = nGroupCount - 1
                     DelayHeader = DelayHeader + "</div>"   'This closes the (label continue) div FROM THE Label . FormRow (div block-a|b)
                 End If
             End If
@@ -176,8 +179,11 @@ Module mdlWebForm
                     DelayHeader = DelayHeader & "</fieldset>"
                     InFieldSet = False
                 End If
-                DelayHeader = DelayHeader & "</div>"                           'This closes the FormRow (div class descriptor )
-                DelayHeader = DelayHeader & "<div class='ui-block-b'>"         'This opens the FormRow (This div does not need to be closed)
+                If PostFirstHeader = False Then
+                    DelayHeader = DelayHeader & "</div>"                           'This closes the FormRow (div class descriptor )
+                    DelayHeader = DelayHeader & "<div class='ui-block-b'>"         'This opens the FormRow (This div does not need to be closed)
+                End If
+                CheckBoxHeader = ""
                 Done = True
                 RightSide = True
                 Min = 0 : Max = 0
