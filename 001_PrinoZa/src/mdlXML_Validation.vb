@@ -83,7 +83,10 @@ Module mdlXML_Validation
         ' with it, errors go to the builder.
         AddHandler settings.ValidationEventHandler, AddressOf builder.ValidationEventHandler
 
-        Dim reader As XmlReader = XmlReader.Create(xmlFilePath, settings)
+        Using reader As XmlReader = XmlReader.Create(xmlFilePath, settings)
+            While reader.Read()
+            End While
+        End Using
 
         Dim temp As String = builder.GetErrors()
     End Sub
@@ -101,7 +104,7 @@ Module mdlXML_Validation
         Dim itemNode As XmlNode
         For Each itemNode In itemNodes
             result = result & itemNode.InnerText + vbCrLf
-            If itemNode.PreviousSibling.Name = "CodeValue" Then
+            If itemNode.PreviousSibling IsNot Nothing AndAlso itemNode.PreviousSibling.Name = "CodeValue" Then
                 result = result + itemNode.PreviousSibling.InnerText + vbCrLf
             ElseIf itemNode.NextSibling.Name = "CodeValue" Then
                 result = result + itemNode.NextSibling.InnerText + vbCrLf
