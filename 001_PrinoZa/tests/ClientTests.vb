@@ -152,6 +152,15 @@ Public Class ClientTests
     End Sub
 
     <Fact>
+    Sub CheckListTakesOnlyTheItemsOfTheValueSet()
+        Dim f As New CustomField With {.Type = "Check List M"}
+        f.CheckedListBox1.Items.AddRange({"Red", "Blue"})
+        f.SetValue("Red|")
+        f.SetValue("Blue|")
+        Assert.Equal("Blue|", f.GetValue())
+    End Sub
+
+    <Fact>
     Sub NewServiceFormAndItsRecordCarryNothingOfTheEarlierForm()
         NewClient("Ann", "Lee")
         Forms.frmCustomForm = Nothing

@@ -20,6 +20,27 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Sub TextStartingWithAQuoteIsReadBackAsWritten()
+        NewLocalDatabase()
+        g2ndKey = GenerateKey()
+        InputClear("tcasenote")
+        InputAdd("8", "client_id")
+        InputAdd("'Quoted' visit", "title", 1)
+        InputUpdate()
+        SelQuery("SELECT * FROM tcasenote WHERE client_id='8'", 0, 0, True)
+        Assert.True(CBool(slsGetRow(0)))
+        Assert.Equal("'Quoted' visit", InputGet("title", 1))
+        InputCloseSelect(0)
+    End Sub
+
+    <Fact>
+    Sub FirstBackupMakesTheFirstNumberedCopy()
+        Dim Folder As String = NewLocalDatabase()
+        Backup()
+        Assert.True(File.Exists(Path.Combine(Folder, "database", "backup", "Database1.bak")))
+    End Sub
+
+    <Fact>
     Sub SelectOnMissingTableGivesNoRow()
         NewLocalDatabase()
         Assert.False(CheckTableExsists("tnothere"))

@@ -177,6 +177,11 @@ Public Class DesignTests
             If Values.ContainsKey(Label) Then InputAdd(Values(Label), Resources.LoadFieldKey(i, 65172, "FieldName"), Resources.IsEncryptedIndex(i), False)
         Next
         InputUpdate(0, False, 0)
+        ' An adjustment of another resource, which this resource's list leaves out.
+        InputClear("tadjustments")
+        InputAdd("Bus Pass", "resource", 1, False)
+        InputAdd("5.00", "qtyin", 0, False)
+        InputUpdate(0, False, 0)
 
         Dim Adjust As frmAdjustments = Forms.frmAdjustments
         Adjust.ResourceName = "Food Voucher"
@@ -191,6 +196,7 @@ Public Class DesignTests
         Adjust.cmbCreditDebit.Text = "Debit"
         Adjust.txtCreditDebit.Text = "75"
         Adjust.btnSave.PerformClick()
+        Assert.Equal(2, Adjust.lvAdjustment.Items.Count)
         Adjust.Close()
 
         Dim Selector As frmSelectResource = Forms.frmSelectResource

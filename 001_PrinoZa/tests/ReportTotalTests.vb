@@ -20,4 +20,20 @@ Public Class ReportTotalTests
         Assert.Equal("NIL 0|Male 1|Total 1", String.Join("|", lv.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & " " & i.SubItems(1).Text)))
     End Sub
 
+    <Fact>
+    Sub TotalRowKeepsDecimalsAndThousands()
+        Dim lv As New ListView
+        lv.Columns.Add("Name") : lv.Columns.Add("Hours") : lv.Columns.Add("No.")
+        lv.Items.Add(New ListViewItem({"A", "0.40", "1"}))
+        lv.Items.Add(New ListViewItem({"B", "1,234.25", "2"}))
+        AddTotals(lv)
+        Assert.Equal("1234.65", lv.Items(2).SubItems(1).Text)
+    End Sub
+
+    <Fact>
+    Sub AgeCountsFromTheBirthday()
+        Assert.Equal(29, CInt(GetAgeFromDOB(Format(Today.AddYears(-30).AddDays(1), "yyyy-MM-dd"))))
+        Assert.Equal(30, CInt(GetAgeFromDOB(Format(Today.AddYears(-30), "yyyy-MM-dd"))))
+    End Sub
+
 End Class

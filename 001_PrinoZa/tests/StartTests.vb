@@ -11,6 +11,9 @@ Public Class StartTests
         Assert.Equal(1, CInt(CheckLogin("admin", "secret1")))
         Assert.True(gEmployeeID > 0)
         Assert.Equal(1L, gAccessLevel)
+        ' A wrong password afterwards leaves no user behind.
+        Assert.Equal(0, CInt(CheckLogin("admin", "wrong")))
+        Assert.Equal(0L, gEmployeeID)
     End Sub
 
     ' The setup dialog's OK on a new data folder leaves the open main window enabled.
