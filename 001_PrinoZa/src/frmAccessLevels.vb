@@ -209,7 +209,6 @@ Public Class frmAccessLevels
             Exit Sub
         End If
 
-        Dim nActiveTaxCode As String = lstAccessLevel.SelectedItem.ToString()
         ' SelectedIndex maps the selection to an nList index. This works because
         ' RefreshList adds list items in the same order it fills nList.
         Dim nIndex As Integer = lstAccessLevel.SelectedIndex
@@ -261,23 +260,22 @@ Public Class frmAccessLevels
 
         ' Find Access Level Active
         If IsNothing(lstAccessLevel.SelectedItem) Then Exit Sub
-        Dim nActiveTaxCodeText As String = lstAccessLevel.SelectedItem.ToString()
-        Dim nActiveTaxCodeIndex As Integer = lstAccessLevel.SelectedIndex
-        If nActiveTaxCodeIndex = -1 Then Exit Sub
+        Dim nAccessLevelIndex As Integer = lstAccessLevel.SelectedIndex
+        If nAccessLevelIndex = -1 Then Exit Sub
 
         If btnDelete.Text = "Delete" Then
 
             ' Check that there is no Employee assigned to this Access Level
-            If GetTotal("temployee WHERE accesslevel='" + InputEncrypt(nList(nActiveTaxCodeIndex).IDCode, 2, False) + "'", 0, 0, True) > 0 Then
+            If GetTotal("temployee WHERE accesslevel='" + InputEncrypt(nList(nAccessLevelIndex).IDCode, 2, False) + "'", 0, 0, True) > 0 Then
                 If MsgBox("This Access Level can not be deleted. This Access Level is still assigned to users. Do you want to Deactivate this Access Level?", vbYesNo) = MsgBoxResult.Yes Then
                     ' 0 converts to False, which marks the level deactivated.
-                    nList(nActiveTaxCodeIndex).active = 0
-                    nList(nActiveTaxCodeIndex).Changed = True
+                    nList(nAccessLevelIndex).active = 0
+                    nList(nAccessLevelIndex).Changed = True
                     btnDelete.Text = "Activate"
                     InputClear("tal")
                     InputAdd(DateTimeNow(), "mod_date", 0, False)
-                    InputAdd(GetBoolStr(nList(nActiveTaxCodeIndex).active), "active", 2, False)
-                    InputUpdate(nList(nActiveTaxCodeIndex).ID, False, 0)
+                    InputAdd(GetBoolStr(nList(nAccessLevelIndex).active), "active", 2, False)
+                    InputUpdate(nList(nAccessLevelIndex).ID, False, 0)
                     WriteLog("DEACTIVATE", "Access Level", 0, 0)
                     RefreshList()
                     ActivateBottomPanels(False)
@@ -285,19 +283,19 @@ Public Class frmAccessLevels
                 End If
             ElseIf MsgBox("Are you sure you want to delete this Access Level?", vbYesNo) = MsgBoxResult.Yes Then
                 ' This branch is only reached when no employee holds this level's code.
-                ExeQuery("DELETE FROM tal WHERE id='" + JStrL(nList(nActiveTaxCodeIndex).ID) + "'", 0)
+                ExeQuery("DELETE FROM tal WHERE id='" + JStrL(nList(nAccessLevelIndex).ID) + "'", 0)
                 WriteLog("DELETE", "Access Level", 0, 0)
                 RefreshList()
                 ActivateBottomPanels(False)
                 btnDelete.Visible = False
             End If
         Else
-            nList(nActiveTaxCodeIndex).active = 1
+            nList(nAccessLevelIndex).active = 1
             btnDelete.Text = "Delete"
             InputClear("tal")
             InputAdd(DateTimeNow(), "mod_date", 0, False)
-            InputAdd(GetBoolStr(nList(nActiveTaxCodeIndex).active), "active", 2, False)
-            InputUpdate(nList(nActiveTaxCodeIndex).ID, False, 0)
+            InputAdd(GetBoolStr(nList(nAccessLevelIndex).active), "active", 2, False)
+            InputUpdate(nList(nAccessLevelIndex).ID, False, 0)
             RefreshList()
             ActivateBottomPanels(False)
             WriteLog("ACTIVATE", "Access Level", 0, 0)
@@ -336,22 +334,21 @@ Public Class frmAccessLevels
 
         ' Find Access Level Active
         If IsNothing(lstAccessLevel.SelectedItem) Then Exit Sub
-        Dim nActiveTaxCodeText As String = lstAccessLevel.SelectedItem.ToString()
-        Dim nActiveTaxCodeIndex As Integer = lstAccessLevel.SelectedIndex
-        If nActiveTaxCodeIndex = -1 Then Exit Sub
+        Dim nAccessLevelIndex As Integer = lstAccessLevel.SelectedIndex
+        If nAccessLevelIndex = -1 Then Exit Sub
 
-        nList(nActiveTaxCodeIndex).Data = ""
-        nList(nActiveTaxCodeIndex).Changed = True
+        nList(nAccessLevelIndex).Data = ""
+        nList(nAccessLevelIndex).Changed = True
         For i As Integer = 0 To chkPermission.Items.Count - 1
             If chkPermission.GetItemChecked(i) Then
                 ' Data is the ticked codes joined by commas, with no trailing comma. For example,
                 ' ticked codes A and C give "A,C".
-                If nNeedComa Then nList(nActiveTaxCodeIndex).Data &= ","
-                nList(nActiveTaxCodeIndex).Data &= ALList(i).Code
+                If nNeedComa Then nList(nAccessLevelIndex).Data &= ","
+                nList(nAccessLevelIndex).Data &= ALList(i).Code
                 nNeedComa = True
             End If
         Next
-        txtString.Text = nList(nActiveTaxCodeIndex).Data
+        txtString.Text = nList(nAccessLevelIndex).Data
 
     End Sub
 
