@@ -372,10 +372,10 @@ Partial Public Class CustomForm
             If O = 1 Then
                 isRT = True
             End If
-            FindMinMaxOrder(oRgMax, oRgMin, isRT, oIdxMax)
+            FindMinMaxOrder(oRgMin, oRgMax, isRT, oIdxMax)
 
             Dim tmpindexList As New List(Of Integer)
-            For nOrder As Integer = oRgMin To oRgMax Step -1
+            For nOrder As Integer = oRgMax To oRgMin Step -1
                 oIdx = FindIndexFromOrder(nOrder, isRT, ecount)
                 If oIdx >= 0 Then
 
