@@ -45,8 +45,6 @@ Module mdlFilterQuery
             Dim DOBText As String = InputGet("dob", 0, False, 0)
             Dim DateText As String = InputGet("date", 0, False, 0)
             If Len(DOBText) > 0 And Len(DateText) > 0 AndAlso Date.TryParse(DOBText, DOB) AndAlso Date.TryParse(DateText, DateScore) Then
-                DOB = Date.Parse(DOBText)
-                DateScore = Date.Parse(DateText)
                 ' Counts calendar-year boundaries, then takes one off when the birthday has not yet
                 ' been reached by the visit date.
                 Age = DateDiff(DateInterval.Year, DOB, DateScore)
