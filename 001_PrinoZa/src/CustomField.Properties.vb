@@ -29,7 +29,8 @@ Partial Public Class CustomField
                     Continue For
                 End If
                 ' "Controls" is a collection and cannot be assigned. Each child is cloned
-                ' recursively, with the new control as its parent.
+                ' recursively, with the new control as its parent, unless the new control's own
+                ' constructor already made its children.
                 If (src_props(i).Name = "Controls") Then
                     If Not Ctrl.Controls Is Nothing Then
                         'recursively copy over child controls (if any)
