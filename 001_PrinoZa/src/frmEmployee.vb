@@ -15,7 +15,6 @@ Public Class frmEmployee
 
         While slsGetRow(0)
             nUsername = InputGet("username", 2, False, 0)
-            If nUsername = "admin999" Then GoTo Cont
             If GetBool(InputGet("active", 2, False, 0)) = False Then
                 lstUsers.Items.Add(nUsername & " (" & "Deactivated" & ")")
             Else
