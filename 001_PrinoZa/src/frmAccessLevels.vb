@@ -54,7 +54,8 @@ Public Class frmAccessLevels
         ' Load Access Levels
         LoadAccessLevelList()
 
-        ' Start Form
+        ' Start Form. Edits declined when the form last closed are not offered for saving again.
+        nNumberAccessLevels = 0
         RefreshList()
         ' Permissions stay disabled until a level is picked in lstAccessLevel.
         ActivateBottomPanels(False)
@@ -146,6 +147,12 @@ Public Class frmAccessLevels
     End Sub
     Sub RefreshList()
         ' On Error Resume Next
+
+        ' Permission edits not yet saved would be lost by the reload.
+        If IsSaved() = False Then
+            If MsgBox("Do you want to Save changes?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then SaveChanges()
+        End If
+
 
         ' Load Access Levels
         lstAccessLevel.Items.Clear()
