@@ -372,8 +372,8 @@ Partial Public Class frmCalendar
 
         frmNameDescription.ShowDialog(Me)
 
-        ' Creation stops when this form is no longer visible after the dialog returns.
-        If Not Me.Visible Then Exit Sub
+        ' Creation stops unless the dialog was ended with OK.
+        If frmNameDescription.DialogResult <> DialogResult.OK Then Exit Sub
 
         InputClear("tcalendar")
         InputAdd(GenerateCalendarColor(), "color", 2, False)

@@ -170,4 +170,30 @@ Public Class PlannerTests
         InputCloseSelect()
     End Sub
 
+    ''' <summary>Clicks Create while a timer names the new list and closes its dialog, with OK or without.</summary>
+    Private Sub CreateList(f As frmCalendar, Name As String, OK As Boolean)
+        Dim Answer As New Timer With {.Interval = 200}
+        AddHandler Answer.Tick, Sub()
+                                    If Not Forms.frmNameDescription.Visible Then Exit Sub
+                                    Forms.frmNameDescription.txtName.Text = Name
+                                    If OK Then Forms.frmNameDescription.btnOK.PerformClick() Else Forms.frmNameDescription.Close()
+                                End Sub
+        Answer.Start()
+        f.btnCreateCalendar.PerformClick()
+        Answer.Dispose()
+    End Sub
+
+    <Fact>
+    Sub ListIsMadeOnlyWhenItsNameIsGivenWithOK()
+        NewDatabaseLoggedIn()
+        Dim f As frmCalendar = Forms.frmCalendar
+        f.Show()
+        f.TabControl2.SelectedIndex = 2 ' List
+        CreateList(f, "Closed list", False)
+        Assert.Equal(0, GetTotal("tcalendar WHERE name='" & InputEncrypt("Closed list", 2, False) & "'"))
+        CreateList(f, "Waiting list", True)
+        f.Hide()
+        Assert.Equal(1, GetTotal("tcalendar WHERE name='" & InputEncrypt("Waiting list", 2, False) & "'"))
+    End Sub
+
 End Class
