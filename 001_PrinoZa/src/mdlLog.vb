@@ -72,10 +72,10 @@ Module mdlLog
             End If
         End If
         If gLocalMode = True Then
-            ' Local mode stores under "files\"; otherwise the name goes under "dir\".
+            ' Both modes store under "files\", where GetFile and DeleteFile look.
             slsPutFile(pth + "files\" + Name + gEncryptChar + QKey + gEncryptChar + "-1", SourcePath, "F")
         Else
-            slsPutFile(pth + "dir\" + Name + gEncryptChar + QKey + gEncryptChar + "-1", SourcePath, "F")
+            slsPutFile(pth + "files\" + Name + gEncryptChar + QKey + gEncryptChar + "-1", SourcePath, "F")
         End If
 
         ZipCopySend(pth + "files\" + Name, Name)

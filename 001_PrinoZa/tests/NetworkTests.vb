@@ -57,6 +57,12 @@ Public Class NetworkTests
                 slDisconnect()
                 Reconnect(0)
                 Assert.Equal(1, GetTotal("tcasenote WHERE title='written by the first connection'"))
+                ' A file stored on the server is read back under the same name.
+                Dim Source As String = Path.Combine(Folder, "letter.txt")
+                File.WriteAllText(Source, "Dear client")
+                PutFile(Source, "letter.txt")
+                GetFile(Source & ".back", "letter.txt")
+                Assert.Equal("Dear client", File.ReadAllText(Source & ".back"))
             Finally
                 LocalMode()
                 Server.Kill()
