@@ -443,9 +443,9 @@ Partial Public Class CustomField
                 dateEdit.Format = DateTimePickerFormat.Short
             End If
         End If
-        ' Only Date Of Birth fields keep their value on focus. Every other date field is reset to
-        ' now.
-        If nFType <> "Date Of Birth" Then dateEdit.Value = Date.Now
+        ' A date field that holds no date (1900-01-01) is set to now on focus, except Date Of Birth
+        ' fields. A stored date is kept.
+        If nFType <> "Date Of Birth" And dateEdit.Value = Date.Parse("1900-01-01") Then dateEdit.Value = Date.Now
         FocusColor()
 
     End Sub

@@ -212,4 +212,16 @@ Public Class ClientTests
         Assert.Equal("2001-02-03", f.GetValue())
     End Sub
 
+    <Fact>
+    Sub EnteringADateFieldKeepsItsDateAndFillsAnEmptyOne()
+        Dim f As New CustomField With {.Type = "Date"}
+        Dim Enter = Sub() GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.dateEdit, {EventArgs.Empty})
+        f.SetValue("2001-02-03")
+        Enter()
+        Assert.Equal("2001-02-03", f.GetValue())
+        f.SetValue("")
+        Enter()
+        Assert.Equal(Format(Date.Today, "yyyy-MM-dd"), f.GetValue())
+    End Sub
+
 End Class
