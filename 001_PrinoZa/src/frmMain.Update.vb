@@ -67,7 +67,12 @@ Partial Public Class frmMain
 
 
             Dim link As String = ""
-            CheckUpdateVersion(link)
+            ' With no newer version there is nothing to fetch, and the close syncs as before.
+            If CheckUpdateVersion(link) = False Then
+                gLaunchUpdate = 0
+                Exit Sub
+            End If
+
 
             If File.Exists(gLocalPath & "\csm_flex_update.exe") Then File.Delete(gLocalPath & "\csm_flex_update.exe")
 

@@ -55,6 +55,44 @@ Public Class UserTests
         Assert.Equal(1, GetTotal("tal WHERE al_data='" & InputEncrypt(ALList(1).Code, 2, False) & "'"))
     End Sub
 
+    ' A permission ticked and not saved is offered for saving before Create reloads the list.
+    <Fact>
+    Sub PermissionTickedBeforeCreatingAnotherLevelIsOfferedForSaving()
+        Dim levels As frmAccessLevels = NewAccessLevel("Reception")
+        levels.chkPermission.Focus()
+        levels.chkPermission.SetItemChecked(1, True)
+        Dim Settled As Date = Date.Now.AddSeconds(1)
+        Do While Date.Now < Settled : Application.DoEvents() : Loop
+        Dim Said As String = ""
+        Using Answer As New Timer With {.Interval = 200, .Enabled = True}
+            AddHandler Answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                            Dim Text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                            If Text IsNot Nothing Then Said &= Text.GetValue(f) : f.DialogResult = DialogResult.Yes
+                                        Next
+                                    End Sub
+            levels.txtAccessLevelName.Text = "Kitchen"
+            levels.btnCreate.PerformClick()
+        End Using
+        levels.Dispose()
+        Assert.Equal("Do you want to Save changes?", Said)
+        Assert.Equal(1, GetTotal("tal WHERE al_data='" & InputEncrypt(ALList(1).Code, 2, False) & "'"))
+    End Sub
+
+    ' The account that registration adds is listed for the administrator like any other.
+    <Fact>
+    Sub UserListShowsEveryAccount()
+        InputClear("temployee")
+        InputAdd("admin999", "username", 2)
+        InputAdd("-1", "active", 2)
+        InputUpdate()
+        gEmployeeMode = 3
+        Dim f As New frmEmployee
+        f.Show()
+        Assert.Contains("admin999", f.lstUsers.Items.Cast(Of String)())
+        f.Dispose()
+    End Sub
+
     <Fact>
     Sub ChangedPasswordRefusesTheOldOne()
         gEmployeeMode = 2
@@ -95,6 +133,13 @@ Public Class UserTests
             Dim link As String = ""
             Assert.True(Forms.frmMain.CheckUpdateVersion(link))
             Assert.EndsWith("/files/9.5.exe", link)
+            ' A sync file of a newer database asks for the update; with none newer on the site,
+            ' nothing is fetched or scheduled.
+            File.Delete(Path.Combine(updates, "9.5.exe"))
+            gLaunchUpdate = 0
+            Forms.frmMain.SilentRestartUpdate()
+            Assert.Equal(0, gLaunchUpdate)
+            Assert.False(File.Exists(gLocalPath & "\tempu.dat"))
         Finally
             gRSID = ""
             site.Kill()
