@@ -169,6 +169,8 @@ Cont:
             nDoSave = 1
         Else
             nDoSave = 0
+            ' Only the first administrator's window may refuse to close; this one is reused after it.
+            nDontAllowClose = False
 
             cmbAccessLevel.Enabled = True
             cmbAccessLevel.Text = "None"

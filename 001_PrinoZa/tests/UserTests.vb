@@ -79,6 +79,46 @@ Public Class UserTests
         Assert.Equal(1, GetTotal("tal WHERE al_data='" & InputEncrypt(ALList(1).Code, 2, False) & "'"))
     End Sub
 
+    ' The window that made the first administrator, opened again for the users, closes without saving.
+    <Fact>
+    Sub UserWindowOpenedAgainAfterTheFirstRunCloses()
+        NewLocalDatabase()
+        g2ndKey = GenerateKey()
+        gEmployeeID = 0
+        Dim f As frmEmployee = Forms.frmEmployee
+        Dim Ticks As Integer = 0, GaveUp As Boolean = False
+        Using Answer As New Timer With {.Interval = 300, .Enabled = True}
+            AddHandler Answer.Tick, Sub()
+                                        For Each b As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                            If b.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance) IsNot Nothing Then b.DialogResult = DialogResult.No : Exit Sub
+                                        Next
+                                        If Not f.Visible Then Exit Sub
+                                        Ticks += 1
+                                        If gEmployeeMode = 1 Then
+                                            f.txtFirstName.Text = "Ada"
+                                            f.txtLastName.Text = "Admin"
+                                            f.txtUsername.Text = "admin"
+                                            f.txtPassword.Text = "secret1"
+                                            f.txtCPassword.Text = "secret1"
+                                            f.cmbCreate.PerformClick()
+                                        ElseIf Ticks < 8 Then
+                                            ' An email typed and not saved: closing asks, and No closes.
+                                            f.lstUsers.SelectedIndex = 0
+                                            f.txtEmail.Text = "ada@example.org"
+                                            f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+                                        Else
+                                            GaveUp = True
+                                            f.Dispose()
+                                        End If
+                                    End Sub
+            gEmployeeMode = 1
+            f.ShowDialog()
+            gEmployeeMode = 3
+            f.ShowDialog()
+        End Using
+        Assert.False(GaveUp)
+    End Sub
+
     ' The account that registration adds is listed for the administrator like any other.
     <Fact>
     Sub UserListShowsEveryAccount()
