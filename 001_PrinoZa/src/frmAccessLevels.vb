@@ -153,7 +153,6 @@ Public Class frmAccessLevels
             If MsgBox("Do you want to Save changes?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then SaveChanges()
         End If
 
-
         ' Load Access Levels
         lstAccessLevel.Items.Clear()
         nNumberAccessLevels = GetTotal("tal", 0, 0, True)

@@ -73,7 +73,6 @@ Partial Public Class frmMain
                 Exit Sub
             End If
 
-
             If File.Exists(gLocalPath & "\csm_flex_update.exe") Then File.Delete(gLocalPath & "\csm_flex_update.exe")
 
 
