@@ -48,13 +48,18 @@ Module TestData
         gEmployeeID = 0
         Dim f As New frmEmployee
         f.Show()
+        TypeAdministrator(f, UserName, Password)
+        f.Dispose()
+    End Sub
+
+    ''' <summary>Types the first administrator into the shown user window and clicks Create.</summary>
+    Sub TypeAdministrator(f As frmEmployee, UserName As String, Password As String)
         f.txtFirstName.Text = "Ada"
         f.txtLastName.Text = "Admin"
         f.txtUsername.Text = UserName
         f.txtPassword.Text = Password
         f.txtCPassword.Text = Password
         f.cmbCreate.PerformClick()
-        f.Dispose()
     End Sub
 
 End Module

@@ -19,6 +19,16 @@ Public Class UserTests
         Return levels
     End Function
 
+    ''' <summary>A new level with its second permission ticked by the user, once the tick has settled.</summary>
+    Shared Function NewAccessLevelTicked(Name As String) As frmAccessLevels
+        Dim levels As frmAccessLevels = NewAccessLevel(Name)
+        levels.chkPermission.Focus()
+        levels.chkPermission.SetItemChecked(1, True)
+        Dim Settled As Date = Date.Now.AddSeconds(1)
+        Do While Date.Now < Settled : Application.DoEvents() : Loop
+        Return levels
+    End Function
+
     <Fact>
     Sub UserCreatedWithAnAccessLevelLogsInWithItsRights()
         Dim levels As frmAccessLevels = NewAccessLevel("Staff")
@@ -46,11 +56,7 @@ Public Class UserTests
     ' The permission ticked last, with no selection change in the list, is saved.
     <Fact>
     Sub PermissionTickedLastIsSaved()
-        Dim levels As frmAccessLevels = NewAccessLevel("Reception")
-        levels.chkPermission.Focus()
-        levels.chkPermission.SetItemChecked(1, True)
-        Dim Settled As Date = Date.Now.AddSeconds(1)
-        Do While Date.Now < Settled : Application.DoEvents() : Loop
+        Dim levels As frmAccessLevels = NewAccessLevelTicked("Reception")
         levels.btnSave.PerformClick()
         Assert.Equal(1, GetTotal("tal WHERE al_data='" & InputEncrypt(ALList(1).Code, 2, False) & "'"))
     End Sub
@@ -58,11 +64,7 @@ Public Class UserTests
     ' A permission ticked and not saved is offered for saving before Create reloads the list.
     <Fact>
     Sub PermissionTickedBeforeCreatingAnotherLevelIsOfferedForSaving()
-        Dim levels As frmAccessLevels = NewAccessLevel("Reception")
-        levels.chkPermission.Focus()
-        levels.chkPermission.SetItemChecked(1, True)
-        Dim Settled As Date = Date.Now.AddSeconds(1)
-        Do While Date.Now < Settled : Application.DoEvents() : Loop
+        Dim levels As frmAccessLevels = NewAccessLevelTicked("Reception")
         Dim Said As String = ""
         Using Answer As New Timer With {.Interval = 200, .Enabled = True}
             AddHandler Answer.Tick, Sub()
@@ -95,12 +97,7 @@ Public Class UserTests
                                         If Not f.Visible Then Exit Sub
                                         Ticks += 1
                                         If gEmployeeMode = 1 Then
-                                            f.txtFirstName.Text = "Ada"
-                                            f.txtLastName.Text = "Admin"
-                                            f.txtUsername.Text = "admin"
-                                            f.txtPassword.Text = "secret1"
-                                            f.txtCPassword.Text = "secret1"
-                                            f.cmbCreate.PerformClick()
+                                            TypeAdministrator(f, "admin", "secret1")
                                         ElseIf Ticks < 8 Then
                                             ' An email typed and not saved: closing asks, and No closes.
                                             f.lstUsers.SelectedIndex = 0
