@@ -138,9 +138,7 @@ Partial Module mdlDatabase
             Ser = New ServiceRecord
             Ser.ID = Val(InputGet("id", 0, False, 0))
             Ser.ClientID = Val(InputGet("client_id", 0, False, 0))
-            ' An empty or unparsable date makes Date.Parse throw, which stops the update part way
-            ' through.
-            Ser.nDate = Date.Parse(InputGet("date", 0, False, 0))
+            Ser.nDate = ReturnDateTime(InputGet("date", 0, False, 0))
             Ser.num_u_clients = getNum_U_Clients(CIDList, Ser.ClientID)
             SerList.Add(Ser)
         End While
@@ -168,7 +166,7 @@ Partial Module mdlDatabase
             tSession.ID = Val(InputGet("id", 0, False, 0))
             tSession.SessionID = Val(InputGet("session_id", 0, False, 0))
             tSession.CaseID = Val(InputGet("case_id", 0, False, 0))
-            tSession.nDate = Date.Parse(InputGet("date", 0, False, 0))
+            tSession.nDate = ReturnDateTime(InputGet("date", 0, False, 0))
             DriverList.Add(tSession)
         End While
 
@@ -179,7 +177,7 @@ Partial Module mdlDatabase
             tSession.ID = Val(InputGet("id", 0, False, 0))
             tSession.SessionID = Val(InputGet("session_id", 0, False, 0))
             tSession.CaseID = Val(InputGet("case_id", 0, False, 0))
-            tSession.nDate = Date.Parse(InputGet("date", 0, False, 0))
+            tSession.nDate = ReturnDateTime(InputGet("date", 0, False, 0))
             BreakfastList.Add(tSession)
         End While
 
@@ -210,7 +208,7 @@ Partial Module mdlDatabase
             tSession.ID = Val(InputGet("id", 0, False, 0))
             tSession.SessionID = Val(InputGet("session_id", 0, False, 0))
             tSession.CaseID = Val(InputGet("case_id", 0, False, 0))
-            tSession.nDate = Date.Parse(InputGet("date", 0, False, 0))
+            tSession.nDate = ReturnDateTime(InputGet("date", 0, False, 0))
             ClothingList.Add(tSession)
         End While
 

@@ -39,4 +39,16 @@ Public Class DatabaseTests
         Assert.Equal(0, GetTotal("tnothere"))
     End Sub
 
+    ''' <summary>The DSS update that UpdateTables runs on a database older than 2.42, over a record whose date
+    ''' is empty: it goes on, and Bruno Clarke's record counts the two unidentified clients of his group.</summary>
+    <Fact>
+    Sub DSSUpdateGoesPastARecordWithNoDate()
+        ReportTests.NewDatabaseWithClientAndService()
+        ReportTests.AddRow("tlink_client", 2, "group_id", "50001", "client_id", "GENERIC", "add_count", "2")
+        ReportTests.AddRow("tgservice", 40009, "date", "", "client_id", "30002")
+        DSSMajorUpdate()
+        InputSelectID("tgservice", 40001)
+        Assert.Equal("2", InputGet("num_u_clients"))
+    End Sub
+
 End Class
