@@ -153,7 +153,7 @@ Public Class frmMatchFields
             textLine = System.IO.File.ReadAllLines(Me.FileName)
             For Each st As String In textLine
                 ' The first line is the header. Its column t names the field for column t of every
-                ' later row, so no data row may have more fields than the header.
+                ' later row; values past the header's last column have no field and are skipped.
                 If first = 0 Then
                     firstLine = st.Split(",")
                 Else
@@ -161,7 +161,7 @@ Public Class frmMatchFields
                     mdlDatabase.InputClear("tclientdetails")
                     Dim items() As String = st.Split(",")
                     FindInConvList("[Generate ID]", ThisField, CEncrypted, ClientID, ForceInsert)
-                    For t As Integer = 0 To items.GetUpperBound(0)
+                    For t As Integer = 0 To Math.Min(items.GetUpperBound(0), firstLine.GetUpperBound(0))
                         If FindInConvList(firstLine(t), ThisField, CEncrypted, ClientID, ForceInsert) = True Then
                             mdlDatabase.InputAdd(items(t), ThisField, CEncrypted, False)
                         End If

@@ -234,6 +234,32 @@ Public Class ReportTests
         InputCloseSelect()
     End Sub
 
+    ''' <summary>A client file through Match Fields, Given and Family paired with First Name and Last Name,
+    ''' whose row ends in a comma and so holds one value more than the header.</summary>
+    <Fact>
+    Sub MatchFieldsImportsARowWithMoreValuesThanTheHeader()
+        NewDatabaseLoggedIn()
+        ImportDefaultForm("A50456", "client.txt")
+        Dim Csv As String = Path.Combine(gLocalPath, "clients.csv")
+        File.WriteAllText(Csv, "Given,Family" & vbCrLf & "Dana,Ellis," & vbCrLf)
+        With Forms.frmMatchFields
+            .FileName = Csv
+            .FileType = ".CVS"
+            .Show()
+            For Each Pair As String() In {({"Given", "First Name"}), ({"Family", "Last Name"})}
+                .cmbFromField.SelectedItem = Pair(0)
+                .cmbToFields.SelectedItem = "[Client Details] " & Pair(1)
+                .btnAdd.PerformClick()
+            Next
+            .btnImport.PerformClick()
+        End With
+        SelQuery("SELECT * FROM tclientdetails", 0, 0, True)
+        Assert.True(CBool(slsGetRow(0)))
+        Assert.Equal("Dana", InputGet("f_c4f58ac347409", 1))
+        Assert.Equal("Ellis", InputGet("f_c4f58b67f8629", 1))
+        InputCloseSelect()
+    End Sub
+
     <Fact>
     Sub OasisFileHoldsTheClientsRecord()
         NewDatabaseWithClientAndService()
