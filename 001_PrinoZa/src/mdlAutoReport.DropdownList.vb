@@ -449,7 +449,7 @@ Partial Module mdlAutoReport
                     ClientSql = "SELECT  COUNT(DISTINCT tclientdetails.id) as cnt," & FieldName & ",tclientdetails.id  FROM tclientdetails ," & IDCode & ",tlink_client WHERE   tclientdetails.bool_op='0' AND " & allclientstr & statstr & ExtraSQL & outlet & gFilterSQL & ExitCommand & " GROUP BY " & IDCode & "." & FieldName & " ORDER BY " & IDCode & "." & FieldName
                     ClientTotalSql = "SELECT  COUNT(DISTINCT tclientdetails.id) as cnt," & FieldName & ",tclientdetails.id  FROM tclientdetails ," & IDCode & ",tlink_client WHERE " & allclientstr & statstr & ExtraSQL & outlet & gFilterSQL & ExitCommand & " GROUP BY " & IDCode & "." & FieldName & " ORDER BY " & IDCode & "." & FieldName
                 Else
-                    ClientSql = "SELECT  COUNT(DISTINCT tclientdetails.id) as cnt," & FieldName & ",tclientdetails.id  FROM tclientdetails ," & IDCode & " WHERE  tclientdetails.bool_op='0' AND " & allclientstr & statstr & ExtraSQL & outlet & gFilterSQL & ExitCommand & " GROUP BY tclientdetails." & FieldName & " ORDER BY tclientdetails." & FieldName
+                    ClientSql = "SELECT  COUNT(DISTINCT tclientdetails.id) as cnt," & FieldName & ",tclientdetails.id  FROM tclientdetails ," & IDCode & IIf(gIncludeRelatedCount, ",tlink_client", "") & " WHERE  tclientdetails.bool_op='0' AND " & allclientstr & statstr & ExtraSQL & outlet & gFilterSQL & ExitCommand & " GROUP BY tclientdetails." & FieldName & " ORDER BY tclientdetails." & FieldName
                 End If
 
 
